@@ -1,0 +1,19 @@
+Option Strict On
+Option Explicit On
+
+
+Imports ESWeb10.ESWeb10
+Namespace Global.ESWeb10
+
+    Partial Public Class matchFp
+
+        '''<summary>
+        '''form1 control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+    End Class
+End Namespace

@@ -1,0 +1,32 @@
+Public Class ESFormat
+    Dim m_hFormat As System.Collections.Hashtable
+    Sub New(ByVal stsRoot As System.Xml.XmlElement)
+        Dim ftps As System.Xml.XmlElement
+        m_hFormat = New System.Collections.Hashtable
+        m_hFormat.Clear()
+        If (stsRoot Is Nothing = False) Then
+            Dim fksAr() As String
+            Dim j As Integer
+            If (stsRoot.ChildNodes.Count = 0) Then
+                Exit Sub
+            End If
+            ' Every child node must be an element; a comment or text node fails the cast.
+            For Each ftps In stsRoot.ChildNodes
+                If (ftps.GetAttribute("flds") <> "") Then
+                    fksAr = ftps.GetAttribute("flds").Split(","c)
+                    For j = 0 To fksAr.Length - 1
+                        ' A field listed twice, in one style or across styles, makes Add throw
+                        ' ArgumentException. Keys are not trimmed, so "a, b" stores " b".
+                        m_hFormat.Add(fksAr(j).ToString, ftps)
+                    Next
+                End If
+            Next
+        End If
+    End Sub
+    Sub getValByStyle(ByVal sFldId As String, ByRef sV As String, ByRef sTxt As String)
+
+    End Sub
+    Sub getValByStyle(ByVal tpRoot As System.Xml.XmlElement, ByVal sh As Integer, ByVal r As Long, ByVal c As Long, ByRef sV As String, ByRef sTxt As String)
+    End Sub
+
+End Class
