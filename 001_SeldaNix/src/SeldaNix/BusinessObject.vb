@@ -26,6 +26,19 @@ Public MustInherit Class BusinessObject
     End Sub
 
     ''' <summary>
+    ''' dbCode names the database to use when otherDb is empty; "" keeps the connection's own.
+    ''' </summary>
+    Public Sub New(connState As CESType_ConnState, dbCode As String, otherDb As String)
+        Me.New(connState, If(String.IsNullOrEmpty(otherDb), dbCode, otherDb))
+    End Sub
+
+    Protected ReadOnly Property DBAccessor As CoDBCommonLib.IDBAccessor
+        Get
+            Return m_oDba
+        End Get
+    End Property
+
+    ''' <summary>
     ''' 属性，返回错误信息对象，如果执行出错，可以去该属性获得详细信息
     ''' </summary>
     Public ReadOnly Property err As ICesError
@@ -128,7 +141,7 @@ Public MustInherit Class BusinessObject
     ''' Returns a new accessor, separate from m_oDba, built from the same settings. It needs an
     ''' earlier successful connect, since m_oDba.DBMSType is read first.
     ''' </summary>
-    Protected Function NewDBAForRPC() As IDBAccessor
+    Protected Function NewDBAForRPC() As CoDBCommonLib.IDBAccessor
         If m_oDba.DBMSType = CoDBCommonLib.IDBMSTypeEnum.MS_ACCESS Then
             Return New cDBAccessorCreator().CreateAccessor_Local(m_strKey, m_strFileName)
         Else

@@ -133,7 +133,7 @@ Public Class DmAuthList
         End Try
     End Function
 
-    Friend Function LoadFolderUseAuth(ByRef folderUserAuth As DmFolderUseAuth, ByVal folderId As Integer, ByVal userId As Integer) As Boolean
+    Friend Function LoadFolderUseAuth(ByRef folderUserAuth As DmFolderUseAuth, ByVal userId As Integer, ByVal folderId As Integer) As Boolean
         Try
             m_err.Reset()
             Clear()

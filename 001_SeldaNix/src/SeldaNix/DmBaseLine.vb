@@ -138,7 +138,7 @@ Public Class DmBaseLine
     ''' <summary>
     ''' The recordset must be positioned on a row that has all five baseline columns.
     ''' </summary>
-    Public Sub SetPropFromRs(ByVal rs As IESRecordset) Implements Interop.IBaseLineSource.SetPropFromRs
+    Public Sub SetPropFromRs(ByVal rs As IESRecordset)
         Init(rs.fieldsInt(FldName.kBaseLineId), _
                 rs.fieldsInt(FldName.kRepositoryId), _
                 rs.fieldsText(FldName.kBaseLineName), _

@@ -124,7 +124,7 @@ Public Class DmDoc
         m_FileSizeSpec = PubFunc.GetFileSizeSpec(m_SizeG, m_SizeM, m_SizeKB)
     End Sub
 
-    Public ReadOnly Property key() As Object
+    Public ReadOnly Property key() As Object Implements Interop.IBaseLineSource.key
         Get
             Return m_DocId
         End Get

@@ -206,7 +206,7 @@ Public Class DmFolder
 #End Region
 
 #Region "Methods"
-    Public Function Save() As Boolean Implements Interop.IBaseLineSource.Save
+    Public Function Save() As Boolean
         Try
             m_err.Reset()
             Dim ret As Boolean
@@ -256,7 +256,7 @@ Public Class DmFolder
         Return False
     End Function
 
-    Public Function Delete(Optional ByVal dba As IDBAccessor = Nothing, Optional ByVal log As DmLog = Nothing) As Boolean
+    Public Function Delete(Optional ByVal dba As CoDBCommonLib.IDBAccessor = Nothing, Optional ByVal log As DmLog = Nothing) As Boolean
         Dim bUseDBA As Boolean = True
         Try
             m_err.Reset()
@@ -360,7 +360,7 @@ Public Class DmFolder
             If m_err.CheckExecIsOk(m_oDba) = False Then
                 Return False
             End If
-            ret = (rs.eof = False)
+            ret = (rs.fieldsInt(0) > 0)
             Return True
         Catch ex As COMException
             m_err.SetError(ex)
@@ -374,7 +374,7 @@ Public Class DmFolder
     ''' Init with only a name resets every other field: folder id 0 makes this an insert, parent id
     ''' 0 makes it a root. Nothing is committed here; the caller commits on dba.
     ''' </summary>
-    Public Function NewRoot(ByVal name As String, ByVal dba As IDBAccessor) As Boolean
+    Public Function NewRoot(ByVal name As String, ByVal dba As CoDBCommonLib.IDBAccessor) As Boolean
         Try
             m_err.Reset()
             Init(folderName:=name)
@@ -394,8 +394,8 @@ Public Class DmFolder
     Public Sub SetPropFromRs(ByVal rs As IESRecordset)
         Init(rs.fieldsInt("dm_folder.folder_id"), rs.fieldsText("dm_folder.folder_name"), rs.fieldsInt("dm_folder.parent_folder_id"),
             rs.fieldsText("dm_folder.path_id"), rs.fieldsText("dm_folder.path_name"),
-            rs.fieldsInt("dm_folder.folder_level"), rs.fieldsText("parent.folder_name"), rs.fieldsText("parent.path_id"), rs.fieldsText("parent.path_name"),
-            rs.fieldsInt("dm_folder.repository_id"), rs.fieldsText("r.name"),
+            rs.fieldsInt("dm_folder.folder_level"), rs.fieldsText("parent_folder_name"), rs.fieldsText("parent_path_id"), rs.fieldsText("parent_path_name"),
+            rs.fieldsInt("dm_folder.repository_id"), rs.fieldsText("repoName"),
             rs.fieldsInt("dm_folder.inherit_super"))
     End Sub
 
@@ -444,7 +444,7 @@ Public Class DmFolder
             If m_err.CheckExecIsOk(m_oDba, "") = False Then
                 Return False
             End If
-            If rs.rowCount > 0 Then
+            If rs.fieldsInt(0) > 0 Then
                 Me.m_err.SetError(20005, m_err.GetErrMsg(ResourceExternal.JPt21CcP5c("pU1iojrSXBMUqVwVP"), name_), ToString)
                 Return False
             End If
@@ -615,7 +615,7 @@ Public Class DmFolder
         Return False
     End Function
 
-    Private Function InsertFolder(ByVal dba As IDBAccessor) As Boolean
+    Private Function InsertFolder(ByVal dba As CoDBCommonLib.IDBAccessor) As Boolean
         ' A folder id assigned before insert is kept; only 0 draws a new id.
         If m_nFolderId = 0 Then '文件夹id未分配
             m_nFolderId = DBPub.GetSysId(m_oDba, CESENUM_SYSID.kSysIdDmFolderId, 1)
@@ -652,7 +652,7 @@ Public Class DmFolder
     ''' Path id, path name and level are written as held in memory, so a move must set them before
     ''' saving.
     ''' </summary>
-    Friend Function UpdateFolder(ByVal dba As IDBAccessor) As Boolean
+    Friend Function UpdateFolder(ByVal dba As CoDBCommonLib.IDBAccessor) As Boolean
         Dim nCountIndex As Integer = -1
         Dim pmUpdate As cESParams = New cESParamsClass
         nCountIndex = nCountIndex + 1
@@ -680,7 +680,7 @@ Public Class DmFolder
 
         Return True
     End Function
-    Private Function InsertDefaultPrivilege(ByVal folderId As Integer, ByVal dba As IDBAccessor) As Boolean
+    Private Function InsertDefaultPrivilege(ByVal folderId As Integer, ByVal dba As CoDBCommonLib.IDBAccessor) As Boolean
         Dim nIdx As Integer
         'insert folder_user
         Dim pm As CoDBCommonLib.cESParams = New CoDBCommonLib.cESParamsClass
@@ -690,7 +690,7 @@ Public Class DmFolder
         nIdx += 1
         ' Every privilege flag below is granted to user_group_id "0".
         pm.SetText(nIdx, "user_group_id", "0")
-        Dim sqlInsert As String = "INSERT INTO DM_FOLDER_GRIVILEGE(folder_id, user_group_id, read, write, delete, alter_acl, customize, del_folder, edit_attr) VALUES(@folder_id@, @user_group_id@, 1, 1, 1, 1, 1, 1, 1)"
+        Dim sqlInsert As String = "INSERT INTO DM_FOLDER_GRIVILEGE(folder_id, user_group_id, read, write, [delete], alter_acl, customize, del_folder, edit_attr) VALUES(@folder_id@, @user_group_id@, 1, 1, 1, 1, 1, 1, 1)"
 
         ' Runs on the caller's dba, so it joins the folder write in the same commit.
         If dba.ExecSql(sqlInsert, pm) = False Then

@@ -177,7 +177,7 @@ Public Class DmLog
     ''' <param name="oDba"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function SysLogv2(ByVal oDba As IDBAccessor) As Boolean
+    Private Function SysLogv2(ByVal oDba As CoDBCommonLib.IDBAccessor) As Boolean
         ' Session, user and application always come from the connection state, overriding whatever
         ' Init set.
         m_sesId = m_oConnState.sesId
@@ -256,7 +256,7 @@ Public Class DmLog
     ''' <param name="oDba"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function LogDetailv2(ByVal oDba As IDBAccessor) As Boolean
+    Private Function LogDetailv2(ByVal oDba As CoDBCommonLib.IDBAccessor) As Boolean
 
         Dim j As Integer = -1
         Dim prams As New cESParams

@@ -431,7 +431,7 @@ Public Class DmRepository
     Public Function CheckNameIsUnique() As Boolean
         ' The fourth argument depends on m_bExistsDb, so new and stored records are checked
         ' differently.
-        Return CheckAKIsUnique(m_name, StringTable.Strings2.GetString(21274), StringTable.Strings2.GetString(21308), IIf(m_bExistsDb, "", StringTable.Strings2.GetString(21320)), m_repositoryId)
+        Return CheckAKIsUnique(m_name, StringTable.Strings2.GetString(21274), StringTable.Strings2.GetString(21308), IIf(m_bExistsDb, StringTable.Strings2.GetString(21320), ""), m_repositoryId)
     End Function
 
     '判断物理目录是否合法
@@ -709,7 +709,7 @@ Public Class DmRepository
     '-----------------------------------------------------
 #Region "private 方法"
     '保存数据
-    Private Function InsertNew(ByVal b As IDBAccessor) As Boolean
+    Private Function InsertNew(ByVal b As CoDBCommonLib.IDBAccessor) As Boolean
         '判断物理目录是否合法
         If Not CheckPhypathIsValid() Then
             InsertNew = False
@@ -761,7 +761,7 @@ Public Class DmRepository
     End Function
 
     '数据库插入新数据
-    Private Function InsertRecord(ByVal b As IDBAccessor) As Boolean
+    Private Function InsertRecord(ByVal b As CoDBCommonLib.IDBAccessor) As Boolean
         '设置创建者
         m_creatorId = m_oConnState.userId
         m_creatorName = m_oConnState.userName
@@ -791,7 +791,7 @@ Public Class DmRepository
     End Function
 
     '更新数据库已有数据
-    Private Function UpdateRecord(ByVal b As IDBAccessor) As Boolean
+    Private Function UpdateRecord(ByVal b As CoDBCommonLib.IDBAccessor) As Boolean
         '-----------------------------
         '--- 更新一条数据 ---
         '-----------------------------

@@ -207,7 +207,7 @@ Namespace SeldaNix
     ''' </summary>
     Private Function mfbolSave() As Boolean
       Try
-        Dim objXmlDoc As String = m_FileLoc
+        Dim objXmlDoc As String = mfstrInitFileLoc()
         Dim objXmlDocument As New Xml.XmlDocument
         objXmlDocument.XmlResolver = Nothing
         objXmlDocument.Load(objXmlDoc)
@@ -221,8 +221,7 @@ Namespace SeldaNix
             objXmlEle = objXmlDocument.CreateElement(cstrProps)
             objXmlDocument.DocumentElement.AppendChild(objXmlEle)
           End If
-          objStgXmlEle = objXmlDocument.CreateElement(cstrProp)
-          objXmlEle.AppendChild(objStgXmlEle)
+          objStgXmlEle = objXmlEle
         Else
           ' Clearing drops all earlier children and attributes, so entries no longer listed in
           ' mstrArrProps are not kept.
