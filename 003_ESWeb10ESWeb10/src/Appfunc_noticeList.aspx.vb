@@ -1,4 +1,3 @@
-Imports ESBasic
 Imports ESCore11
 Imports Microsoft.Win32
 Partial Class Appfunc_noticeList

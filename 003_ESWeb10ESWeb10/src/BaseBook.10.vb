@@ -1,7 +1,6 @@
 Imports System.Xml
 Imports System.Collections
 Imports ESCommon
-Imports ESCommon.ESDbColFunctions
 Imports ESCore11
 
 Partial Public Class BaseBook

@@ -6,9 +6,7 @@ Imports ESCal10
 Imports ESCommon
 Imports ESCore11
 Imports ESWeb10.ESWeb10.inc
-Imports ESWeb11.ESWeb10.Ajax.classes
 Imports ESWCom10
-Imports ESWeb10.eswc10.BC.ES8
 Imports zenvoRia
 
 Partial Public Class BaseBook
@@ -321,7 +319,7 @@ Partial Public Class BaseBook
                 ' Merged fields are unmerged before values are written, then merged again below.
                 For j = 0 To rsFieldsNum - 1
                     rsFieldsName = rs.FieldName(j)
-                    fld = t.Fields(rsFieldsName)
+                    fld = t(rsFieldsName)
                     If fld Is Nothing Then
                     Else
                         If fld.isMerge Then
@@ -354,7 +352,7 @@ Partial Public Class BaseBook
                 ' Removes the surplus at the table's end, starting at the first field's end plus
                 ' addRows plus one. For example, r2 10 and addRows -3 deletes 8, 9 and 10. This
                 ' runs only when the caller asks for it.
-                delRC(IIf(Style = CESEnum_TabStyle.c_Row, "r", "c"), addRows * -1, IIf(t.Style = CESEnum_TabStyle.c_Row, t.Fields(1).rng.r2, t.Fields(1).rng.c2) + addRows + 1, t.Fields(1), 0, 0, 0)
+                delRC(IIf(Style = CESEnum_TabStyle.c_Row, "r", "c"), addRows * -1, IIf(t.Style = CESEnum_TabStyle.c_Row, t(1).rng.r2, t(1).rng.c2) + addRows + 1, t(1), 0, 0, 0)
             End If
 
             isMerge = False
@@ -367,7 +365,7 @@ Partial Public Class BaseBook
             shArr = moArrV(sheetIndex)    'shArr 储存的是sheet 二维数组
             For j = 0 To rsFieldsNum - 1
                 rsFieldsName = rs.FieldName(j)
-                fld = t.Fields(rsFieldsName)
+                fld = t(rsFieldsName)
                 If fld Is Nothing Then Continue For
                 cellType = fld.BaseType
                 ' lockFlds is a comma-separated list of field names.
@@ -413,7 +411,7 @@ Partial Public Class BaseBook
             If thisBook.Visible AndAlso needMergeCell Then
                 For j = 0 To rsFieldsNum - 1
                     fldName = rs.FieldName(j)
-                    fld = t.Fields(fldName)
+                    fld = t(fldName)
                     If fld Is Nothing Then
                     Else
                         If fld.isMerge Then

@@ -1,26 +1,13 @@
 Option Strict Off
 Option Explicit On 
 
-Imports ESWeb10.PubWeb
-Imports ESWeb10.modPage
 Imports zenvoRia
 Imports System.Xml
-Imports ESCommon.ESUtil
-Imports ESCommon.modCurrency
 Imports ESCommon
 Imports ESCore11
 Imports ESSa11
-Imports ESSa11.publicClass
-Imports ESSa11.modMathCul
-Imports ESWeb10.ESWeb10.inc.modInput
-Imports ESCal10.ESCal10
-Imports ESWeb10.ESWeb10.inc.modCal
-Imports ESWCom10.ESWCom10
 Imports ESWeb10.ESWeb10.inc.pubfunc
 
-Imports ESWeb10.ESWeb10.BaseBook_Ext
-Imports CoESDBAdapterLib
-Imports Interop.OWC
 Imports System.Runtime.InteropServices
 
 
@@ -67,7 +54,7 @@ Partial Public Class BaseBook
         For rfOrder As Integer = startCn To mxCn - 1
             Dim fn As String = rsData.FieldName(rfOrder)
             Dim ft As CESEnum_BaseType
-            Dim f As xlField = t.Item(fn)
+            Dim f As xlField = t(fn)
             ' Fields in the recordset that the table does not define are skipped. The jump
             ' also skips the re-merge, which is fine because nothing was unmerged.
             If f Is Nothing Then GoTo label_NextF
@@ -177,7 +164,7 @@ label_NextF:
             End If
             t = f.Parent
         Else
-            f = t.Item("F" & rtfId)
+            f = t("F" & rtfId)
         End If
         Dim r1 As Long, r2 As Long, c1 As Long, c2 As Long
         f.rng.getRngInfo(r1, c1, r2, c2, -1)

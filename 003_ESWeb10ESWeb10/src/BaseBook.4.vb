@@ -5,7 +5,6 @@ Imports System.Xml
 
 Imports ESCommon
 Imports ESCore11
-Imports ESCommon.CDBConsts
 
 Partial Public Class BaseBook
 
@@ -84,7 +83,7 @@ Partial Public Class BaseBook
                '从最小批次前一行开始，按最大记录数，合并每个字段单元格
 
                For fldIdx = 1 To t.fieldNum
-                   fld = t.Item(fldIdx)
+                   fld = t(fldIdx)
                    If fld.isMerge Then
                        rng = GetXlRngOnFld_(fld, t.Style, lNum, iBatch, 0, 1)
                        ' The existing merge is removed before the wider range is merged again.

@@ -4,8 +4,6 @@ Option Explicit On
 Imports System
 Imports System.Xml
 Imports System.Web.HttpContext
-Imports ESUnitCache10
-Imports ESDB10.DBFcns
 Imports System.Configuration.ConfigurationSettings
 
 

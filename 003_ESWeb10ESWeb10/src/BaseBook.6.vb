@@ -1,13 +1,7 @@
 Imports System.Runtime.InteropServices
 Imports ESCal10
-Imports ESCal10.WebBook
-Imports ESCal10.Vml
-Imports ESCal10.Base
-Imports ESCal10.FileFmt
 Imports ESSa11
 
-Imports dcPrt4 = ESCommon.dcPrt4
-Imports ESDBAdapterLib
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
@@ -26,7 +20,7 @@ Partial Public Class BaseBook
         Dim t As xlTable = f.Parent
         Dim lC As Integer
         For lC = 1 To t.fieldNum
-            fd = t.item(lC)
+            fd = t(lC)
             Dim rng As xlRng = fd.rng.clone
             For ii = 0 To asR.Length - 1
                 Dim lR As Integer = asR(ii)
@@ -49,12 +43,12 @@ Partial Public Class BaseBook
     ''' nodes after it. Any other flag changes nothing. Values are strings, so arithmetic relies on
     ''' VB implicit conversion.
     ''' </summary>
-    Private Sub delRc_procNode(ByRef oNl As xml.xmlNodeList, ByVal insertAt As String, ByVal lOldR2 As Integer, ByVal insertRowNum As Integer _
+    Private Sub delRc_procNode(ByRef oNl As System.xml.xmlNodeList, ByVal insertAt As String, ByVal lOldR2 As Integer, ByVal insertRowNum As Integer _
        , ByVal flag As String, ByVal removeAtt2 As Boolean, Optional ByVal removeAtt_n As Boolean = False, Optional ByVal isPara As Boolean = False)
-        Dim oNde As xml.xmlElement
+        Dim oNde As System.xml.xmlElement
         If oNl.Count < 0 Then Exit Sub
         Dim lsr1 As Integer
-        Dim oNlPc As xml.xmlNodeList = Nothing
+        Dim oNlPc As System.xml.xmlNodeList = Nothing
 
         If flag = "up" Then
             For Each oNde In oNl
@@ -72,7 +66,7 @@ Partial Public Class BaseBook
                             ElseIf oNde.Name = "rng" Then
                                 oNlPc = oNde.parentNode.SelectNodes("fc/fm/pc")
                             End If
-                            For Each oPcNode As xml.xmlElement In oNlPc
+                            For Each oPcNode As System.xml.xmlElement In oNlPc
                                 If oPcNode.Attributes.GetNamedItem(insertAt & "1_n") IsNot Nothing Then
                                     ' Only an _n value beyond its base attribute is shifted.
                                     If CLng(oPcNode.GetAttribute(insertAt & "1_n")) > CLng(oPcNode.GetAttribute(insertAt & "1")) Then
@@ -109,7 +103,7 @@ Partial Public Class BaseBook
                                     ElseIf oNde.Name = "rng" Then
                                         oNlPc = oNde.parentNode.SelectNodes("fc/fm/pc")
                                     End If
-                                    For Each oPcNode As xml.xmlElement In oNlPc
+                                    For Each oPcNode As System.xml.xmlElement In oNlPc
                                         oPcNode.RemoveAttribute(insertAt & "1_n")
                                         oPcNode.RemoveAttribute(insertAt & "2_n")
                                     Next
@@ -125,7 +119,7 @@ Partial Public Class BaseBook
                                     ElseIf oNde.Name = "rng" Then
                                         oNlPc = oNde.parentNode.SelectNodes("fc/fm/pc")
                                     End If
-                                    For Each oPcNode As xml.xmlElement In oNlPc
+                                    For Each oPcNode As System.xml.xmlElement In oNlPc
                                         If oPcNode.Attributes.GetNamedItem(insertAt & "1_n") IsNot Nothing Then
                                             If CLng(oPcNode.GetAttribute(insertAt & "1_n")) > CLng(oPcNode.GetAttribute(insertAt & "1")) Then
                                                 ' The _n value moves by the same distance the end
@@ -188,7 +182,7 @@ Partial Public Class BaseBook
                                     ElseIf oNde.Name = "rng" Then
                                         oNlPc = oNde.parentNode.SelectNodes("fc/fm/pc")
                                     End If
-                                    For Each oPcNode As xml.xmlElement In oNlPc
+                                    For Each oPcNode As System.xml.xmlElement In oNlPc
                                         oPcNode.RemoveAttribute(insertAt & "1_n")
                                         oPcNode.RemoveAttribute(insertAt & "2_n")
                                     Next
@@ -207,7 +201,7 @@ Partial Public Class BaseBook
                                     ElseIf oNde.Name = "rng" Then
                                         oNlPc = oNde.parentNode.SelectNodes("fc/fm/pc")
                                     End If
-                                    For Each oPcNode As xml.xmlElement In oNlPc
+                                    For Each oPcNode As System.xml.xmlElement In oNlPc
                                         If oPcNode.Attributes.GetNamedItem(insertAt & "1_n") IsNot Nothing Then
                                             If CLng(oPcNode.GetAttribute(insertAt & "1_n")) > CLng(oPcNode.GetAttribute(insertAt & "1")) Then
                                                 oPcNode.SetAttribute(insertAt & "1_n", oPcNode.GetAttribute(insertAt & "1_n") - insertRowNum + lsr1 - lOldR2 - 1)

@@ -3,14 +3,9 @@ Imports System.Xml
 Imports System.xml.XPath
 Imports System.Runtime.InteropServices
 Imports System.Web
-Imports ESWeb10.ESBp10
 Imports System.Data.SqlClient
 Imports ESCal10
-Imports ESEL11
-Imports ESDic
 Imports ESSa11
-Imports ESSA.BP
-Imports ESCom10
 Imports System.Web.Script.Serialization
 
 

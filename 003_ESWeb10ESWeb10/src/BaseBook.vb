@@ -1,9 +1,6 @@
-Imports ESWeb11.ESServer
 Imports System.Web.HttpContext
-Imports ESWeb.PubWeb
 Imports System.Xml
 Imports System.Math
-Imports ESWCom
 Imports System.Web
 
 Partial Public Class BaseBook
@@ -91,7 +88,7 @@ Partial Public Class BaseBook
         GetESRules_()
         Dim tsNode As XmlElement = moTpRoot.SelectSingleNode("ts")
         Dim openedRuleID As String = ""
-        ESWeb11.Rules.GetOpenDoRule_(m_oRuleQrys, thisBook, tsNode, openedRuleID, ChangedFlds)
+        Rules.GetOpenDoRule_(m_oRuleQrys, thisBook, tsNode, openedRuleID, ChangedFlds)
 
         If printProp Is Nothing Then printProp = ""
         msPrintProp = printProp
@@ -104,7 +101,7 @@ Partial Public Class BaseBook
 
         ''编码2006-3-7
         If openedRuleID.Length > 0 Then
-            Dim oRules As New ESWeb11.Rules
+            Dim oRules As New Rules
             ' A hidden book runs the rule as "autofilling" rather than "PageLoad". On failure
             ' the rule's error number and text are raised to the caller.
             If Not oRules.Rule_Apply(IIf(thisBook.Visible, "PageLoad", "autofilling"),

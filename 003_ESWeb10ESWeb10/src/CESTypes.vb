@@ -2,9 +2,7 @@ Option Strict Off
 Option Explicit On 
 
 Imports ESCommon
-Imports ESCommon.CESException
 Imports zenvoRia
-Imports ESSO
 
 'connect info
 <Serializable()> Public Structure connInfo

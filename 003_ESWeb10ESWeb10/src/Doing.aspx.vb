@@ -18,6 +18,7 @@ Partial Public Class Appfunc_Doing '继承类
     ''' </summary>
     Dim miOrdBy As Long = 0            '排序标志，1->升序(默认)，0->降序
     Dim varrayList As New ArrayList
+    Dim pFixedColumn As Integer '冻结列数
 
     Dim thisstyle As inc.styleInfo
     Dim thisColIndex As colIndex

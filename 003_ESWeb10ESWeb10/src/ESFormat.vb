@@ -149,11 +149,11 @@ Public Class ESFormat
                         Case "d4", "d5", "d6"
                             sTxt = Format(CDate(sV), sNfmt)
                         Case "d7"
-                            sTxt = Weekday(CDate(sV), FirstDayOfWeek.Sunday)
-                            sTxt = WeekdayName(sTxt, False, FirstDayOfWeek.System)
+                            sTxt = Weekday(CDate(sV), Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
+                            sTxt = WeekdayName(sTxt, False, Microsoft.VisualBasic.FirstDayOfWeek.System)
                         Case "d8"
-                            sTxt = Weekday(CDate(sV), FirstDayOfWeek.Sunday)
-                            sTxt = Right(WeekdayName(sTxt, True, FirstDayOfWeek.System), 1)
+                            sTxt = Weekday(CDate(sV), Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
+                            sTxt = Right(WeekdayName(sTxt, True, Microsoft.VisualBasic.FirstDayOfWeek.System), 1)
                         Case "d9"
                             sTxt = Format(CDate(sV), sNfmt)
                         Case "d10"
@@ -282,12 +282,12 @@ Public Class ESFormat
             Case "d4", "d5", "d6"
                 sTxt = Format(CDate(sV), sNfl)
             Case "d7"
-                sTxt = Weekday(CDate(sV), FirstDayOfWeek.Sunday)
-                sTxt = WeekdayName(sTxt, False, FirstDayOfWeek.System)
+                sTxt = Weekday(CDate(sV), Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
+                sTxt = WeekdayName(sTxt, False, Microsoft.VisualBasic.FirstDayOfWeek.System)
             Case "d8"
-                sTxt = Weekday(CDate(sV), FirstDayOfWeek.Sunday)
+                sTxt = Weekday(CDate(sV), Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                 ' Only the last character of the abbreviated weekday name is kept.
-                sTxt = Right(WeekdayName(sTxt, True, FirstDayOfWeek.System), 1)
+                sTxt = Right(WeekdayName(sTxt, True, Microsoft.VisualBasic.FirstDayOfWeek.System), 1)
             Case "d9"
                 sTxt = Format(CDate(sV), sNfl)
             Case "d10"

@@ -121,7 +121,7 @@ Public Class xlTable
             Return (m_cFlds.Count)
         End Get
     End Property
-    Public ReadOnly Property fld(ByVal index As Object) As xlField
+    Default Public ReadOnly Property fld(ByVal index As Object) As xlField
         Get
             ' A numeric index is a 1-based position and skips the Contains check, so a position
             ' out of range throws instead of returning Nothing.

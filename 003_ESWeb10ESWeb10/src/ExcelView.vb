@@ -63,7 +63,7 @@ Public Class ExcelView
 	''' <param name="stdHeight">标准行高</param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Overloads Public Shared Function MakeImg(ByRef oCell As Hashtable, ByVal sheetNo As Integer, ByVal r As Long, ByVal c As Long, ByVal arrT As ArrayList, ByVal mRm As Resources.ResourceManager, ByVal rowsHidden As Hashtable, ByVal rowsNotstd As Hashtable, ByVal stdHeight As Double) As String
+	Overloads Public Shared Function MakeImg(ByRef oCell As Hashtable, ByVal sheetNo As Integer, ByVal r As Long, ByVal c As Long, ByVal arrT As ArrayList, ByVal mRm As System.Resources.ResourceManager, ByVal rowsHidden As Hashtable, ByVal rowsNotstd As Hashtable, ByVal stdHeight As Double) As String
 		If getProp(oCell, "v", "") = "" Then Return ""
 		If Not oCell.ContainsKey("src") Then Return ""
 

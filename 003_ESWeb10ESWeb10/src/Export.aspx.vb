@@ -1,6 +1,5 @@
 Imports System.Runtime.InteropServices
 Imports System.Configuration
-Imports ESWeb11._ESWeb11
 Imports System.Web
 Imports System.Web.Mail
 Imports System.Web.UI

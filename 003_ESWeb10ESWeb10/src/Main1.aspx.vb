@@ -6,7 +6,6 @@ Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports System.Xml
 
-Imports ESWeb10.ESWeb10Publish
 Imports ESWeb10.ESWeb10.publicCls
 
 Partial Public Class Main1
@@ -1687,15 +1686,15 @@ Partial Public Class Main1
     Private Sub getWorkNumField(ByVal oBaseBook As BaseBook, ByRef workNum As xlRng, ByRef workPass As xlRng)
         If oBaseBook Is Nothing Then Exit Sub
         If oBaseBook.Tables.Count > 0 Then
-            If oBaseBook.Tables(1).fieldNum > 0 Then
+            If oBaseBook.Tables.item(1).fieldNum > 0 Then
                 Dim workId As Integer
-                For workId = 1 To oBaseBook.Tables(1).fieldNum
-                    If oBaseBook.Tables(1).Item(workId).StdId <> 0 Then
-                        If oBaseBook.Tables(1).Item(workId).StdId = -1 Then
-                            workNum = oBaseBook.Tables(1).Item(workId).rng
+                For workId = 1 To oBaseBook.Tables.item(1).fieldNum
+                    If oBaseBook.Tables.item(1)(workId).StdId <> 0 Then
+                        If oBaseBook.Tables.item(1)(workId).StdId = -1 Then
+                            workNum = oBaseBook.Tables.item(1)(workId).rng
                         End If
-                        If oBaseBook.Tables(1).Item(workId).StdId = -2 Then
-                            workPass = oBaseBook.Tables(1).Item(workId).rng
+                        If oBaseBook.Tables.item(1)(workId).StdId = -2 Then
+                            workPass = oBaseBook.Tables.item(1)(workId).rng
                         End If
                     End If
                 Next

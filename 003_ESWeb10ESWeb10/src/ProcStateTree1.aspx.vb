@@ -1,7 +1,7 @@
 Imports System.Xml
 
 Public Class ProcStateTree1
-    Inherits ES.ESBasePage
+    Inherits ESBasePage
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 

@@ -114,7 +114,7 @@ Partial Public Class RequestUrl_applyRules
 
             ' Ops are fetched only when the rules changed ops and no expansion is needed.
             If Not bRCal And bOps Then
-                hasOp = getOpsHash(thisConn.conn, moBaseBook.BookProp.kk)
+                hasOp = localDB.getOpsHash(thisConn.conn, moBaseBook.BookProp.kk)
             End If
 
             ' When expansion is needed, the response carries only expand:true, so chart and format

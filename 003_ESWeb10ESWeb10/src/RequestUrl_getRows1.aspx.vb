@@ -1,7 +1,6 @@
 Imports System.Text
 Imports System.Data
 Imports System.Data.SqlClient
-Imports ESWeb10.Datas
 Imports System.Runtime.InteropServices
 ''' <summary>
 ''' Returns a block of sheet rows as JSON: "main" holds the table rows, and "left" holds row-number

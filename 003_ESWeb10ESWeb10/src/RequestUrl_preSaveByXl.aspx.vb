@@ -1,16 +1,12 @@
 Imports System.Data
 Imports System.Data.SqlClient
-Imports dhtmlXGridNet2005.XGridNet
 Imports System.Xml
 Imports ESCal10
-Imports ESCal10.MCalculatePrg
-Imports ESCal10.MDefinition
 Imports System.Resources
-Imports ESCal10.MCalculatePrgNoSys
 
 Partial Public Class RequestUrl_preSaveByXl
 
-   Inherits ES.ESBasePage
+   Inherits ESBasePage
 
    Private thisBookData As BookData
    Private thisBookKey As String

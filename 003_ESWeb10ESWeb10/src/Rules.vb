@@ -135,10 +135,10 @@ Partial Public Class Rules
                         ' Example: startR = 3 and lRecNum = 8 in a list whose first field starts
                         ' at row 10 delete 8 - 3 + 1 = 6 rows, from row 3 + 10 + 1 = 14 on. A
                         ' crosstab uses the first field's c1 and deletes columns instead.
-                        iDelStartCn = (startR + VB.IIf(oDestTab.Style = CESEnum_TabStyle.Tabstyle_List, oDestTab.fields(1).rng.r1, oDestTab.fields(1).rng.c1) + 1)
+                        iDelStartCn = (startR + VB.IIf(oDestTab.Style = CESEnum_TabStyle.Tabstyle_List, oDestTab(1).rng.r1, oDestTab(1).rng.c1) + 1)
                         Call moBaseBook.delRC( _
                                                 VB.IIf(oDestTab.Style = CESEnum_TabStyle.Tabstyle_List, "r", "c"), _
-                                                lRecNum - startR + 1, iDelStartCn, oDestTab.fields(1), _
+                                                lRecNum - startR + 1, iDelStartCn, oDestTab(1), _
                                                 0, 0)
                     End If
 
@@ -286,7 +286,7 @@ Partial Public Class Rules
         If Len(sFlds) = 0 Then Exit Sub
         flds = Split(sFlds, ",")
         For i = 0 To UBound(flds)
-            f = t.fields(flds(i))
+            f = t(flds(i))
             If Len(f.triggerRule) > 0 Then
                 Call m_oRuleAgent.appendRules(f.triggerRule, False)
 
@@ -307,7 +307,7 @@ Partial Public Class Rules
         If xlBook_CheckCellInFld(sheetId, r1, c1, r1, c1, fldId, "") Then
             ' The field found may belong to any table on that sheet; the result is True when t has
             ' a field with the same "F" id.
-            If Not t.fields("F" & CStr(fldId)) Is Nothing Then
+            If Not t("F" & CStr(fldId)) Is Nothing Then
                 Rule_rngInDestTab_ = True
 
             End If
@@ -358,7 +358,7 @@ Partial Public Class Rules
             leftFldNum = t.fieldNum
 
             For k = 1 To leftFldNum
-                tmpf = t.fields(k)
+                tmpf = t(k)
                 ' Rectangle overlap test. Example: a field at rows 4-9, column 2 and a range at
                 ' rows 9-12, column 2 overlap, so this returns True, but singleFld is False
                 ' because the range is not inside the field.
@@ -378,7 +378,7 @@ Partial Public Class Rules
                     Else
                         style = t.Style
                     End If
-                    f = t.fields(k)
+                    f = t(k)
                     t0 = t
                     singleFld = r1 >= tmpf.rng.r1 And c1 >= tmpf.rng.c1 And r2 <= tmpf.rng.r2 And c2 <= tmpf.rng.c2
                     Exit Function
@@ -453,7 +453,7 @@ Partial Public Class Rules
 
                             For i = 0 To rn
                                 fldLst = fld(i)
-                                If Not t.fields(fldLst) Is Nothing Then
+                                If Not t(fldLst) Is Nothing Then
                                     PubWeb.f_appItemToList(fldLst, fldLstA)
                                     flds = PubWeb.f_setMinus(flds, fldLst)
                                 End If
@@ -476,7 +476,7 @@ Partial Public Class Rules
         ' Switch takes the first true pair: a new book gets removeEmpty even when it is also
         ' read-only; otherwise a read-only book gets immuneReadOnly; otherwise openDo, with
         ' openTemp added when the book was temp-saved.
-        op = Switch(thisBook.IsNew, Enum_esRuleOp.removeEmpty, thisBook.IsReadOnly, Enum_esRuleOp.immuneReadOnly, True, Enum_esRuleOp.openDo & IIf(thisBook.WiIsTempSaved, "," & Enum_esRuleOp.openTemp, ""))
+        op = VB.Switch(thisBook.IsNew, Enum_esRuleOp.removeEmpty, thisBook.IsReadOnly, Enum_esRuleOp.immuneReadOnly, True, Enum_esRuleOp.openDo & IIf(thisBook.WiIsTempSaved, "," & Enum_esRuleOp.openTemp, ""))
         rulenames = ""
         ESWeb10.Rules.GetQryRules(RuleQrys, OpenDoRule, op, rulenames)
 

@@ -1,7 +1,3 @@
-Imports ESBp.Operation
-Imports ESBp.SIO
-Imports ESBp.Help10
-Imports ESBp.Util
 
 Imports ESSa11
 

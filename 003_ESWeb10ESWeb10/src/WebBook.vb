@@ -1,5 +1,4 @@
 Imports System.Xml
-Imports ESWebArea
 
 Partial Public Class WebBook
     Public errNumber As Integer
@@ -794,11 +793,10 @@ Partial Public Class WebBook
         Dim stdList As ESCore11.CesFldStdList
 
         clientHash.Clear()
-        ' The query picks datetime and limitList fields that carry a tree, plus every textbox
-        ' field.
+        ' The query picks tree and list fields that carry a tree, plus every dynamic field.
         elements = tsNode.SelectNodes("t/f[((@s=" _
-            & editStyle.datetime _
-            & " or @s=" & editStyle.limitList & ") and @tree!='') or @s=" & editStyle.textbox & "]")
+            & editStyle.tree _
+            & " or @s=" & editStyle.list & ") and @tree!='') or @s=" & editStyle.dynamic & "]")
         If elements.Count = 0 Then Exit Sub
 
         For Each el In elements
@@ -856,7 +854,7 @@ Partial Public Class WebBook
                         If sTPara.Length > 0 Then
                             sTPara = sTPara & ","
                         End If
-                        sTPara = sTPara & oPara(field.tabId)
+                        sTPara = sTPara & oPara.coordinatesEx(field.tabId)
                     Next
                 End If
 

@@ -172,7 +172,7 @@ Partial Public Class RequestUrl_customLogin
         '``````````````````````````````````````````````````````````````````````````````````````````````````````````````````````````````````
 RTN:
         'environment.
-        login(thisConn, sOP = "login", Me, Me.Page.Server.MapPath("../chart") & "\")
+        ESVbPub.login(thisConn, sOP = "login", Me, Me.Page.Server.MapPath("../chart") & "\")
         
     End Sub
 

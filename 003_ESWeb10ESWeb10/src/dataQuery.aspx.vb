@@ -442,7 +442,7 @@ No_Records:
                 If .AllowSorting Then publicCls.setGridHeaderText(g, ViewState("sortdbGrid0"))
                 .Attributes.Add("style", "border:1px;margin-top: 20px;margin-left: 20px;margin-bottom: 10px;border-top:1px #666 solid;border-right:1px #666 solid;border-left:1px #666 solid;")
             End With
-        Catch ex As Xml.XmlException
+        Catch ex As System.Xml.XmlException
             errWindow.errDebug(Me, ex.LineNumber, ex.Message, True)
             lblRecordNum.Text = 0
             ViewState("PageCount") = 1
@@ -1097,7 +1097,7 @@ No_Records:
                         ' Width is measured in bytes of the system ANSI code page, so a
                         ' double-byte character counts 2. The widest row per grid is kept and
                         ' passed to SetGridWrapOrNo after DataBind.
-                        sglen += Text.Encoding.Default.GetByteCount(e.Item.Cells(n).Text)
+                        sglen += System.Text.Encoding.Default.GetByteCount(e.Item.Cells(n).Text)
                     End If
                 Next
                 If sglen > m_hMaxCharCount(TryCast(sender, DataGrid).ID.ToLower) Then
@@ -1112,7 +1112,7 @@ No_Records:
     Private Sub lockApp(ByVal sender As Object, ByVal e As CommandEventArgs)
         Dim rcId As String = "", sDesc As String = ""
 
-        Dim resultXml As New Xml.XmlDocument
+        Dim resultXml As New System.Xml.XmlDocument
         rcId = e.CommandArgument
         If e.CommandName = "lock" Then '加锁、更新如果可以的话
             sDesc = publicCls.rmFunc(mRm.getString("S00299"), New String() {rcId})

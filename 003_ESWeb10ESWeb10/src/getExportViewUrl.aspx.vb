@@ -63,7 +63,7 @@ Public Class getExportViewUrl
         Dim oldDate As String
         ' Timer gives seconds since midnight with a fraction, so it repeats every day. The 32
         ' random hex characters make the file name unique.
-        oldDate = CType(Timer, String) & getRandomToken()      '记录当前时间（秒)和随机数
+        oldDate = CType(DateAndTime.Timer, String) & getRandomToken()      '记录当前时间（秒)和随机数
 
         Dim alert As String
         alert = String.Empty

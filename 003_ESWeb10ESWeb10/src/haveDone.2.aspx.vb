@@ -3,7 +3,6 @@ Imports System.Drawing
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Xml
-Imports ESWeb10.SessionValue
 Imports ESWeb10.ESWeb10.inc
 
 

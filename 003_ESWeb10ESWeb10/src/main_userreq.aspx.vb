@@ -1,7 +1,6 @@
 Imports ESSa11
 Imports System.Resources
 Imports Microsoft.Win32
-Imports ESCalculator
 
 Public Class main_userreq
     Inherits ESBasePage

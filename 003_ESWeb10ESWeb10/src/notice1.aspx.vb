@@ -1,5 +1,4 @@
 Imports ESCore11
-Imports ESBasic
 Imports Microsoft.Win32
 Partial Class notice1
     Inherits ESBasePage

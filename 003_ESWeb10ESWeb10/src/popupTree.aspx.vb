@@ -8,7 +8,6 @@ Imports ESCore11
 Imports System.Diagnostics
 Imports System.Xml
 Imports zenvoRia
-Imports ESCommon.IterativeFuncs
 
 Partial Public Class popupTree
     Inherits ESBasePage

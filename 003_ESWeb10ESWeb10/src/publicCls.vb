@@ -379,9 +379,9 @@ Public Class publicCls
     End Function
     '将值作为日期插入单元格
     Public Shared Function setDateByValue(ByRef bookRoot As System.Xml.XmlElement) As Boolean
-        Dim myNodeList As Xml.XmlNodeList = bookRoot.SelectNodes("sheet/table/cell/text[../fld/@baseType='" & 3 & "']")
+        Dim myNodeList As System.Xml.XmlNodeList = bookRoot.SelectNodes("sheet/table/cell/text[../fld/@baseType='" & 3 & "']")
         If myNodeList.Count = 0 Then Return False
-        Dim xn As Xml.XmlNode
+        Dim xn As System.Xml.XmlNode
         For Each xn In myNodeList
             Dim strValue As String
             Dim rtnDate As String = ""
@@ -399,9 +399,9 @@ Public Class publicCls
     End Function
     '将日期值设置为值
     Public Shared Function setValueByDate(ByRef bookRoot As System.Xml.XmlElement) As Boolean
-        Dim myNodeList As Xml.XmlNodeList = bookRoot.SelectNodes("sheet/table/cell/text[../fld/@baseType='" & 3 & "']")
+        Dim myNodeList As System.Xml.XmlNodeList = bookRoot.SelectNodes("sheet/table/cell/text[../fld/@baseType='" & 3 & "']")
         If myNodeList.Count = 0 Then Return False
-        Dim xn As Xml.XmlElement
+        Dim xn As System.Xml.XmlElement
         For Each xn In myNodeList
             Dim strValue As String
             Dim rtnNum As Double
@@ -422,9 +422,9 @@ Public Class publicCls
 
     '给显示值添加千位符.
     Public Shared Function AddComma(ByRef bookRoot As System.Xml.XmlElement) As Boolean
-        Dim myNodeList As Xml.XmlNodeList = bookRoot.SelectNodes("sheet/table/cell/text[../fld/@baseType='" & 1 & "']")
+        Dim myNodeList As System.Xml.XmlNodeList = bookRoot.SelectNodes("sheet/table/cell/text[../fld/@baseType='" & 1 & "']")
         If myNodeList.Count = 0 Then Return False
-        Dim xn As Xml.XmlNode
+        Dim xn As System.Xml.XmlNode
         Dim myNumber As String
         Dim myFormat As String
         For Each xn In myNodeList
@@ -439,9 +439,9 @@ Public Class publicCls
     End Function
     '去掉数值中的千位符,直接将显示值填入value属性.
     Public Shared Function RemoveComma(ByRef bookRoot As System.Xml.XmlElement) As Boolean
-        Dim myNodeList As Xml.XmlNodeList = bookRoot.SelectNodes("sheet/table/cell/text[../fld/@baseType='" & 1 & "']")
+        Dim myNodeList As System.Xml.XmlNodeList = bookRoot.SelectNodes("sheet/table/cell/text[../fld/@baseType='" & 1 & "']")
         If myNodeList.Count = 0 Then Return False
-        Dim xn As Xml.XmlElement
+        Dim xn As System.Xml.XmlElement
         Dim myNumber, rtnS As String
         For Each xn In myNodeList
             myNumber = xn.InnerText
@@ -1469,7 +1469,7 @@ Public Class publicCls
 
     Private Shared Function EncodePars(ByVal Pars As Hashtable) As Byte()
 
-        Return Text.Encoding.UTF8.GetBytes(ParsToString(Pars))
+        Return System.Text.Encoding.UTF8.GetBytes(ParsToString(Pars))
 
     End Function
 
@@ -1507,7 +1507,7 @@ Public Class publicCls
 
         Dim s As String
 
-        Dim sr As IO.StreamReader = New IO.StreamReader(response.GetResponseStream(), Text.Encoding.UTF8)
+        Dim sr As IO.StreamReader = New IO.StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8)
         s = sr.ReadToEnd()
         sr.Close()
 
@@ -1527,7 +1527,7 @@ Public Class publicCls
 
         Dim response As WebResponse = request.GetResponse()
 
-        Dim sr As IO.StreamReader = New IO.StreamReader(response.GetResponseStream(), Text.Encoding.UTF8)
+        Dim sr As IO.StreamReader = New IO.StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8)
 
         Dim doc As XmlDocument = New XmlDocument()
         doc.XmlResolver = Nothing
@@ -1569,7 +1569,7 @@ Public Class publicCls
 
         soapDoc.DocumentElement.AppendChild(root)
 
-        Return Text.Encoding.UTF8.GetBytes(soapDoc.OuterXml)
+        Return System.Text.Encoding.UTF8.GetBytes(soapDoc.OuterXml)
 
     End Function
 
@@ -1580,7 +1580,7 @@ Public Class publicCls
         Dim ms As MemoryStream = New MemoryStream
         mySerializer.Serialize(ms, o)
         Dim doc As XmlDocument = New XmlDocument()
-        doc.LoadXml(Text.Encoding.UTF8.GetString(ms.ToArray))
+        doc.LoadXml(System.Text.Encoding.UTF8.GetString(ms.ToArray))
 
         If Not doc.DocumentElement Is Nothing Then
             Return doc.DocumentElement.InnerXml

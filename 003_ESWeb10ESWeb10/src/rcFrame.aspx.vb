@@ -1,6 +1,3 @@
-Imports ESBp.Help10
-Imports ESBp.Operation  '成本项目操作单元
-Imports ESBp.SIO  '数据发送接收控件
 
 Partial Public Class Appfunc_rcFrame
     Inherits ESBasePage

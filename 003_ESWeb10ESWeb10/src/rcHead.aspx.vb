@@ -1,7 +1,3 @@
-Imports ESBp.Help10
-Imports ESBp.Operation  '成本项目操作单元
-Imports ESBp.Util
-Imports ESBp.Win32
 
 Partial Public Class Appfunc_rcHead
     Inherits ESBasePage

@@ -1,9 +1,8 @@
 Imports System.Text
 Imports System.Xml
-Imports ESCal10.MCalculatePrg
 
 Public Class RequestUrl_requestCal
-    Inherits ES.ESBasePage
+    Inherits ESBasePage
 
 #Region "常规定义"
     '---定义sheet八方向度及sheet 个数
@@ -104,7 +103,7 @@ Public Class RequestUrl_requestCal
                             Exit Try
                         End If
                         If Not bExpand And bHadOps Then
-                            mhOpId = getOpsHash(thisConn.conn, moBaseBook.BookProp.kk)
+                            mhOpId = localDB.getOpsHash(thisConn.conn, moBaseBook.BookProp.kk)
                         End If
                     End If
                 End If

@@ -4,7 +4,6 @@ Imports System.Xml
 Imports ESCore11
 Imports ESCommon
 Imports ESWeb10.ESWeb10.inc
-Imports ESWeb10.ESWeb11
 Imports ESWeb10.Resources
 Imports System.Web.HttpContext
 

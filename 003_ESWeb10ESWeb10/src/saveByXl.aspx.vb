@@ -1,4 +1,3 @@
-Imports ESBp.Operation
 
 Partial Public Class Appfunc_saveByXl
     Inherits ESBasePage

@@ -5,7 +5,6 @@ Imports System.Web.SessionState
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
-Imports ESBase.PublicClass
 Public Class sysDept
     Inherits ESBasePage
 

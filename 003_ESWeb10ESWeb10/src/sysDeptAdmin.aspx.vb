@@ -1,7 +1,6 @@
 Imports System.Data
 Imports System.Drawing
 Imports System.Web.UI.WebControls
-Imports ESBase.PublicClass
 Public Class sysDeptAdmin
     Inherits ESBasePage
 

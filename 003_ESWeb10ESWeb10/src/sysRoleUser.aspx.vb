@@ -1,7 +1,6 @@
-Imports ESDeptManager11.ES.ESDeptTrees
 
 Partial Public Class sysRoleUser
-    Inherits ESWeb.ESBasePage
+    Inherits ESBasePage
     Protected WithEvents Form1 As System.Web.UI.HtmlControls.HtmlForm
     Protected WithEvents txtName As System.Web.UI.HtmlControls.HtmlInputText
     Protected WithEvents lblCount As System.Web.UI.HtmlControls.HtmlGenericControl

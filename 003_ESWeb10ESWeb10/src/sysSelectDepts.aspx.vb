@@ -1,10 +1,9 @@
 Imports Microsoft.Web.UI.WebControls
-Imports ESDeptManager11.ES.ESDeptTrees
 Imports System.Text
 Imports System.Drawing
 
 Public Class sysSelectDepts
-    Inherits ESWeb.ESBasePage
+    Inherits ESBasePage
     Protected WithEvents Form1 As System.Web.UI.HtmlControls.HtmlForm
     Protected WithEvents tvTreeView As Microsoft.Web.UI.WebControls.TreeView
     Protected WithEvents hidnoMulti As System.Web.UI.HtmlControls.HtmlInputHidden

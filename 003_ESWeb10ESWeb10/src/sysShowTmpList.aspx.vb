@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 Imports ESCore11
-Imports eWAP10
 Imports System.Xml
 Imports System.Web.UI.WebControls
 Partial Class sysShowTmpList

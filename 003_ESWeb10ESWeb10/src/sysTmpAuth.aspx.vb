@@ -1,4 +1,3 @@
-Imports ESWeb10.sysMeta
 Imports Microsoft.Web.UI.WebControls
 
 Partial Public Class sysTmpAuth

@@ -1,10 +1,5 @@
-Imports ESWebClass
 Imports System.Web.UI
-Imports ESCommon.CESException
 Imports zenvoRia
-Imports ESSa11.SECESHome
-Imports ESSa11.SECESDept
-Imports ESSa11.SECESDept.SECESDepts
 Imports ESSa11
 Imports Microsoft.Web.UI.WebControls
 

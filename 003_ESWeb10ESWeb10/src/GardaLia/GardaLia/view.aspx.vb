@@ -3,8 +3,6 @@ Imports ESWeb10.ESWeb10
 Imports System.Data
 Imports System.Resources
 Imports GardaLia.GardaLia
-Imports GardaLia.GardaLia.inc
-Imports GardaLia.errWindow
 Imports System
 Imports System.Configuration
 Imports System.Collections
@@ -16,7 +14,7 @@ Imports ESCore11
 #End Region
 Namespace Global.GardaLia.GardaLia
 Public Class Appfunc_view
-	Inherits GardaLia.ESBasePage
+	Inherits ESBasePage
 
 	Public a_sRptName As String = ""
 	Dim mbStyleWrap As Boolean = False

@@ -1,0 +1,268 @@
+' Stand-in for ESSa11, the application server's system and administration agent: sign-in and
+' connection state (ESAgent), the home settings, users, departments, roles, sessions and the
+' log. Connecting stores the state; asking the server throws until the server's database stands
+' behind it. The stand-in holds no licence.
+
+Public MustInherit Class ESServerObject
+    Public errNumber As Integer
+    Public errDescription As String = ""
+    Protected mState As ESCommon.CESType_ConnState
+
+    Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
+        mState = state
+        errNumber = 0
+        errDescription = ""
+    End Sub
+
+    Protected Shared Function ServerPending() As Exception
+        Return New NotImplementedException("The application server stand-in does not serve this call yet.")
+    End Function
+End Class
+
+' A list the server fills, by 1-based position.
+Public Class ESList(Of T)
+    Inherits ESServerObject
+    Implements IEnumerable
+    Private ReadOnly mItems As New List(Of T)
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            Return mItems.Count
+        End Get
+    End Property
+
+    Default Public ReadOnly Property item(ByVal index As Integer) As T
+        Get
+            Return mItems(index - 1)
+        End Get
+    End Property
+
+    Public Sub Add(ByVal value As T)
+        mItems.Add(value)
+    End Sub
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        Return mItems.GetEnumerator()
+    End Function
+End Class
+
+Public Class ESAgent
+    Public errDescription As String = ""
+    Public Function getConnState(ByVal server As String, ByVal port As Integer, ByVal para1 As Object, ByVal para2 As Object, ByVal db As String, ByVal appNo As Object) As ESCommon.CESType_ConnState
+        Throw New NotImplementedException("The application server stand-in does not serve this call yet.")
+    End Function
+    Public Function login(ByVal server As String, ByVal port As Integer, ByVal db As String, ByVal userLogin As String, ByVal pwd As String, ByRef connState As ESCommon.CESType_ConnState, ByRef loginState As ESCommon.CESType_LoginState, ByRef noFW As Boolean, ByVal appNo As Object, ByVal version As String, ByVal keyNo As Integer, Optional ByVal para1 As Object = Nothing, Optional ByVal para2 As Object = Nothing, Optional ByVal clientIP As String = "", Optional ByVal hostName As String = "") As Boolean
+        Throw New NotImplementedException("The application server stand-in does not serve this call yet.")
+    End Function
+End Class
+
+Public Class ESAgentClass
+    Inherits ESAgent
+End Class
+
+Public Class ESHome
+    Inherits ESServerObject
+    Public acctDay As Object
+    Public AllowOuter As Boolean
+    Public AutoRegUser As Boolean
+    Public RegPrompt As String
+    Public EmailContent As String
+End Class
+
+Public Class ESHomeClass
+    Inherits ESHome
+End Class
+
+Public Enum DftWin_Type
+    DftWin_NewForm = 4
+End Enum
+
+Public Structure CESType_UserOption
+    Dim ShowDoneWi As Integer
+    Dim WiDateUnit As Integer
+    Dim WiDateNum As Integer
+    Dim DftWin As Integer
+    Dim DftRtId As String
+End Structure
+
+Public Class ESUser
+    Inherits ESServerObject
+    Public Id As Integer
+    Public Name As String
+    Public login As String
+    Public pwd As String
+    Public FirstName As String
+    Public LastName As String
+    Public Email As String
+    Public MobilePhone As String
+    Public deptId As Integer
+    Public deptName As String
+    Public BuiltIn As Boolean
+    Public isAdministrator As Boolean
+    Public isDeptAdmin As Boolean
+    Public isDesigner As Boolean
+    Public isNoticeAdmin As Boolean
+    Public isProcAdmin As Boolean
+    Public Function GetOne(ByVal by As Integer, ByVal key As Object, ByVal para As Object, ByVal withRoles As Boolean, ByVal withDepts As Boolean, ByVal withOption As Boolean, ByVal withAcl As Boolean) As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function GetOption(ByVal userId As Short) As CESType_UserOption
+        Throw ServerPending()
+    End Function
+    Public Function GetShowField(ByVal userId As Integer) As String
+        Throw ServerPending()
+    End Function
+    Public Function checkUnique(ByRef errDesc As Object) As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function Reg(ByVal para1 As String, ByVal para2 As String) As Boolean
+        Throw ServerPending()
+    End Function
+End Class
+
+Public Class ESUserClass
+    Inherits ESUser
+End Class
+
+Public Structure CESType_FilterUser
+    Dim roleId As Integer
+    Dim roleName As String
+End Structure
+
+Public Class ESUsers
+    Inherits ESList(Of ESUser)
+    Protected mFilter As CESType_FilterUser
+    Public Sub setFilter(ByVal filter As CESType_FilterUser)
+        mFilter = filter
+    End Sub
+    Public Function GetAll() As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function GetAllInUsers(ByVal userIds As Object) As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function GetAllInRole(ByVal roleId As Object, ByVal rtId As Object) As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function GetAllDesigner(ByVal userId As Integer, ByVal para1 As Integer, ByVal para2 As Integer) As Boolean
+        Throw ServerPending()
+    End Function
+End Class
+
+Public Class ESUsersClass
+    Inherits ESUsers
+End Class
+
+Public Class ESDept
+    Inherits ESServerObject
+    Public Id As Integer
+    Public Name As String
+    Public no As String
+    Public superId As Integer
+    Public isOrg As Boolean
+    Public IsOuter As Boolean
+    Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function Save() As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function checkUnique(ByRef errDesc As Object) As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function GetAdmin(ByVal deptId As Integer) As String
+        Throw ServerPending()
+    End Function
+    Public Sub SetAdmin(ByVal admin As String, ByVal deptId As Integer)
+        Throw ServerPending()
+    End Sub
+End Class
+
+Public Class ESDeptClass
+    Inherits ESDept
+End Class
+
+Public Class ESDepts
+    Inherits ESList(Of ESDept)
+    Public Function GetAll(ByVal mode As Integer, ByVal rootDeptId As Object) As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function GetAllInDepts(ByVal deptIds As Object, ByVal para As Object) As Boolean
+        Throw ServerPending()
+    End Function
+End Class
+
+Public Class ESDeptsClass
+    Inherits ESDepts
+End Class
+
+Public Class ESRole
+    Inherits ESServerObject
+    Public Id As Integer
+    Public Name As String
+    Public BuiltIn As Boolean
+    Public Function GetOne(ByVal by As Integer, ByVal key As Object, ByVal withUsers As Boolean) As Boolean
+        Throw ServerPending()
+    End Function
+End Class
+
+Public Class ESRoles
+    Inherits ESList(Of ESRole)
+    Public Function GetAll(ByVal withUsers As Boolean) As Boolean
+        Throw ServerPending()
+    End Function
+    Public Function GetAllInRoles(ByVal roleIds As Object) As Boolean
+        Throw ServerPending()
+    End Function
+End Class
+
+Public Class ESRolesClass
+    Inherits ESRoles
+End Class
+
+Public Enum CESEnum_RoleType
+    creator = 1
+    ESP_ROLE_DEFINE = 2
+End Enum
+
+' The roles of one user, each with its roleId.
+Public Class ESUserRoles
+    Inherits ESList(Of Object)
+    Public Sub Connect(ByVal state As ESCommon.CESType_ConnState)
+        conn(state)
+    End Sub
+    Public Function getUserRoles(ByVal roleType As CESEnum_RoleType, ByVal userId As Integer, ByVal mode As Integer, ByVal para As Object) As Boolean
+        Throw ServerPending()
+    End Function
+End Class
+
+Public Class ESSessions
+    Inherits ESServerObject
+    Public Function OnBehalf(ByVal sesId As String, ByVal userId As Object) As Boolean
+        Throw ServerPending()
+    End Function
+End Class
+
+Public Structure CESType_FilterLog
+    Dim userId As Integer
+    Dim LogType As Integer
+    Dim startDate As String
+    Dim endDate As String
+    Dim rtId As String
+    Dim Desc As String
+End Structure
+
+Public Class ESLogRecords
+    Inherits ESServerObject
+    Protected mFilter As CESType_FilterLog
+    Public Sub setFilter(ByVal filter As CESType_FilterLog)
+        mFilter = filter
+    End Sub
+    Public Function GetAll() As ESCommon.IRecordset
+        Throw ServerPending()
+    End Function
+End Class
+
+Public Class ESLogRecordsClass
+    Inherits ESLogRecords
+End Class
