@@ -1,0 +1,19 @@
+<%@ Page AutoEventWireup="false" Inherits="ESWeb10.ESWeb10.ShowRt" %>
+<%@ Register TagPrefix="iewc" Namespace="Microsoft.Web.UI.WebControls" Assembly="Microsoft.Web.UI.WebControls" %>
+<!DOCTYPE html>
+<html>
+<head>
+<meta charset="utf-8" />
+<title>Templates</title>
+<link rel="stylesheet" href="../css/es.css" />
+<script type="text/javascript" src="../js/es.js"></script>
+<script type="text/javascript" src="../js/tree.js"></script>
+</head>
+<body>
+<form id="Form1" runat="server">
+<asp:TextBox ID="txtTname" runat="server" />
+<asp:TextBox ID="txtTiD" runat="server" />
+<iewc:TreeView ID="tvTreeView" runat="server" />
+</form>
+</body>
+</html>

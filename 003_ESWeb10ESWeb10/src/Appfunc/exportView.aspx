@@ -1,0 +1,22 @@
+<%@ Page AutoEventWireup="false" Inherits="ESWeb10.ESWeb10.exportView" %>
+<!DOCTYPE html>
+<html>
+<head>
+<meta charset="utf-8" />
+<title>Export</title>
+<link rel="stylesheet" href="../css/es.css" />
+<script type="text/javascript" src="../js/es.js"></script>
+</head>
+<body>
+<form id="Form1" runat="server">
+<asp:RadioButton ID="rdoXls" runat="server" GroupName="fmt" Text="" />
+<asp:RadioButton ID="rdoTxt" runat="server" GroupName="fmt" Text="" />
+<asp:RadioButton ID="rdoCurrentPage" runat="server" GroupName="range" Text="" />
+<asp:RadioButton ID="rdoAll" runat="server" GroupName="range" Text="" />
+<input type="text" id="txtPath" runat="server" />
+<input type="text" id="txtFileName" runat="server" />
+<input type="button" id="tdOk" runat="server" value="OK" />
+<table><tr><td id="message" runat="server"></td></tr></table>
+</form>
+</body>
+</html>

@@ -1,0 +1,40 @@
+<%@ Page AutoEventWireup="false" Inherits="ESWeb10.ESWeb10.Appfunc_haveDone" ClassName="appfunc_havedone_lc_aspx" %>
+<!DOCTYPE html>
+<html>
+<head>
+<meta charset="utf-8" />
+<title>Done</title>
+<link rel="stylesheet" href="../css/es.css" />
+<script type="text/javascript" src="../js/es.js"></script>
+<script type="text/javascript" src="../js/list.js"></script>
+</head>
+<body>
+<form id="form1" runat="server">
+<asp:LinkButton ID="btnGotoCond" runat="server">Conditions</asp:LinkButton>
+<asp:DataGrid ID="dbGrid1" runat="server" AutoGenerateColumns="true" AllowSorting="true" OnSortCommand="dataGridSort">
+<Columns>
+<asp:ButtonColumn CommandName="Select" Text="detail" />
+<asp:HyperLinkColumn Text="proc" Target="_blank" DataNavigateUrlFormatString="../Appfunc/ProcStateTree.aspx?wiId={0}" />
+<asp:ButtonColumn CommandName="openLnk" Text="openLnk" />
+<asp:ButtonColumn CommandName="redo" Text="redo" />
+<asp:ButtonColumn CommandName="delProc" Text="delProc" />
+<asp:ButtonColumn CommandName="delete" Text="delete" />
+</Columns>
+</asp:DataGrid>
+Records: <asp:Label ID="lblRecordNum" runat="server" />
+<asp:LinkButton ID="btnFirst" runat="server" OnCommand="PageChange" CommandArgument="first">First</asp:LinkButton>
+<asp:Label ID="lblFirst" runat="server">First</asp:Label>
+<asp:LinkButton ID="btnPre" runat="server" OnCommand="PageChange" CommandArgument="pre">Previous</asp:LinkButton>
+<asp:Label ID="lblPre" runat="server">Previous</asp:Label>
+<asp:LinkButton ID="btnNext" runat="server" OnCommand="PageChange" CommandArgument="next">Next</asp:LinkButton>
+<asp:Label ID="lblNext" runat="server">Next</asp:Label>
+<asp:LinkButton ID="btnLast" runat="server" OnCommand="PageChange" CommandArgument="last">Last</asp:LinkButton>
+<asp:Label ID="lblLast" runat="server">Last</asp:Label>
+Page <asp:Label ID="lblCurPage" runat="server" />
+/ <asp:Label ID="lblPageNum" runat="server" />
+<asp:TextBox ID="txtCurPage" runat="server" Columns="3" />
+<asp:Button ID="btnGo" runat="server" Text="Go" />
+<asp:Panel ID="panelMain" runat="server"></asp:Panel>
+</form>
+</body>
+</html>

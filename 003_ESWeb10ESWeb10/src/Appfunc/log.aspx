@@ -1,0 +1,40 @@
+<%@ Page AutoEventWireup="false" Inherits="ESWeb10.ESWeb10.Appfunc_log" %>
+<!DOCTYPE html>
+<html>
+<head>
+<meta charset="utf-8" />
+<title>Log</title>
+<link rel="stylesheet" href="../css/es.css" />
+<script type="text/javascript" src="../js/es.js"></script>
+<script type="text/javascript" src="../js/list.js"></script>
+</head>
+<body>
+<form id="form1" runat="server">
+<asp:DataGrid ID="dbGrid1" runat="server" AutoGenerateColumns="false" AllowSorting="true">
+<Columns>
+<asp:BoundColumn DataField="rcId" Visible="false" />
+<asp:BoundColumn DataField="wiId" Visible="false" />
+<asp:BoundColumn DataField="description" SortExpression="description" />
+<asp:BoundColumn DataField="logtime" SortExpression="logtime" />
+<asp:BoundColumn DataField="repName" SortExpression="repName" />
+<asp:BoundColumn DataField="operator" SortExpression="operator" />
+</Columns>
+</asp:DataGrid>
+Records: <asp:Label ID="lblRecordNum" runat="server" />
+<asp:LinkButton ID="btnFirst" runat="server" OnCommand="PageChange" CommandArgument="first">First</asp:LinkButton>
+<asp:Label ID="lblFirst" runat="server">First</asp:Label>
+<asp:LinkButton ID="btnPre" runat="server" OnCommand="PageChange" CommandArgument="pre">Previous</asp:LinkButton>
+<asp:Label ID="lblPre" runat="server">Previous</asp:Label>
+<asp:LinkButton ID="btnNext" runat="server" OnCommand="PageChange" CommandArgument="next">Next</asp:LinkButton>
+<asp:Label ID="lblNext" runat="server">Next</asp:Label>
+<asp:LinkButton ID="btnLast" runat="server" OnCommand="PageChange" CommandArgument="last">Last</asp:LinkButton>
+<asp:Label ID="lblLast" runat="server">Last</asp:Label>
+Page <asp:Label ID="lblCurPage" runat="server" />
+/ <asp:Label ID="lblPageNum" runat="server" />
+<asp:TextBox ID="txtCurPage" runat="server" Columns="3" />
+<asp:Button ID="btnGo" runat="server" Text="Go" />
+<input type="hidden" id="txtSortField" runat="server" />
+<asp:Panel ID="panelMain" runat="server"></asp:Panel>
+</form>
+</body>
+</html>

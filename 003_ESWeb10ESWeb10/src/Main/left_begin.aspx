@@ -1,0 +1,17 @@
+<%@ Page AutoEventWireup="false" Inherits="ESWeb10.ESWeb10.main_left_begin" %>
+<%@ Register TagPrefix="iewc" Namespace="Microsoft.Web.UI.WebControls" Assembly="Microsoft.Web.UI.WebControls" %>
+<!DOCTYPE html>
+<html>
+<head>
+<meta charset="utf-8" />
+<title>Menu</title>
+<link rel="stylesheet" href="../css/es.css" />
+<script type="text/javascript" src="../js/es.js"></script>
+<script type="text/javascript" src="../js/tree.js"></script>
+</head>
+<body onload="if (window.initTree) initTree();">
+<form id="Form1" runat="server">
+<iewc:TreeView ID="tvTreeView" runat="server" />
+</form>
+</body>
+</html>

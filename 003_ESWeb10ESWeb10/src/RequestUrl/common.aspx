@@ -1,0 +1,1 @@
+<%@ Page AutoEventWireup="false" Inherits="ESWeb10.ESWeb10.common" %>

@@ -1,0 +1,7 @@
+<%@ Page AutoEventWireup="false" Inherits="ESWeb10.ESWeb10.getTreeProp" %>
+<!DOCTYPE html>
+<html>
+<body>
+<form id="Form1" runat="server"></form>
+</body>
+</html>

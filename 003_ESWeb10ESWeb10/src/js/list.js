@@ -1,0 +1,43 @@
+// Lists, record frames and messages.
+// rcHead's menu: 1 opens a new record, 2 the query conditions, 4 the record list (in the frame below).
+function clkMenu(n) {
+    var rep = ES.byId('hidRepRef') ? ES.byId('hidRepRef').value : '', flag = ES.byId('hidFlag') ? ES.byId('hidFlag').value : '';
+    var target = window.parent.frames['rcMain'];
+    if (n == 1) window.parent.location.href = 'main.aspx?repref=' + encodeURIComponent(rep) + '&flag=' + encodeURIComponent(flag) + '&aepUrl=rcFrame.aspx&isReadOnly=0';
+    else if (n == 2) target.location.href = 'dataCond.aspx?aepUrl=dataQuery.aspx';
+    else if (n == 4) target.location.href = 'dataQuery.aspx';
+}
+// Opens the batch processing page the to-do list built.
+function BatchDowiClick(url) { window.location.href = url; }
+// Shows the new-message notice: a title and the message text (already HTML).
+function popmsg(title, msg) {
+    var d = document.createElement('div');
+    d.className = 'popmsg';
+    d.innerHTML = '<b></b><div></div>';
+    d.firstChild.appendChild(document.createTextNode(title));
+    d.lastChild.innerHTML = msg;
+    d.onclick = function () { d.parentNode.removeChild(d); };
+    document.body.appendChild(d);
+}
+// Checks a date typed into a condition field; returns it as yyyy-mm-dd, or '' when it is no date.
+function chkDateType(s) {
+    var m = /^\s*(\d{4})[-\/.](\d{1,2})[-\/.](\d{1,2})\s*$/.exec(s || '');
+    if (!m) return '';
+    var d = new Date(+m[1], +m[2] - 1, +m[3]);
+    if (d.getMonth() != +m[2] - 1) return '';
+    return m[1] + '-' + ('0' + m[2]).slice(-2) + '-' + ('0' + m[3]).slice(-2);
+}
+// Turns the condition field into a date field (the browser's calendar) when the icon is pointed at.
+function calendarInit(txtId, iconId) {
+    var t = ES.byId(txtId);
+    if (t && t.type != 'date') { try { t.type = 'date'; } catch (e) { } }
+}
+// Highlights row n (1-based, 0 = header) of the page's grid and remembers it.
+function setRow(n, selColor, outColor) {
+    var rows = document.getElementsByTagName('table');
+    for (var i = 0; i < rows.length; i++) {
+        if (!/grd$/.test(rows[i].id)) continue;
+        for (var r = 1; r < rows[i].rows.length; r++) rows[i].rows[r].style.backgroundColor = r == n ? selColor : outColor;
+    }
+    ES.selRow = n;
+}

@@ -1,0 +1,75 @@
+// Administration pages, user and role pickers.
+// Callbacks of the dialogs a host page opened with ES.openDialog: close the dialog, reloading after a save.
+function closeAcl() { ES.closeDialog(true); }
+function AfterDeptAdmin() { ES.closeDialog(true); }
+function AfterRoleUser(ids) { ES.closeDialog(!!ids); }
+function ReturnDeptsSet(saved) { ES.closeDialog(saved); }
+// selUser1: lists the users already chosen (comma-separated names and ids).
+function showUsersToList(names, ids) {
+    var l = ES.byId('lstSelUsers'); if (!l) return;
+    var n = names ? names.split(',') : [], v = ids ? ids.split(',') : [];
+    l.options.length = 0;
+    for (var i = 0; i < n.length; i++) l.options.add(new Option(n[i], v[i] || ''));
+    ES.byId('hidselUser').value = names; ES.byId('hidselIds').value = ids;
+}
+// selUser1's OK: hands the chosen users to the window that opened the picker.
+ES.returnUsers = function () {
+    var l = ES.byId('lstSelUsers'), ids = [], names = [];
+    for (var i = 0; i < l.options.length; i++) { ids.push(l.options[i].value); names.push(l.options[i].text); }
+    var o = window.opener || window.parent;
+    if (o && o.ES && o.ES.setPicked) o.ES.setPicked(ids.join(','), names.join(','));
+    doCancel();
+    return false;
+};
+// Moves the selected (or all) options of list from into list to.
+function moveItems(from, to, all) {
+    var f = ES.byId(from), t = ES.byId(to);
+    for (var i = 0; i < f.options.length; i++) if (all || f.options[i].selected) { t.options.add(new Option(f.options[i].text, f.options[i].value)); f.remove(i--); }
+}
+// sysTmpDesigner: a click in cell col of row (0 = the header: the whole column) flips its check box.
+ES.flipCell = function (row, col) {
+    var g = ES.byId('grd'), ev = window.event;
+    if (!g || row != 0 && ev && ev.target && ev.target.tagName == 'INPUT') return;
+    var box = function (r) { return g.rows[r] && g.rows[r].cells[col] && g.rows[r].cells[col].getElementsByTagName('input')[0]; };
+    if (row != 0) { if (box(row)) box(row).checked = !box(row).checked; return; }
+    var on = box(1) ? !box(1).checked : true;
+    for (var r = 1; r < g.rows.length; r++) if (box(r)) box(r).checked = on;
+};
+function setChk(row) { ES.flipCell(row, 2); }
+function setchkDgnChk(row, col) { ES.flipCell(row, col); }
+// sysTmpAuth: marks row n of the rights table as the current one.
+function setCurruntRow(n) {
+    var t = ES.byId('tbAcl'); if (!t) return;
+    for (var r = 1; r < t.rows.length; r++) t.rows[r].style.backgroundColor = r == n ? '#cde' : '';
+    ES.curRow = n;
+}
+// sysTmpAuth: picks the departments of rights row n in the department tree.
+function openDept(n, isOuter) {
+    setCurruntRow(n);
+    ES.openDialog('sysSelectDepts.aspx?isAllowOuter=' + (isOuter ? 1 : 0), '50%', '70%');
+}
+// DefinedUrl: a link needs a name and a path before it is saved.
+function checkUrlData() {
+    var n = ES.byId('txtUrlName'), p = ES.byId('txtUrlPath');
+    if (!n.value.replace(/\s/g, '') || !p.value.replace(/\s/g, '')) { alert('Enter the name and the address of the link.'); return false; }
+    return true;
+}
+// DefinedUrl: after adding a link, offers to add another one.
+function IsAddNextRecord() {
+    if (confirm('The link is saved. Add another one?')) window.location.href = 'DefinedUrl.aspx?sType=AddRs';
+    else doCancel();
+}
+// DefinedUrl: after editing a link, back to the list of links.
+function GoDefinedUrlList() { doCancel(); }
+// DefinedUrl: shows the roles and departments that may use the link.
+function ShowLinkAcl(roleIds, roleNames, deptIds, deptNames) {
+    var d = ES.byId('divRoles'); if (!d) return;
+    d.textContent = [roleNames, deptNames].filter(function (s) { return s; }).join('; ');
+}
+// sysTmpSet: opens page (sysTmpAuth or sysTmpDesigner) for the template chosen in the list frame.
+ES.tmpDialog = function (page) {
+    var f = window.frames['frmGrd'], d = f && f.document, g = d && d.getElementById('grd');
+    var row = g && f.ES && f.ES.selRow ? g.rows[f.ES.selRow] : null;
+    if (!row) { alert('Choose a template in the list first.'); return; }
+    ES.openDialog(page + '?rtId=' + encodeURIComponent(row.cells[6].textContent) + '&rtName=' + encodeURIComponent(row.cells[1].textContent));
+};
