@@ -291,6 +291,15 @@ Public Module Module1
         If OpenExcelFile(lpFile) = True Then
             Return True
         End If
+        ' No shell32 off Windows: xdg-open hands the file to the desktop's default program.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Try
+                Process.Start("xdg-open", """" & lpFile & """")
+                Return True
+            Catch
+                Return False
+            End Try
+        End If
 
         Dim lType As Integer
         Dim lpResultType As String

@@ -158,9 +158,7 @@ Public Class NFSClnSettings
     Private Function Save() As Boolean
         Try
             Dim xml As New XmlDocument()
-            ' The file must already exist, since only GetXmlFilePath creates it; otherwise this
-            ' throws and Save returns False.
-            xml.Load(kSettingsXmlFile)
+            xml.Load(GetXmlFilePath())
             Dim r As XmlElement
             Dim se As XmlElement
             r = GetRoot(xml)

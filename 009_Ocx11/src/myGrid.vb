@@ -107,7 +107,8 @@ Partial Public Class MyGrid
             Me._chkMultiSelect = Value
             ' In design mode only the flag changes; no column is added or removed.
             If MyBase.DesignMode Then Exit Property
-            If Value Then
+            ' A grid with no columns yet gets the select column from addCol's default block.
+            If Value AndAlso MyBase.ColumnCount > 0 Then
                 addChkSelect()
             ElseIf MyBase.ColumnCount > 0 Then
                 ' Assumes the select column sits at index 0.
@@ -720,7 +721,7 @@ L1: '未知错误，多为默认添加列时调用，可能导致死循环
             ' The filler column is appended to the caller's DataTable itself. It is always last,
             ' so the loop below stops at Count - 2 and the last grid column read at 768 is this
             ' one.
-            rs.Columns.Add(New DataColumn("_blank"))
+            If Not rs.Columns.Contains("_blank") Then rs.Columns.Add(New DataColumn("_blank"))
             Dim bs As New BindingSource(rs, Nothing)
             MyBase.DataSource = bs
             firstVisibleIndex = -1
@@ -824,12 +825,12 @@ L0:     '''''以上代码未执行后面代码
     End Sub
     Public Overloads Sub Sort(ByVal name As String, ByVal sortMode As SortOrder)
         Dim column As DataGridViewColumn = MyBase.Columns(name)
-        Dim _sortm As ComponentModel.ListSortDirection
+        Dim _sortm As ListSortDirection
         ' SortOrder.None leaves the default direction, which is Ascending.
         If sortMode = SortOrder.Ascending Then
-            _sortm = ComponentModel.ListSortDirection.Ascending
+            _sortm = ListSortDirection.Ascending
         ElseIf sortMode = SortOrder.Descending Then
-            _sortm = ComponentModel.ListSortDirection.Descending
+            _sortm = ListSortDirection.Descending
         End If
         MyBase.Sort(column, _sortm)
     End Sub

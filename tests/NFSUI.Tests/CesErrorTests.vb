@@ -22,4 +22,14 @@ Public Class CesErrorTests
         Assert.Equal("", e.errDescription)
     End Sub
 
+    <Fact>
+    Public Sub CheckExecIsOkTakesAnICesErrorWithItsSource()
+        Dim inner As New CesError()
+        inner.SetError(5, "Disk full", "upload")
+        Dim e As New CesError()
+        Assert.False(e.CheckExecIsOk(CType(inner, ICesError)))
+        Assert.Equal("Disk full(5)", e.ToString())
+        Assert.Equal("upload", e.source)
+    End Sub
+
 End Class
