@@ -20,7 +20,7 @@ Public Module PubWeb
         End If
         '未必一定要加排错处理
         '当使用Office组件导致内存无法释放，一般发生于用户数多的情况下，大量使用Office组件。
-        Marshal.FinalReleaseComObject(obj)
+        If Marshal.IsComObject(obj) Then Marshal.FinalReleaseComObject(obj)
         obj = Nothing
     End Sub
     Public Function GetCssClsHeightName(v As String, Optional isPt As Boolean = True) As String

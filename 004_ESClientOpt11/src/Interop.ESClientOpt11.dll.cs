@@ -1255,12 +1255,11 @@ namespace ESClientOpt11
         }
         
         /// <summary>
-        /// Runs the finalizer's cleanup right away.
+        /// Keeps the runtime from finalizing this provider.
         /// </summary>
         public void Dispose()
         {
-            this.Finalize();
-            // Tells the runtime not to call the finalizer later, since its work has already run.
+            // Tells the runtime not to call the finalizer later.
             System.GC.SuppressFinalize(this);
         }
     }

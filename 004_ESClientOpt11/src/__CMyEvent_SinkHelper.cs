@@ -551,7 +551,6 @@ namespace ESClientOpt11
         
         public void Dispose()
         {
-            this.Finalize();
             System.GC.SuppressFinalize(this);
         }
     }

@@ -67,9 +67,7 @@ namespace CoESFpDriverLib {
         }
         
         public void Dispose() {
-            // Runs finalizer cleanup now, then suppresses the finalizer so it does not run a
-            // second time.
-            this.Finalize();
+            // Suppresses the finalizer so it does not run.
             System.GC.SuppressFinalize(this);
         }
     }

@@ -273,8 +273,7 @@ namespace CoCesCaxInterfaceLib {
         }
         
         public void Dispose() {
-            this.Finalize();
-            // After the explicit call above, this keeps the finalizer from running a second time.
+            // Keeps the finalizer from running.
             System.GC.SuppressFinalize(this);
         }
     }

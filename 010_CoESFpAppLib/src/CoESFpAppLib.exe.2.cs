@@ -42,7 +42,6 @@ namespace CoESFpAppLib {
 		}
 		public void Dispose()
 		{
-			Finalize();
 			GC.SuppressFinalize(this);
 		}
     }

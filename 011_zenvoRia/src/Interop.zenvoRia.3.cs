@@ -115,7 +115,6 @@ namespace zenvoRia
 
 		public void Dispose()
 		{
-			Finalize();
 			GC.SuppressFinalize(this);
 		}
 	}
@@ -418,7 +417,6 @@ namespace zenvoRia
 
 		public void Dispose()
 		{
-			Finalize();
 			GC.SuppressFinalize(this);
 		}
 	}

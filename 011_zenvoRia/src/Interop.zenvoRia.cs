@@ -251,12 +251,10 @@ namespace zenvoRia
         }
 
         /// <summary>
-        /// Runs Finalize directly, then suppresses finalization so the garbage collector does not
-        /// run it a second time.
+        /// Suppresses finalization so the garbage collector does not run it.
         /// </summary>
         public void Dispose()
         {
-            this.Finalize();
             System.GC.SuppressFinalize(this);
         }
 

@@ -485,12 +485,10 @@ namespace zenvoRia {
     }
     
     /// <summary>
-    /// Runs the class's finalizer teardown directly, then keeps the GC from running it a second
-    /// time.
+    /// Keeps the GC from running the class's finalizer.
     /// </summary>
     public void Dispose()
     {
-      Finalize();
       System.GC.SuppressFinalize(this);
     }
   }
@@ -621,11 +619,10 @@ namespace zenvoRia {
     }
     
     /// <summary>
-    /// Runs the finalizer teardown now and keeps the GC from repeating it.
+    /// Keeps the GC from running the finalizer.
     /// </summary>
     public void Dispose()
     {
-      Finalize();
       System.GC.SuppressFinalize(this);
     }
   }
@@ -750,11 +747,10 @@ namespace zenvoRia {
     }
     
     /// <summary>
-    /// Runs the finalizer teardown now and keeps the GC from repeating it.
+    /// Keeps the GC from running the finalizer.
     /// </summary>
     public void Dispose()
     {
-      Finalize();
       System.GC.SuppressFinalize(this);
     }
   }
@@ -1077,11 +1073,10 @@ namespace zenvoRia {
     }
     
     /// <summary>
-    /// Runs the finalizer teardown now and keeps the GC from repeating it.
+    /// Keeps the GC from running the finalizer.
     /// </summary>
     public void Dispose()
     {
-      Finalize();
       System.GC.SuppressFinalize(this);
     }
   }

@@ -390,11 +390,10 @@ namespace zenvoRia
         }
 
         /// <summary>
-        /// Calls Finalize immediately, then suppresses finalization so it does not run again later.
+        /// Suppresses finalization so it does not run later.
         /// </summary>
         public void Dispose()
         {
-            this.Finalize();
             System.GC.SuppressFinalize(this);
         }
 

@@ -19,15 +19,13 @@ namespace zenvoRia
         /// member name.
         /// </summary>
         [DispId(1745027072)]
-        public virtual extern string SQL
-        {
-            [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-            [return: MarshalAs(UnmanagedType.BStr)]
-            get;
-            [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-            [param: MarshalAs(UnmanagedType.BStr)]
-            set;
-        }
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string get_SQL();
+        
+        [DispId(1745027072)]
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        public virtual extern void set_SQL([MarshalAs(UnmanagedType.BStr)] [In] [Out] ref string p0);
         
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [DispId(1610809348)]
@@ -127,15 +125,13 @@ namespace zenvoRia
     public class cConnectionClass : _cConnection, cConnection, __cConnection_Event
     {
         [DispId(1745027083)]
-        public virtual extern string FileName
-        {
-            [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-            [return: MarshalAs(UnmanagedType.BStr)]
-            get;
-            [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-            [param: MarshalAs(UnmanagedType.BStr)]
-            set;
-        }
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string get_FileName();
+        
+        [DispId(1745027083)]
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        public virtual extern void set_FileName([MarshalAs(UnmanagedType.BStr)] [In] [Out] ref string p0);
         
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [DispId(1610809358)]

@@ -14,49 +14,49 @@ namespace ESCBase11
     /// Each delegate below matches one callback. A subscriber passes one to the provider's add_
     /// method of the same name and must pass an equal delegate to remove_ to end that subscription.
     /// </summary>
-    public delegate void __CM_NewCaseEventHandler(string ParseStr);
+    public delegate void __CM_NewCaseEventHandler(string a);
     
-    public delegate void __CM_OpenCaseEventHandler(string ParseStr);
+    public delegate void __CM_OpenCaseEventHandler(string a, bool b);
     
-    public delegate void __CM_dealWiEventHandler(string ParseStr);
+    public delegate void __CM_dealWiEventHandler(string a, string b);
     
-    public delegate void __CM_openWiEventHandler(string ParseStr);
+    public delegate void __CM_openWiEventHandler(string a, string b);
     
-    public delegate void __CM_OpenTmpEventHandler(string ParseStr, string LoadDatas);
+    public delegate void __CM_OpenTmpEventHandler();
     
-    public delegate void __CM_NewTmpEventHandler(string ParseStr);
+    public delegate void __CM_NewTmpEventHandler();
     
-    public delegate void __CM_ResaveCaseEventHandler(object FileName);
+    public delegate void __CM_ResaveCaseEventHandler(string a, ref bool b);
     
-    public delegate void __CM_PopNFSUIEventHandler(string FormType, string ParseStr);
+    public delegate void __CM_PopNFSUIEventHandler();
     
-    public delegate void __CM_OpenDefaultTmpEventHandler(string PileNo, string ParseStr);
+    public delegate void __CM_OpenDefaultTmpEventHandler();
     
-    public delegate void __CM_ExportExlEventHandler(string XMLStr);
+    public delegate void __CM_ExportExlEventHandler(string a, Scripting.Dictionary b);
     
-    public delegate void __CM_PrintRepEventHandler(string ParseStr);
+    public delegate void __CM_PrintRepEventHandler(ref string a, ref string b);
     
-    public delegate void __CM_SaveAsRepEventHandler(string ParseStr);
+    public delegate void __CM_SaveAsRepEventHandler(ref string a, ref string b, ref int c);
     
-    public delegate void __CM_ReturnFromPopDateEventHandler(string FormType, string WhichCol, string ReDateStr);
+    public delegate void __CM_ReturnFromPopDateEventHandler(object a);
     
-    public delegate void __CM_ReturnFromTreeEventHandler(string AddDataStr);
+    public delegate void __CM_ReturnFromTreeEventHandler(object a);
     
-    public delegate void __CM_ReturnFromListEventHandler(string ListStr);
+    public delegate void __CM_ReturnFromListEventHandler(ref object a);
     
-    public delegate void __CM_ImportDataEventHandler(string FileName, string LoadDatas);
+    public delegate void __CM_ImportDataEventHandler(string a, ref Scripting.Dictionary b);
     
     /// <summary>
     /// The only callback whose argument is a native-sized integer rather than a string or object.
     /// </summary>
-    public delegate void __CM_connClosedEventHandler(System.IntPtr Reason);
+    public delegate void __CM_connClosedEventHandler();
     
     /// <summary>
     /// The only callback that returns a value. Its caller receives the string the handler produces.
     /// </summary>
-    public delegate string __CM_ReadXlsDataEventHandler(string TableName, System.Collections.IEnumerable FileNames, int DataCols, string ShetNames);
+    public delegate void __CM_ReadXlsDataEventHandler(string a, ref object b);
     
-    public delegate void __CM_popTmpPropEventHandler();
+    public delegate void __CM_popTmpPropEventHandler(string a, string b, short c);
     
     /// <summary>
     /// One instance exists per subscription. Each holds the cookie from its own Advise call and has
@@ -64,6 +64,7 @@ namespace ESCBase11
     /// stay null, which lets each remove_ method tell its own helpers apart from those of other
     /// events.
     /// </summary>
+#if false // a second copy of __CM_SinkHelper.cs's class, without its sink methods: that one is built
     internal sealed class __CM_SinkHelper
     {
         /// <summary>
@@ -110,6 +111,8 @@ namespace ESCBase11
         
         internal __CM_popTmpPropEventHandler m_popTmpPropDelegate;
     }
+    
+#endif
     
     internal sealed partial class __CM_EventProvider : __CM_Event, System.IDisposable
     {
@@ -1312,12 +1315,10 @@ namespace ESCBase11
         }
         
         /// <summary>
-        /// Runs the finalization logic directly.
+        /// Stops the garbage collector from finalizing this instance.
         /// </summary>
         public void Dispose()
         {
-            Finalize();
-            // Stops the garbage collector from finalizing this instance a second time.
             System.GC.SuppressFinalize(this);
         }
     }

@@ -12,7 +12,7 @@ Partial Public Class DBPub
     End Sub
 
     Public Function CreateDBA(ByVal state As CESType_ConnState) As IDBAccessor
-        Throw New NotImplementedException("DBPub.CreateDBA: application server")
+        Return ServerDb.Open(state)
     End Function
 
     ' Fills one column: its name, value, type and comparison operator (for where lists). The

@@ -10,12 +10,17 @@ Public MustInherit Class ESServerObject
     Protected mState As ESCommon.CESType_ConnState
     Protected mLocal As zenvoRia.cConnection
 
-    Protected Sub Attach(ByVal state As ESCommon.CESType_ConnState, ByVal localConn As zenvoRia.cConnection)
+    Protected Friend Sub Attach(ByVal state As ESCommon.CESType_ConnState, ByVal localConn As zenvoRia.cConnection)
         mState = state
         mLocal = localConn
         errNumber = 0
         errDescription = ""
     End Sub
+
+    ' The server database of the connection state.
+    Protected Function Db() As ESCommon.IDBAccessor
+        Return ESCommon.ServerDb.Open(mState)
+    End Function
 
     Protected Shared Function ServerPending() As Exception
         Return New NotImplementedException("The application server stand-in does not serve this call yet.")

@@ -3,7 +3,8 @@
 ' notices and access control. Connecting stores the state; asking the server throws until the
 ' server's database stands behind it.
 
-Public Class ESM
+' Sign-in log, sessions and check-in: Sessions.vb; the tables of a template: Groups.vb.
+Partial Public Class ESM
     Inherits ESServerObject
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState, Optional ByVal localConn As zenvoRia.cConnection = Nothing, Optional ByVal mode As Integer = 1)
         Attach(state, localConn)
@@ -18,9 +19,6 @@ Public Class ESM
         Throw ServerPending()
     End Function
     Public Function CaseDelete(ByVal rcId As String, ByVal rtId As Object, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function CheckIn(ByVal rcId As String, ByVal wiId As String, ByVal para As Object, ByVal force As Boolean) As Boolean
         Throw ServerPending()
     End Function
     Public Function CheckOut(ByVal grpIds As Object, ByVal wiIds As Object, ByVal para As Object) As Boolean
@@ -62,18 +60,9 @@ Public Class ESM
     Public Function GetFpTmp(ByVal field As ESxlField, ByVal isNew As Boolean, ByVal wiId As String, ByVal rtfValue As String, ByRef users As Object, ByRef fpTmps As Object) As Boolean
         Throw ServerPending()
     End Function
-    Public Function getBenchTmpTable(ByVal rtId As String, ByVal userId As Integer, ByVal tId As Object, ByRef tabs As ESxlTables) As Boolean
-        Throw ServerPending()
-    End Function
     Public Function picToLocal(ByVal picNo As String) As String
         Throw ServerPending()
     End Function
-    Public Sub AddLog(ByVal funcName As String, ByVal desc As String, ByVal appNo As Object, ByVal logType As Object)
-        Throw ServerPending()
-    End Sub
-    Public Sub TerminateSession(ByVal sesId As String)
-        Throw ServerPending()
-    End Sub
     ' The case tables of the session's local database: drop-down lists (case_dd), the cells
     ' they bind to (case_dd_rf) and their values (case_dd_v), the case's pictures and files.
     Public Sub CreateLocalTabs()
@@ -310,7 +299,8 @@ Public Class ESxlField
     End Function
 End Class
 
-Public Class ESxlTable
+' GetGrpTree: Groups.vb.
+Partial Public Class ESxlTable
     Inherits ESServerObject
     Public Id As Integer
     Public Name As String
@@ -323,9 +313,6 @@ Public Class ESxlTable
     Public Function GetData(ByVal userId As Integer, ByVal filter As Object, ByVal rcId As String, ByVal tId As Integer, ByVal maxCount As Integer, ByVal page As Integer, ByVal fromTab As String, ByVal showFlds As String, ByVal wiState As Object, ByVal wiState1 As Object, ByVal para As String, ByVal flds As String, ByVal orderByFld As String, ByVal orderBy As Integer, ByRef recordCount As Object, ByVal para2 As String) As ESCommon.IRecordset
         Throw ServerPending()
     End Function
-    Public Function GetGrpTree(ByVal userId As Integer, ByVal withFlow As Integer, ByVal taskId As Object, ByVal orderBy As String, ByVal para As Object) As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Structure CESType_FilterXlTable
@@ -333,19 +320,13 @@ Public Structure CESType_FilterXlTable
 End Structure
 
 ' The tables of a template, by position or by local name ("T" & id).
-Public Class ESxlTables
+Partial Public Class ESxlTables
     Inherits ESList(Of ESxlTable)
     Public TabsProp As Object
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState, Optional ByVal localConn As zenvoRia.cConnection = Nothing)
         Attach(state, localConn)
     End Sub
-    Public Function GetAll(ByVal rtId As String, Optional ByVal localConn As Object = Nothing, Optional ByVal withFields As Object = True) As Boolean
-        Throw ServerPending()
-    End Function
     Public Function GenerateXML(ByVal forWeb As Boolean, ByVal wftId As Object, ByVal dataXml As String, ByVal rtId As String, ByVal needInitial As String) As Object
-        Throw ServerPending()
-    End Function
-    Public Function setUserAuthData(ByVal rtId As String, ByVal userId As Integer, ByVal tId As Object, ByVal clear As Boolean) As Boolean
         Throw ServerPending()
     End Function
     Public Function ReplaceFilterFlds(ByVal filter As Object, ByVal forLocal As Boolean) As String
@@ -480,13 +461,10 @@ Public Class ESSheetProps
     End Sub
 End Class
 
-Public Class ESStdAutoId
+Partial Public Class ESStdAutoId
     Inherits ESServerObject
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
-    End Sub
-    Public Sub FreeOrdered(ByVal rcId As String, ByVal wiId As String, ByVal sesId As String, ByVal para As Object)
-        Throw ServerPending()
     End Sub
 End Class
 
@@ -511,17 +489,12 @@ Public Structure CESType_ESMenuItem
     Dim path As String
 End Structure
 
-Public Class ESMenu
+' The menus: Menus.vb.
+Partial Public Class ESMenu
     Inherits ESList(Of CESType_ESMenuItem)
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetAll(ByVal userId As Integer, ByVal replacerId As Integer, ByVal withWi As Boolean, ByVal para As Object, ByVal mode As Integer) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetWiTree(ByVal userId As Integer, ByVal state As CESEnum_wiState, ByVal para As Object, ByVal agentId As Object, ByVal tId As Integer, ByVal filter As String, ByVal orderBy As String, Optional ByVal mode As Integer = 0) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESWorkItems

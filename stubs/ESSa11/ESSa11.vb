@@ -14,6 +14,11 @@ Public MustInherit Class ESServerObject
         errDescription = ""
     End Sub
 
+    ' The server database of the connection state.
+    Protected Function Db() As ESCommon.IDBAccessor
+        Return ESCommon.ServerDb.Open(mState)
+    End Function
+
     Protected Shared Function ServerPending() As Exception
         Return New NotImplementedException("The application server stand-in does not serve this call yet.")
     End Function
@@ -46,21 +51,17 @@ Public Class ESList(Of T)
     End Function
 End Class
 
-Public Class ESAgent
+' Sign-in and connection state: SignIn.vb.
+Partial Public Class ESAgent
     Public errDescription As String = ""
-    Public Function getConnState(ByVal server As String, ByVal port As Integer, ByVal para1 As Object, ByVal para2 As Object, ByVal db As String, ByVal appNo As Object) As ESCommon.CESType_ConnState
-        Throw New NotImplementedException("The application server stand-in does not serve this call yet.")
-    End Function
-    Public Function login(ByVal server As String, ByVal port As Integer, ByVal db As String, ByVal userLogin As String, ByVal pwd As String, ByRef connState As ESCommon.CESType_ConnState, ByRef loginState As ESCommon.CESType_LoginState, ByRef noFW As Boolean, ByVal appNo As Object, ByVal version As String, ByVal keyNo As Integer, Optional ByVal para1 As Object = Nothing, Optional ByVal para2 As Object = Nothing, Optional ByVal clientIP As String = "", Optional ByVal hostName As String = "") As Boolean
-        Throw New NotImplementedException("The application server stand-in does not serve this call yet.")
-    End Function
 End Class
 
 Public Class ESAgentClass
     Inherits ESAgent
 End Class
 
-Public Class ESHome
+' Connecting loads the settings: Users.vb.
+Partial Public Class ESHome
     Inherits ESServerObject
     Public acctDay As Object
     Public AllowOuter As Boolean
@@ -85,7 +86,7 @@ Public Structure CESType_UserOption
     Dim DftRtId As String
 End Structure
 
-Public Class ESUser
+Partial Public Class ESUser
     Inherits ESServerObject
     Public Id As Integer
     Public Name As String
@@ -103,12 +104,6 @@ Public Class ESUser
     Public isDesigner As Boolean
     Public isNoticeAdmin As Boolean
     Public isProcAdmin As Boolean
-    Public Function GetOne(ByVal by As Integer, ByVal key As Object, ByVal para As Object, ByVal withRoles As Boolean, ByVal withDepts As Boolean, ByVal withOption As Boolean, ByVal withAcl As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetOption(ByVal userId As Short) As CESType_UserOption
-        Throw ServerPending()
-    End Function
     Public Function GetShowField(ByVal userId As Integer) As String
         Throw ServerPending()
     End Function
@@ -226,21 +221,16 @@ Public Enum CESEnum_RoleType
 End Enum
 
 ' The roles of one user, each with its roleId.
-Public Class ESUserRoles
+Partial Public Class ESUserRoles
     Inherits ESList(Of Object)
     Public Sub Connect(ByVal state As ESCommon.CESType_ConnState)
         conn(state)
     End Sub
-    Public Function getUserRoles(ByVal roleType As CESEnum_RoleType, ByVal userId As Integer, ByVal mode As Integer, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
-Public Class ESSessions
+' Sessions: SignIn.vb.
+Partial Public Class ESSessions
     Inherits ESServerObject
-    Public Function OnBehalf(ByVal sesId As String, ByVal userId As Object) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Structure CESType_FilterLog

@@ -4,7 +4,8 @@
 Imports ESCommon
 
 ' The grid style of a user: header (Tit…) and body (CIn…) colours, fonts and flags.
-Public Class DataGridStyle
+' ReturnValue: GridStyle.vb.
+Partial Public Class DataGridStyle
     Protected m_state As CESType_ConnState
     Public Property errNumber As Integer
     Public Property errDesc As String = ""
@@ -44,11 +45,6 @@ Public Class DataGridStyle
     Public Sub conn(ByVal state As CESType_ConnState)
         m_state = state
     End Sub
-
-    ' Loads the user's style.
-    Public Function ReturnValue() As Boolean
-        Throw New NotImplementedException("DataGridStyle.ReturnValue: application server")
-    End Function
 
     ' Stores the style.
     Public Function Save() As Boolean
@@ -137,7 +133,8 @@ Public Class ESOuterLinkClass
 End Class
 
 ' All outer links (items from 1).
-Public Class ESOuterLinks
+' GetAll: OuterLinks.vb.
+Partial Public Class ESOuterLinks
     Protected m_state As CESType_ConnState
     Protected ReadOnly m_items As New List(Of ESOuterLink)
     Public Property errNumber As Integer
@@ -146,10 +143,6 @@ Public Class ESOuterLinks
     Public Sub conn(ByVal state As CESType_ConnState)
         m_state = state
     End Sub
-
-    Public Function GetAll() As Boolean
-        Throw New NotImplementedException("ESOuterLinks.GetAll: application server")
-    End Function
 
     Public ReadOnly Property Count() As Integer
         Get
