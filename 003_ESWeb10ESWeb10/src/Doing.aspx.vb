@@ -409,7 +409,7 @@ clear:
         End If
     End Sub
 
-    Private Sub grid_itemDataBound(ByVal sender As Object, ByVal e As DataGridItemEventArgs)
+    Private Sub grid_itemDataBound(ByVal sender As Object, ByVal e As DataGridItemEventArgs) Handles dbGrid1.ItemDataBound
         Dim i As Long
         Dim Len As Integer = 0
         Dim count As Long

@@ -147,7 +147,7 @@ Partial Public Class RequestUrl_customLogin
             ' and the session abandoned.
             If lEdition = CESEnum_Edition.EDITION_NEWBEE Then
                 If thisConn.m_state.sesId <> "" Then
-                    logout(Me)
+                    ESVbPub.TerminateSession(thisConn)
                     Me.Session.Abandon()
                 End If
                 doError()

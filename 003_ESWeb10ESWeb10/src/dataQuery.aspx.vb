@@ -766,6 +766,7 @@ No_Records:
                 .AllowPaging = False
                 .AllowSorting = True
                 .AutoGenerateColumns = True
+                .EnableViewState = False
                 .CellPadding = 3
                 .CellSpacing = 0
                 .BorderWidth = Unit.Pixel(1)

@@ -789,6 +789,7 @@ noData:
                 .AllowPaging = False
                 .AllowSorting = True
                 .AutoGenerateColumns = True
+                .EnableViewState = False
 
                 DataStyleSet(dg)
                 .CellPadding = 3

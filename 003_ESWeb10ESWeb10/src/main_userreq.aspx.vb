@@ -151,6 +151,46 @@ Public Class main_userreq
         rquEmail.Visible = outer
     End Sub
 
+    Private Sub btnSubmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
+        If Not IsValid Then Exit Sub
+
+        Dim myUser As ESSa11.ESUser
+        myUser = New ESSa11.ESUserClass
+        myUser.conn(thisConn.m_state)
+        myUser.Name = txtName.Text
+        myUser.login = txtLogin.Text
+        myUser.pwd = txtPwd.Text
+        myUser.MobilePhone = txtMobile.Text
+        myUser.Email = txtEmail.Text
+        myUser.IsOuter = rdoOuter.Checked
+        If rdoOuter.Checked Then
+            myUser.Company = txtCompany.Text
+            myUser.Address = txtAddress.Text
+            myUser.ZipCode = txtZipcode.Text
+            myUser.TelePhone = txtTelePhone.Text
+        ElseIf hidDeptId.Value <> "" Then
+            myUser.deptId = CInt(hidDeptId.Value)
+        End If
+
+        Dim errDesc As String = ""
+        If myUser.checkUnique(errDesc) = False Then
+            doError(publicCls.rmFunc(mRm.GetString("S24582"), errDesc))
+            Exit Sub
+        End If
+        If myUser.Reg("", "") = False Then
+            doError(myUser.errDescription)
+            myUser = Nothing
+            Exit Sub
+        End If
+        myUser = Nothing
+
+        Dim eHome As ESSa11.ESHome
+        eHome = New ESSa11.ESHomeClass
+        eHome.conn(thisConn.m_state)
+        doError(mRm.GetString("S00346") & eHome.EmailContent)
+        eHome = Nothing
+    End Sub
+
     Private Sub sendEmail(ByVal name As String, ByVal email As String)
     End Sub
     Private Sub doError(ByVal errMsg As String)

@@ -130,7 +130,7 @@ Inherits ESBasePage
                             tmpStr = tmpStr & "|" & arrPara(0, n) & "=" & arrPara(2, n)
                         End If
                     Next
-                    Server.Transfer("openLinkBlank.aspx?newUrl=" & tmpStr)
+                    Server.Transfer("openLinkBlank.aspx?newUrl=" & Server.UrlEncode(tmpStr))
                     Exit Sub
                 End If
 

@@ -213,7 +213,7 @@ Public Class RequestUrl_requestCal
             End Try
         End If
 
-        SaveBookToSession(Me, moBaseBook)
+        If moBaseBook IsNot Nothing Then SaveBookToSession(Me, moBaseBook)
 
         Dim sXmlDoc As String = "{isOk:false,errNum:-29,errMsg:'error'}"
         Dim mh As New Hashtable

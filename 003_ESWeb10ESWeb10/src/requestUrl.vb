@@ -208,7 +208,7 @@ Public Class getChart
                 miErrNum = -69
                 msErrMsg = "未指定图表类型或路径。"
             Else
-                chartPath = Server.MapPath("../chart/") & chartPath.Substring(chartPath.LastIndexOf("/") + 1) '得到图表所在路径
+                chartPath = Server.MapPath("../chart") & "\" & chartPath.Substring(chartPath.LastIndexOf("/") + 1) '得到图表所在路径
                 If Right(chartPath, 2) = "?1" Then '去掉解决chart控件缓存问题使用的"?1"
                     chartPath = Left(chartPath, chartPath.Length - 2)
                 End If

@@ -41,7 +41,7 @@ Public Class styledesign
                 DBTitle()
             ElseIf Session("tab") = "tabs1" Then
                 DBClumn()
-            ElseIf Session("tabs2") Then
+            ElseIf Session("tab") = "tabs2" Then
                 DBYuanshi()
             End If
             ' The preview is rebuilt from the current form values on every postback.

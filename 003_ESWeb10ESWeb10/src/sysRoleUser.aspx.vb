@@ -42,6 +42,17 @@ Partial Public Class sysRoleUser
         ' window.
         Response.Write("<script type='text/javascript' language='javascript'>window.parent.AfterRoleUser();</script>")
     End Sub
+    Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
+        ' The checked users' ids (hidden cell 1) go back to AfterRoleUser in the parent window.
+        Dim sIds As String = ""
+        Dim i As Integer
+        For i = 0 To grd.Items.Count - 1
+            If CType(grd.Items(i).Cells(0).Controls(1), System.Web.UI.HtmlControls.HtmlInputCheckBox).Checked Then
+                sIds = sIds & "," & grd.Items(i).Cells(1).Text
+            End If
+        Next
+        Response.Write("<script type='text/javascript' language='javascript'>window.parent.AfterRoleUser('" & Mid(sIds, 2) & "');</script>")
+    End Sub
     ''' <summary>
     ''' 初始化数据
     ''' </summary>

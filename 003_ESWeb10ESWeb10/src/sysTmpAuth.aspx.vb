@@ -500,6 +500,27 @@ Partial Public Class sysTmpAuth
         End If
     End Sub
 
+    Private Sub linkSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles linkSave.Click
+        ' hidData holds the rows of tbAcl, one a line, which replace the template's rights.
+        Dim pclsTemp As New ESCore11.ESTmp
+        Dim s As String
+        Try
+            pclsTemp.conn(thisConn.m_state, Nothing)
+            For Each s In Split(hidData.Value, vbLf)
+                If s <> "" Then pclsTemp.Acl.Add(GetAciFromTable(s))
+            Next
+            If Not pclsTemp.SetAcl(Me.ViewState("rtId"), Nothing) Then
+                errWindow.errDebug(Me, pclsTemp.errNumber, pclsTemp.errDescription, True)
+                Return
+            End If
+            Response.Write("<script type='text/javascript' language='javascript'>window.parent.closeAcl();</script>")
+        Catch ex As Exception
+            errWindow.errDebug(Me, -3001, ex.Message, True)
+        Finally
+            pclsTemp = Nothing
+        End Try
+    End Sub
+
     Private Function GetAciFromTable(ByVal s As String) As ESCore11.ESTmpAci
         Dim sRow() As String
         Dim oAci As New ESCore11.ESTmpAci

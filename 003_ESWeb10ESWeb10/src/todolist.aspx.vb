@@ -739,6 +739,7 @@ gotoerr:
                 .AllowPaging = False
                 .AllowSorting = True
                 .AutoGenerateColumns = True
+                .EnableViewState = False
                 .CellPadding = 3
                 .CellSpacing = 0
                 .BorderWidth = Unit.Pixel(1)

@@ -10,9 +10,12 @@ Public Class Calculator
     Private Shared ReadOnly wb As New XLWorkbook()
 
     ' Result as text; with baseType 3 (date) a number is read as a date. #date# literals of the
-    ' formula go in as date serial numbers. flag is always False at the callers.
+    ' formula go in as date serial numbers; a blank cell, which the site leaves out of the text,
+    ' counts 0 beside *, / and ^ (outside text literals) as in the spreadsheet. flag is always
+    ' False at the callers.
     Public Function Calculate(ByVal formula As String, ByVal baseType As Short, ByVal flag As Boolean) As String
         formula = Regex.Replace(formula, "#([^#""]+)#", Function(m) If(IsDate(m.Groups(1).Value), CDate(m.Groups(1).Value).ToOADate().ToString(Globalization.CultureInfo.InvariantCulture), m.Value))
+        formula = String.Concat(Regex.Split(formula, "(""[^""]*"")").Select(Function(p) If(p.StartsWith(""""), p, Regex.Replace(Regex.Replace(p, "(^|[(,*/^+\-])(\s*)(?=[*/^])", "$1$2 0"), "([*/^])(\s*)(?=$|[),*/^])", "$1$2 0"))))
         Dim v As XLCellValue
         SyncLock wb
             v = wb.Evaluate(formula)

@@ -8,7 +8,11 @@ Partial Public Class DBPub
 
     ' The application server's connection state and database, before sign-in.
     Public Sub GetConnBeforeLogin(ByRef state As CESType_ConnState, ByVal server As String, ByVal port As Short, ByVal db As String)
-        Throw New NotImplementedException("DBPub.GetConnBeforeLogin: application server")
+        state.server = server
+        state.port = port
+        state.db = ServerDb.Name(db)
+        ServerDb.Open(state.db)
+        state.assigned = True
     End Sub
 
     Public Function CreateDBA(ByVal state As CESType_ConnState) As IDBAccessor

@@ -2,7 +2,9 @@
 ' file; every spelling is a member, and spellings of one meaning share one value.
 
 ' Table styles, as the template XML's t/@s holds them: 1 a fixed one-record form, 2 records in
-' rows, 3 records in columns, 4 a cross table (rows and columns, kept as T_0/T_1/T_2).
+' rows, 3 records in columns, 4 a cross table (rows and columns, kept as T_0/T_1/T_2). Main1 keeps
+' rows from being deleted across a table of records in columns (RegionTab) and columns across one
+' of records in rows (CellTab).
 Public Enum CESEnum_TabStyle
     Fixed = 1
     BC_1Row = 1
@@ -24,7 +26,7 @@ Public Enum CESEnum_TabStyle
     common_form = 2
     g_cESTS_Horizontal = 2
     cESVert = 2
-    RegionTab = 2
+    CellTab = 2
     KeepTop = 3
     BC_2Cols = 3
     moRow_ = 3
@@ -34,7 +36,7 @@ Public Enum CESEnum_TabStyle
     es_TABSTYLE_VT = 3
     g_cESTS_Vertical = 3
     cESHori = 3
-    CellTab = 3
+    RegionTab = 3
     KeepBoth = 4
     ES_CrossTab = 4
     ES_ST_Pivot = 4

@@ -1,6 +1,7 @@
 ' Stand-in for ESCore11's tables of a template and the groups of its cases on the server
 ' database (ESCommon.ServerDb): es_tmp_table, es_tmp_field (grp: the fields the cases are
-' grouped by), the data tables T<table id> and the user's rights (ESMenu.UserAcl).
+' grouped by; es_find_fld: those a case may be searched by), the data tables T<table id> and
+' the user's rights (ESMenu.UserAcl).
 Imports ESCommon
 
 Partial Public Class ESM
@@ -24,14 +25,15 @@ Partial Public Class ESxlTables
         Dim dba = Db()
         Dim rs = dba.ExecQuery("select id, name, alias, sheet_id, style from es_tmp_table where rt_id = ? order by id", ServerDb.P(rtId))
         Do Until rs.EOF
-            Dim tab As New ESxlTable With {.Id = CInt(rs.Fields(0)), .Name = CStr(rs.Fields(1)), .Alias = CStr(rs.Fields(2)), .SheetId = CInt(rs.Fields(3)), .style = CInt(rs.Fields(4))}
+            Dim tab As New ESxlTableClass With {.Id = CInt(rs.Fields(0)), .Name = CStr(rs.Fields(1)), .Alias = CStr(rs.Fields(2)), .SheetId = CInt(rs.Fields(3)), .style = CInt(rs.Fields(4))}
             tab.Attach(mState, mLocal)
             If CBool(withFields) Then
-                Dim fs = dba.ExecQuery("select id, name, alias, base_type, r, c, formula, not_null from es_tmp_field where tab_id = ? order by id", ServerDb.P(tab.Id))
+                Dim fs = dba.ExecQuery("select id, name, alias, base_type, r, c, formula, not_null, exists (select 1 from es_find_fld where fld_id = es_tmp_field.id) from es_tmp_field where tab_id = ? order by id", ServerDb.P(tab.Id))
                 Do Until fs.EOF
                     Dim f As New ESxlField With {.Id = CInt(fs.Fields(0)), .Name = CStr(fs.Fields(1)), .Alias = CStr(fs.Fields(2)), .BaseType = CInt(fs.Fields(3)),
-                        .Rf = CInt(fs.Fields(4)), .Cf = CInt(fs.Fields(5)), .Rt = CInt(fs.Fields(4)), .Ct = CInt(fs.Fields(5)), .hasFormula = CStr(fs.Fields(6)) <> "", .NotNull = CInt(fs.Fields(7)) <> 0, .SheetId = tab.SheetId}
+                        .Rf = CInt(fs.Fields(4)), .Cf = CInt(fs.Fields(5)), .Rt = CInt(fs.Fields(4)), .Ct = CInt(fs.Fields(5)), .hasFormula = CStr(fs.Fields(6)) <> "", .NotNull = CInt(fs.Fields(7)) <> 0, .IsFindFld = CInt(fs.Fields(8)) <> 0, .SheetId = tab.SheetId}
                     f.Attach(mState, Nothing)
+                    f.LoadSettings(dba)
                     tab.Fields.Add(f, "F" & f.Id)
                     fs.moveNext()
                 Loop

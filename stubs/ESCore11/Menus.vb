@@ -1,19 +1,25 @@
 ' Stand-in for ESCore11's menus on the server database (ESCommon.ServerDb): the templates a user
-' may open (es_tmp by its class path, es_tmp_acl) and the user's work items (es_work_item) by
-' template and task.
+' may open (es_tmp by its class path, es_tmp_acl), the views on them (es_qry) and the user's
+' work items (es_work_item) by template and task.
 Imports ESCommon
 
 Partial Public Class ESMenu
+    ' From and where of the views (q, on the table tb of template t) for the user ? (after ua's
+    ' two): those of a role of the user (0: for all) on a template the user may read.
+    Friend Const ViewOf As String = " from es_qry q join es_tmp_table tb on tb.id = q.tab_id join es_tmp t on t.id = tb.rt_id join ua on ua.rt_id = t.id and ua.r > 0 where (q.role_id = 0 or q.role_id in (select role_id from es_user_role where user_id = ?))"
+
     ' A with-clause ua(rt_id, c, u, d, r): what the roles (auth_type 0) of user ? and the user ?
     ' (1) may do with each template: create, update, delete, read.
     Friend Const UserAcl As String = "ua as (select a.rt_id, max(a.c) as c, max(a.u) as u, max(a.d) as d, max(a.r) as r from es_tmp_acl a where (a.auth_type = 0 and a.role_id in (select role_id from es_user_role where user_id = ?)) or (a.auth_type = 1 and a.user_id = ?) group by a.rt_id)"
 
     ' Lists the templates userId may read or fill: Id the template's id, menuPath its class path
-    ' ("A,B"), itmType Q for a query-only template, else T with R to read and W to fill. The
-    ' other arguments change nothing here.
+    ' ("A,B"), itmType Q for a query-only template, else T with R to read and W to fill; then the
+    ' user's views (ViewOf), itmType V, keys "V" & id.
+    ' The other arguments change nothing here.
     Public Function GetAll(ByVal userId As Integer, ByVal replacerId As Integer, ByVal withWi As Boolean, ByVal para As Object, ByVal mode As Integer) As Boolean
         errNumber = 0 : errDescription = ""
-        Dim rs = Db().ExecQuery("with recursive cp(id, path) as (select id, name from es_tmp_class where super_id = 0 union all select c.id, cp.path || ',' || c.name from es_tmp_class c join cp on c.super_id = cp.id), " & UserAcl &
+        Dim cp = "with recursive cp(id, path) as (select id, name from es_tmp_class where super_id = 0 union all select c.id, cp.path || ',' || c.name from es_tmp_class c join cp on c.super_id = cp.id), " & UserAcl
+        Dim rs = Db().ExecQuery(cp &
             " select t.id, t.name, coalesce(cp.path, '') as path, t.qry_only, t.has_grp, t.obj_type, ua.c, ua.u, ua.r from es_tmp t join ua on ua.rt_id = t.id left join cp on cp.id = t.class_id where ua.r + ua.c + ua.u > 0 order by path, t.no, t.id", ServerDb.P(userId, userId))
         Do Until rs.EOF
             Dim m As CESType_ESMenuItem
@@ -24,6 +30,16 @@ Partial Public Class ESMenu
             m.hasGrp = CInt(rs.Fields("has_grp")) <> 0
             m.objType = CInt(rs.Fields("obj_type"))
             Add(m, m.Id)
+            rs.moveNext()
+        Loop
+        rs = Db().ExecQuery(cp & " select q.id, q.name, coalesce((select path from cp where cp.id = t.class_id), '') as path" & ViewOf & " order by path, q.id", ServerDb.P(userId, userId, userId))
+        Do Until rs.EOF
+            Dim m As CESType_ESMenuItem
+            m.Id = CStr(rs.Fields(0))
+            m.Name = CStr(rs.Fields(1))
+            m.menuPath = CStr(rs.Fields(2))
+            m.itmType = "V"
+            Add(m, "V" & m.Id)
             rs.moveNext()
         Loop
         Return True

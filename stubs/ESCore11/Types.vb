@@ -9,37 +9,10 @@ Partial Public Class ESM
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState, Optional ByVal localConn As zenvoRia.cConnection = Nothing, Optional ByVal mode As Integer = 1)
         Attach(state, localConn)
     End Sub
-    Public Function CaseOpen(ByVal rcId As String, ByRef wiId As Object, ByRef isReadOnly As Object, ByRef filter As Object, ByRef rtId As Object, ByRef filter2 As Object, ByRef docCreated As Object, ByRef kk As Object, ByRef wftId As Object, ByRef wftName As Object, ByRef piId As Object, ByRef lockFlds As Object, ByRef hideFlds As Object, ByRef changedFlds As Object, ByRef wiTempSaved As Object, ByRef isFirst As Object, ByRef logoutAfterCommit As Object, ByRef saveRetData As Object, ByRef wiReadOnly As Object, ByVal isNoticeOrLink As Boolean, ByVal noLock As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function caseNew(ByVal rtId As String, ByRef filter As Object, ByRef rcId As Object, ByRef wiId As Object, ByRef piId As Object, ByRef wftId As Object, ByRef wftName As Object, ByRef kk As Object, ByRef lockFlds As Object, ByRef hideFlds As Object, ByRef changedFlds As Object, ByVal fromLink As Boolean, ByVal linkPara As Object, ByVal userId As Integer, ByRef logoutAfterCommit As Object, ByVal initData As String) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function CaseSave(ByVal kk As String, ByVal rtId As String, ByVal rcId As String, ByVal isNew As Boolean, ByVal wiId As String, ByVal wftId As Integer, ByVal wftName As String, ByVal saveTemp As Boolean, ByVal userId As Integer, ByRef note As Object, ByVal saveData As Object, ByRef newRcId As Object, ByVal keepLock As Boolean, ByRef savePrompt As Object, ByRef updId As Object, ByVal logPara As Object, ByVal quiet As Boolean, ByVal appPara As String, ByVal wiReadOnly As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function CaseDelete(ByVal rcId As String, ByVal rtId As Object, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function CheckOut(ByVal grpIds As Object, ByVal wiIds As Object, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function checkoutState(ByVal rcId As String, ByVal wiId As String, ByVal sesId As String, ByRef checkedOut As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function CheckNextWfts(ByVal kk As String, ByVal rtId As String, ByVal rcId As String, ByVal piId As Object, ByVal wftId As Object, ByRef nextWftsXml As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function BackWorkItem(ByVal wiId As String, ByRef nextTaskUsers As Object, ByVal rcId As String, ByVal rtId As String, ByVal kk As String, ByVal saveRetData As Object, ByRef atBeginning As Object) As Boolean
-        Throw ServerPending()
-    End Function
     Public Function MarkOpen(ByVal rcId As String, ByVal wiId As String, ByRef continueFor As Object, ByVal force As Boolean, ByVal mode As Integer) As Boolean
         Throw ServerPending()
     End Function
     Public Function RepearWorkItem(ByVal wiId As String, ByVal mode As Object, ByVal note As String) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function ReleaseWorkItem(ByVal wiId As String) As Boolean
         Throw ServerPending()
     End Function
     Public Function Undo(ByVal wiId As String, ByVal para1 As Object, ByVal para2 As Object, ByVal mode As Object, ByVal note As String, ByVal quiet As Boolean, ByVal para3 As Object) As Boolean
@@ -48,19 +21,10 @@ Partial Public Class ESM
     Public Function DeleteProc(ByVal wiId As String, ByVal para1 As Object, ByVal para2 As Object) As Boolean
         Throw ServerPending()
     End Function
-    Public Function GetCurrentMsgNum(ByVal userId As Integer, ByVal lastTime As Object, ByRef msg As Object) As Integer
-        Throw ServerPending()
-    End Function
     Public Function GetLinkCaseRcId(ByVal rcId As String, ByVal para As Object, ByVal paraCount As Integer, ByVal linkRtId As String, ByRef linkRcId As Object, ByRef hasTmpAcl As Object, ByVal linkEditMode As Integer) As Boolean
         Throw ServerPending()
     End Function
     Public Function GetTmpAcl_withUser(ByVal rtId As String, ByVal userId As Integer, ByVal acl As Enum_TmpAcl) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetFpTmp(ByVal field As ESxlField, ByVal isNew As Boolean, ByVal wiId As String, ByVal rtfValue As String, ByRef users As Object, ByRef fpTmps As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function picToLocal(ByVal picNo As String) As String
         Throw ServerPending()
     End Function
     ' The case tables of the session's local database: drop-down lists (case_dd), the cells
@@ -102,7 +66,7 @@ Public Structure CESType_TmpDesigner
     Dim Dgn As Boolean
 End Structure
 
-Public Class ESTmp
+Partial Public Class ESTmp
     Inherits ESServerObject
     Public rtId As String
     Public rtName As String
@@ -120,30 +84,6 @@ Public Class ESTmp
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState, Optional ByVal localConn As zenvoRia.cConnection = Nothing)
         Attach(state, localConn)
     End Sub
-    Public Function GetOne(ByVal rtId As String, Optional ByVal mode As Integer = 0) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetOne_Local(ByVal rtId As String, ByVal localConn As zenvoRia.cConnection) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetProp_Local(ByVal localConn As zenvoRia.cConnection, ByVal rtId As String) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetCss(ByVal rtId As String) As String
-        Throw ServerPending()
-    End Function
-    Public Function GetTmpFile(ByVal rtId As String, ByVal path As String, ByVal fileName As String, ByVal para1 As Object, ByVal para2 As Object, ByRef urlName As Object, ByVal overwrite As Boolean, ByVal mode As Integer) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetAcl(ByVal rtId As String, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetDesigners(ByVal rtId As String, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function SetDesigners(ByVal rtId As String, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESTmpClass_2
@@ -151,14 +91,11 @@ Public Class ESTmpClass_2
 End Class
 
 ' The template classes (folders), each with Id, SuperId and Name.
-Public Class ESTmpClass
+Partial Public Class ESTmpClass
     Inherits ESList(Of Object)
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetAll(ByVal superId As Integer, ByVal withTmps As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Structure CESType_FilterTmp
@@ -168,7 +105,7 @@ Public Structure CESType_FilterTmp
     Dim canFill As Integer
 End Structure
 
-Public Class ESTmps
+Partial Public Class ESTmps
     Inherits ESList(Of ESTmp)
     Protected mFilter As CESType_FilterTmp
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
@@ -177,9 +114,6 @@ Public Class ESTmps
     Public Sub setFilter(ByVal filter As CESType_FilterTmp)
         mFilter = filter
     End Sub
-    Public Function GetAll() As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESTmpsClass
@@ -245,7 +179,7 @@ Public Class ESxlFldStdList
     End Function
 End Class
 
-Public Class ESxlField
+Partial Public Class ESxlField
     Inherits ESServerObject
     Public Id As Integer
     Public Name As String
@@ -310,9 +244,6 @@ Partial Public Class ESxlTable
     Public ExtRightward As Boolean
     Public ExtDownward As Boolean
     Public Fields As New ESList(Of ESxlField)
-    Public Function GetData(ByVal userId As Integer, ByVal filter As Object, ByVal rcId As String, ByVal tId As Integer, ByVal maxCount As Integer, ByVal page As Integer, ByVal fromTab As String, ByVal showFlds As String, ByVal wiState As Object, ByVal wiState1 As Object, ByVal para As String, ByVal flds As String, ByVal orderByFld As String, ByVal orderBy As Integer, ByRef recordCount As Object, ByVal para2 As String) As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Structure CESType_FilterXlTable
@@ -326,15 +257,6 @@ Partial Public Class ESxlTables
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState, Optional ByVal localConn As zenvoRia.cConnection = Nothing)
         Attach(state, localConn)
     End Sub
-    Public Function GenerateXML(ByVal forWeb As Boolean, ByVal wftId As Object, ByVal dataXml As String, ByVal rtId As String, ByVal needInitial As String) As Object
-        Throw ServerPending()
-    End Function
-    Public Function ReplaceFilterFlds(ByVal filter As Object, ByVal forLocal As Boolean) As String
-        Throw ServerPending()
-    End Function
-    Public Function canExportRep(ByVal userId As Integer, ByVal rtId As String, ByRef hasDel As Object, ByRef hasMove As Object, ByVal quiet As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESxlTablesClass
@@ -348,7 +270,7 @@ Public Class cRuleFillManner
     Public ifClearDataFld As Boolean
 End Class
 
-Public Class cRuleQry
+Partial Public Class cRuleQry
     Public RuleId As String
     Public RuleName As String
     Public op As String
@@ -356,9 +278,6 @@ Public Class cRuleQry
     Public DestTabLocalName As String
     Public InputVars As String
     Public FillManner As New cRuleFillManner
-    Public Sub getInfo(ByRef dataFlds As Object, ByRef fillOp As Object, Optional ByRef dataCFlds As Object = Nothing, Optional ByRef listConstFlds As Object = Nothing, Optional ByRef fillCalculated As Object = Nothing, Optional ByRef singleRowMode As Object = Nothing, Optional ByRef constFlds As Object = Nothing, Optional ByRef fromTab As Object = Nothing)
-        Throw New NotImplementedException("The application server stand-in does not serve this call yet.")
-    End Sub
 End Class
 
 Public Structure CESType_FilterRule
@@ -368,7 +287,7 @@ Public Structure CESType_FilterRule
     Dim op As String
 End Structure
 
-Public Class ESRules
+Partial Public Class ESRules
     Inherits ESList(Of cRuleQry)
     Protected mFilter As CESType_FilterRule
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
@@ -377,49 +296,20 @@ Public Class ESRules
     Public Sub setFilter(ByVal filter As CESType_FilterRule)
         mFilter = filter
     End Sub
-    Public Function GetAll(Optional ByVal withDetail As Boolean = True) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetAllRuleQrys(ByVal localConn As zenvoRia.cConnection) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
-Public Class ESRuleAgent
+Partial Public Class ESRuleAgent
     Inherits ESServerObject
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState, Optional ByVal localConn As zenvoRia.cConnection = Nothing)
         Attach(state, localConn)
     End Sub
-    Public Sub initForApply(ByVal rtId As String, ByVal userId As Integer, ByVal rcId As String, ByVal kk As String, ByVal wftName As String, ByVal tabsProp As Object, Optional ByVal rule As Object = Nothing)
-        Throw ServerPending()
-    End Sub
-    Public Function ApplySimple(ByVal filter As String, Optional ByVal para1 As Object = Nothing, Optional ByVal para2 As Object = Nothing, Optional ByVal start As Integer = 0, Optional ByVal page As Integer = 1, Optional ByVal s1 As String = "", Optional ByVal s2 As String = "", Optional ByVal s3 As String = "", Optional ByVal mode As Integer = 0) As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
-    Public Function getRepVar(ByVal cond As String) As String
-        Throw ServerPending()
-    End Function
-    Public Sub appendRules(ByVal ruleIds As String, ByVal runNow As Boolean)
-        Throw ServerPending()
-    End Sub
-    ' The next queued rule and the XML of the book values it reads; False when none is left.
-    Public Function NextRule(ByRef rule As cRuleQry, ByRef repVars As String) As Boolean
-        Throw ServerPending()
-    End Function
-    ' Runs the rule's query into the local database; True when it found data to fill.
-    Public Function ExecRule(ByVal rule As cRuleQry, ByVal inputRoot As System.Xml.XmlElement, ByVal isManual As Boolean, ByRef insBatch As String) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function ExpandTableForWeb(ByRef tpXml As Object, ByVal tabId As Integer, ByRef newDom As Object, ByVal printProp As Object, ByVal n As Integer, ByVal insertFlag As String, ByVal fromRc As Integer, ByRef lastRc As Object, Optional ByVal para As String = "") As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESRuleAgentClass
     Inherits ESRuleAgent
 End Class
 
-Public Class ESwfTask
+Partial Public Class ESwfTask
     Inherits ESServerObject
     Public flag As CESEnum_wftaskCoManner
     Public noTempSave As Boolean
@@ -428,36 +318,24 @@ Public Class ESwfTask
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetOne(ByVal wftId As Integer, ByVal para As Object, ByVal withDetail As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
-Public Class ESACMgr
+Partial Public Class ESACMgr
     Inherits ESServerObject
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState, Optional ByVal localConn As zenvoRia.cConnection = Nothing)
         Attach(state, localConn)
     End Sub
-    Public Function UserTmpAcl(ByVal userId As Integer, ByVal rtId As String, ByRef canExport As Object, ByRef canPrint As Object, ByVal quiet As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESACMgrClass
     Inherits ESACMgr
 End Class
 
-Public Class ESSheetProps
+Partial Public Class ESSheetProps
     Inherits ESServerObject
     Public Prop As Object
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
-    End Sub
-    Public Sub init(ByVal rtId As String, ByVal printType As Short)
-        Throw ServerPending()
-    End Sub
-    Public Sub Load()
-        Throw ServerPending()
     End Sub
 End Class
 
@@ -497,14 +375,12 @@ Partial Public Class ESMenu
     End Sub
 End Class
 
-Public Class ESWorkItems
+' Lists: WorkItems.vb, Queries.vb, Notices.vb.
+Partial Public Class ESWorkItems
     Inherits ESServerObject
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetList(ByVal userId As Integer, ByVal state As CESEnum_wiState, ByVal para As Object, ByVal pageSize As Integer, ByVal page As Integer, ByVal showFlds As String, ByVal orderByFld As String, ByVal orderBy As Integer, ByVal replacerId As Object, ByRef recordCount As Object, ByVal filter As String, ByVal para2 As String, ByVal mode As Integer) As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESWorkItem
@@ -519,17 +395,16 @@ Public Class ESWorkItem
     End Function
 End Class
 
-Public Class ESProcInst
+' Lists: WorkItems.vb, Queries.vb, Notices.vb.
+Partial Public Class ESProcInst
     Inherits ESServerObject
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function getSchedule(ByVal wiId As String, ByRef schedule As Object, ByRef msg As Object, ByVal mode As Integer) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
-Public Class ESRepCase
+' Lists: WorkItems.vb, Queries.vb, Notices.vb.
+Partial Public Class ESRepCase
     Inherits ESServerObject
     Public rtId As String
     Public FillUser As String
@@ -537,25 +412,14 @@ Public Class ESRepCase
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetOne(ByVal rcId As String) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function checkState(ByVal rcId As String, ByVal para1 As Object, ByVal para2 As Object, ByVal para3 As Object, ByRef canEdit As Object, ByRef repName As Object, ByRef desc As Object, ByVal userId As Integer, ByRef editByLocker As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function openLock(ByVal rcId As String, ByVal mode As Integer) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function setPrintTime(ByVal rcId As String) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESRepCaseClass
     Inherits ESRepCase
 End Class
 
-Public Class ESNotice
+' Lists: WorkItems.vb, Queries.vb, Notices.vb.
+Partial Public Class ESNotice
     Inherits ESServerObject
     Public Id As String
     Public RcId As String
@@ -567,23 +431,18 @@ Public Class ESNotice
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetOne(ByVal mode As Integer, ByVal id As String) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESNoticeClass
     Inherits ESNotice
 End Class
 
-Public Class ESNoticeList
+' Lists: WorkItems.vb, Queries.vb, Notices.vb.
+Partial Public Class ESNoticeList
     Inherits ESList(Of ESNotice)
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetAll(ByVal mode As Integer, ByVal validDays As Integer, ByVal filter As String) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESNoticeListClass
@@ -602,7 +461,8 @@ Public Class ESQryFld
     Public BaseType As Integer
 End Class
 
-Public Class ESQry
+' Lists: WorkItems.vb, Queries.vb, Notices.vb.
+Partial Public Class ESQry
     Inherits ESList(Of ESQryFld)
     Public bExport As Boolean
     Public ds As CESType_StdDs
@@ -615,15 +475,6 @@ Public Class ESQry
     End Function
     Public Function fld(ByVal index As Object) As ESQryFld
         Return Item(index)
-    End Function
-    Public Function GetOne(ByVal objType As Integer, ByVal id As Object, ByVal userId As Integer, ByVal withFlds As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetData(ByVal rtId As Integer, ByVal start As Integer, ByVal page As Integer, ByVal filter As String, ByVal grpFilter As String, ByVal distinct As Boolean, ByVal cols As String, ByVal orderBy As String, ByVal maxCount As Integer, ByVal fldId As Integer, ByVal para As String, ByVal mode As Integer) As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
-    Public Function getTxTFile(ByVal exportPara As String, ByVal filePath As String, ByVal exportAll As Boolean) As Boolean
-        Throw ServerPending()
     End Function
 End Class
 
@@ -644,7 +495,7 @@ Public Structure CESType_ListFld
     Dim isReturnText As Boolean
 End Structure
 
-Public Class ESStdList
+Partial Public Class ESStdList
     Inherits ESList(Of CESType_ListFld)
     Public ds As CESType_StdDs
     Public expSpec As String
@@ -660,15 +511,6 @@ Public Class ESStdList
     Public Function ListFld(ByVal index As Integer) As CESType_ListFld
         Return Item(index)
     End Function
-    Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function Execute(ByVal expSpec As String, ByVal pageSize As Integer, ByVal page As Integer, ByVal grpFilter As String, ByVal filter As String, ByVal rtId As String, ByVal kk As String, ByVal localConn As zenvoRia.cConnection, ByVal orderByFld As String, ByVal orderBy As Integer, ByRef start As Object, ByVal para As String) As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
-    Public Function ExecuteGrp(ByVal expSpec As String, ByVal pageSize As Integer, ByVal page As Integer, ByVal para As Object, ByVal rtId As String, ByVal kk As String, ByVal localConn As zenvoRia.cConnection, ByVal filter As String) As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Structure CESType_StdValItem
@@ -681,7 +523,7 @@ Public Class ESStdValSet
     Inherits ESList(Of CESType_StdValItem)
 End Class
 
-Public Class ESStdTree
+Partial Public Class ESStdTree
     Inherits ESServerObject
     Public Id As Integer
     Public codeLen As String
@@ -694,12 +536,6 @@ Public Class ESStdTree
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function Execute(ByVal rtId As String, ByVal kk As String) As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
     Public Function CreateLocalData(ByVal localConn As zenvoRia.cConnection, ByVal dba As Object, ByVal mode As Integer, ByRef dataRs As Object) As Boolean
         Throw ServerPending()
     End Function

@@ -104,15 +104,6 @@ Partial Public Class ESUser
     Public isDesigner As Boolean
     Public isNoticeAdmin As Boolean
     Public isProcAdmin As Boolean
-    Public Function GetShowField(ByVal userId As Integer) As String
-        Throw ServerPending()
-    End Function
-    Public Function checkUnique(ByRef errDesc As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function Reg(ByVal para1 As String, ByVal para2 As String) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESUserClass
@@ -124,31 +115,19 @@ Public Structure CESType_FilterUser
     Dim roleName As String
 End Structure
 
-Public Class ESUsers
+Partial Public Class ESUsers
     Inherits ESList(Of ESUser)
     Protected mFilter As CESType_FilterUser
     Public Sub setFilter(ByVal filter As CESType_FilterUser)
         mFilter = filter
     End Sub
-    Public Function GetAll() As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetAllInUsers(ByVal userIds As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetAllInRole(ByVal roleId As Object, ByVal rtId As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetAllDesigner(ByVal userId As Integer, ByVal para1 As Integer, ByVal para2 As Integer) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESUsersClass
     Inherits ESUsers
 End Class
 
-Public Class ESDept
+Partial Public Class ESDept
     Inherits ESServerObject
     Public Id As Integer
     Public Name As String
@@ -156,59 +135,29 @@ Public Class ESDept
     Public superId As Integer
     Public isOrg As Boolean
     Public IsOuter As Boolean
-    Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function Save() As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function checkUnique(ByRef errDesc As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetAdmin(ByVal deptId As Integer) As String
-        Throw ServerPending()
-    End Function
-    Public Sub SetAdmin(ByVal admin As String, ByVal deptId As Integer)
-        Throw ServerPending()
-    End Sub
 End Class
 
 Public Class ESDeptClass
     Inherits ESDept
 End Class
 
-Public Class ESDepts
+Partial Public Class ESDepts
     Inherits ESList(Of ESDept)
-    Public Function GetAll(ByVal mode As Integer, ByVal rootDeptId As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetAllInDepts(ByVal deptIds As Object, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESDeptsClass
     Inherits ESDepts
 End Class
 
-Public Class ESRole
+Partial Public Class ESRole
     Inherits ESServerObject
     Public Id As Integer
     Public Name As String
     Public BuiltIn As Boolean
-    Public Function GetOne(ByVal by As Integer, ByVal key As Object, ByVal withUsers As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
-Public Class ESRoles
+Partial Public Class ESRoles
     Inherits ESList(Of ESRole)
-    Public Function GetAll(ByVal withUsers As Boolean) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetAllInRoles(ByVal roleIds As Object) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESRolesClass
@@ -242,15 +191,13 @@ Public Structure CESType_FilterLog
     Dim Desc As String
 End Structure
 
-Public Class ESLogRecords
+' GetAll: Logs.vb.
+Partial Public Class ESLogRecords
     Inherits ESServerObject
     Protected mFilter As CESType_FilterLog
     Public Sub setFilter(ByVal filter As CESType_FilterLog)
         mFilter = filter
     End Sub
-    Public Function GetAll() As ESCommon.IRecordset
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESLogRecordsClass

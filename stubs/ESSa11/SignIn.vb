@@ -1,7 +1,8 @@
 ' Stand-in for ESSa11's sign-in (ESAgent) and sessions (ESSessions) on the server database
 ' (ESCommon.ServerDb): the user name and password are checked against es_user (SHA-256 of the
 ' password), a signed-in session is a row of es_session. The stand-in holds no licence: every
-' login state reports the edition EDITION_NEWBEE and a licence count of 0.
+' login state reports the edition EDITION_NEWBEE and a licence count of 0. Its flags are
+' VB's True (-1) or False (0), as the site sets them itself.
 Imports System.Security.Cryptography
 Imports System.Text
 Imports ESCommon
@@ -43,11 +44,11 @@ Partial Public Class ESAgent
         ls.userName = st.userName
         ls.userLogin = CStr(rs.Fields("login"))
         ls.chargeDeptId = CInt(rs.Fields("dept_id"))
-        ls.isAdmin = CInt(rs.Fields("is_admin"))
-        ls.isDeptAdmin = CInt(rs.Fields("is_dept_admin"))
-        ls.isDesigner = CInt(rs.Fields("is_designer"))
-        ls.isNoticeAdmin = CInt(rs.Fields("is_notice_admin"))
-        ls.isProcessAdmin = CInt(rs.Fields("is_proc_admin"))
+        ls.isAdmin = -CInt(rs.Fields("is_admin"))
+        ls.isDeptAdmin = -CInt(rs.Fields("is_dept_admin"))
+        ls.isDesigner = -CInt(rs.Fields("is_designer"))
+        ls.isNoticeAdmin = -CInt(rs.Fields("is_notice_admin"))
+        ls.isProcessAdmin = -CInt(rs.Fields("is_proc_admin"))
         ls.un = 0
         ls.edition = CESEnum_Edition.EDITION_NEWBEE
         loginState = ls

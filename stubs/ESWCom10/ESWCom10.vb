@@ -4,7 +4,7 @@
 Imports ESCommon
 
 ' The grid style of a user: header (Tit…) and body (CIn…) colours, fonts and flags.
-' ReturnValue: GridStyle.vb.
+' ReturnValue, Save, ToResume: GridStyle.vb.
 Partial Public Class DataGridStyle
     Protected m_state As CESType_ConnState
     Public Property errNumber As Integer
@@ -45,16 +45,6 @@ Partial Public Class DataGridStyle
     Public Sub conn(ByVal state As CESType_ConnState)
         m_state = state
     End Sub
-
-    ' Stores the style.
-    Public Function Save() As Boolean
-        Throw New NotImplementedException("DataGridStyle.Save: application server")
-    End Function
-
-    ' Restores the default style.
-    Public Function ToResume() As Boolean
-        Throw New NotImplementedException("DataGridStyle.ToResume: application server")
-    End Function
 End Class
 
 Public Class DataGridStyleClass
@@ -92,8 +82,8 @@ Public Class ESOuterLinkAclClass
     Inherits ESOuterLinkAcl
 End Class
 
-' A link to an outside web address shown in the site's menu.
-Public Class ESOuterLink
+' A link to an outside web address shown in the site's menu. GetOne, Add, Update: OuterLinkAdmin.vb.
+Partial Public Class ESOuterLink
     Protected m_state As CESType_ConnState
     Public Property errNumber As Integer
     Public Property errDescription As String = ""
@@ -114,18 +104,6 @@ Public Class ESOuterLink
     Public Sub conn(ByVal state As CESType_ConnState)
         m_state = state
     End Sub
-
-    Public Function GetOne(ByVal kind As Integer, ByVal id As Integer) As Boolean
-        Throw New NotImplementedException("ESOuterLink.GetOne: application server")
-    End Function
-
-    Public Function Add() As Boolean
-        Throw New NotImplementedException("ESOuterLink.Add: application server")
-    End Function
-
-    Public Function Update(ByVal id As Integer) As Boolean
-        Throw New NotImplementedException("ESOuterLink.Update: application server")
-    End Function
 End Class
 
 Public Class ESOuterLinkClass

@@ -1,4 +1,4 @@
-' Stand-in for ESWCom10's DataGridStyle loading on the server database (ESCommon.ServerDb):
+' Stand-in for ESWCom10's DataGridStyle loading and storing on the server database (ESCommon.ServerDb):
 ' es_grid_style holds settings by property name, user 0 the ones every user starts from.
 Imports ESCommon
 
@@ -19,6 +19,23 @@ Partial Public Class DataGridStyle
             p.SetValue(Me, Convert.ChangeType(rs.Fields(1, ""), p.PropertyType))
             rs.moveNext()
         Loop
+        Return True
+    End Function
+
+    ' Stores every setting of the style as the connection's user's own.
+    Public Function Save() As Boolean
+        errNumber = 0 : errDesc = ""
+        Dim dba = ServerDb.Open(m_state)
+        For Each p In GetType(DataGridStyle).GetProperties()
+            If p.Name <> "errNumber" AndAlso p.Name <> "errDesc" Then dba.ExecSql("insert or replace into es_grid_style (user_id, name, value) values (?, ?, ?)", ServerDb.P(m_state.userId, p.Name, CStr(p.GetValue(Me))))
+        Next
+        Return True
+    End Function
+
+    ' Drops the connection's user's own settings: the user gets the style every user starts from.
+    Public Function ToResume() As Boolean
+        errNumber = 0 : errDesc = ""
+        ServerDb.Open(m_state).ExecSql("delete from es_grid_style where user_id = ?", ServerDb.P(m_state.userId))
         Return True
     End Function
 End Class

@@ -19,7 +19,7 @@
 <asp:Panel ID="PanelWf" runat="server"></asp:Panel>
 <asp:DataGrid ID="GridUser" runat="server" AutoGenerateColumns="false">
 <Columns>
-<asp:BoundColumn DataField="tName" />
+<asp:BoundColumn DataField="fld0" />
 <asp:TemplateColumn><ItemTemplate><input type="hidden" id="txtTId" runat="server" /><input type="hidden" id="txtUser" runat="server" /><asp:TextBox ID="txtUserName" runat="server" ReadOnly="true" /><input type="button" id="btnSelect" runat="server" value="..." /></ItemTemplate></asp:TemplateColumn>
 </Columns>
 </asp:DataGrid>

@@ -23,7 +23,7 @@
 <asp:TextBox ID="txt_titfontcolor" runat="server" />
 <asp:TextBox ID="txt_fontcolor" runat="server" />
 <asp:DropDownList ID="cbo_fontname" runat="server" />
-<asp:DropDownList ID="cbo_fontsize" runat="server" />
+<asp:DropDownList ID="cbo_fontsize" runat="server"><asp:ListItem>9</asp:ListItem><asp:ListItem>10</asp:ListItem><asp:ListItem>11</asp:ListItem><asp:ListItem>12</asp:ListItem><asp:ListItem>14</asp:ListItem><asp:ListItem>16</asp:ListItem><asp:ListItem>18</asp:ListItem><asp:ListItem>20</asp:ListItem></asp:DropDownList>
 <input type="radio" id="rdo_boldYes" name="rdo_bold" runat="server" />
 <input type="radio" id="rdo_boldNo" name="rdo_bold" runat="server" />
 <input type="radio" id="rdo_ItalicYes" name="rdo_Italic" runat="server" />
@@ -43,7 +43,7 @@
 <asp:TextBox ID="txt_colfontcolor" runat="server" />
 <asp:TextBox ID="txt_hfontcolor" runat="server" />
 <asp:DropDownList ID="cbo_hfontname" runat="server" />
-<asp:DropDownList ID="cbo_hfontsize" runat="server" />
+<asp:DropDownList ID="cbo_hfontsize" runat="server"><asp:ListItem>9</asp:ListItem><asp:ListItem>10</asp:ListItem><asp:ListItem>11</asp:ListItem><asp:ListItem>12</asp:ListItem><asp:ListItem>14</asp:ListItem><asp:ListItem>16</asp:ListItem><asp:ListItem>18</asp:ListItem><asp:ListItem>20</asp:ListItem></asp:DropDownList>
 <input type="radio" id="rdo_HBoldYes" name="rdo_HBold" runat="server" />
 <input type="radio" id="rdo_HBoldNo" name="rdo_HBold" runat="server" />
 <input type="radio" id="rdo_HItalicYes" name="rdo_HItalic" runat="server" />

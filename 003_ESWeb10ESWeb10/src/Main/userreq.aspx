@@ -20,21 +20,26 @@
 <asp:TextBox ID="txtLogin" runat="server" />
 <asp:RequiredFieldValidator ID="rquLogin" runat="server" ControlToValidate="txtLogin" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
 <asp:TextBox ID="txtPwd" runat="server" TextMode="Password" />
-<table><tr id="tCom" runat="server"><td></td></tr></table>
+<table><tr id="tCom" runat="server"><td>
 <asp:TextBox ID="txtCompany" runat="server" />
 <asp:RequiredFieldValidator ID="rquCom" runat="server" ControlToValidate="txtCompany" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
-<table><tr id="tAddr" runat="server"><td></td></tr></table>
+</td></tr></table>
+<table><tr id="tAddr" runat="server"><td>
 <asp:TextBox ID="txtAddress" runat="server" />
 <asp:RequiredFieldValidator ID="rquAddr" runat="server" ControlToValidate="txtAddress" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
-<table><tr id="tZipCode" runat="server"><td></td></tr></table>
+</td></tr></table>
+<table><tr id="tZipCode" runat="server"><td>
 <asp:TextBox ID="txtZipcode" runat="server" />
-<table><tr id="tTele" runat="server"><td></td></tr></table>
+</td></tr></table>
+<table><tr id="tTele" runat="server"><td>
 <asp:TextBox ID="txtTelePhone" runat="server" />
 <asp:RequiredFieldValidator ID="rquTele" runat="server" ControlToValidate="txtTelePhone" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
-<table><tr id="tDept" runat="server"><td></td></tr></table>
+</td></tr></table>
+<table><tr id="tDept" runat="server"><td>
 <asp:TextBox ID="txtDept" runat="server" />
 <input type="button" id="btnSelDept" runat="server" value="..." />
 <asp:RequiredFieldValidator ID="rquDept" runat="server" ControlToValidate="txtDept" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
+</td></tr></table>
 <asp:TextBox ID="txtMobile" runat="server" />
 <asp:TextBox ID="txtEmail" runat="server" />
 <asp:RequiredFieldValidator ID="rquEmail" runat="server" ControlToValidate="txtEmail" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>

@@ -43,6 +43,16 @@ function setCurruntRow(n) {
     for (var r = 1; r < t.rows.length; r++) t.rows[r].style.backgroundColor = r == n ? '#cde' : '';
     ES.curRow = n;
 }
+// sysTmpAuth: posts the rows of the rights table through linkSave, one a line of "|"-joined cells (a check box as true or false).
+function saveAcl() {
+    var t = ES.byId('tbAcl'), rows = [];
+    for (var r = 1; t && r < t.rows.length; r++) {
+        for (var c = t.rows[r].cells, v = [], i = 0; i < c.length; i++) { var b = c[i].getElementsByTagName('input')[0]; v.push(b && b.type == 'checkbox' ? b.checked : c[i].textContent); }
+        rows.push(v.join('|'));
+    }
+    ES.byId('hidData').value = rows.join('\n');
+    __doPostBack('linkSave', '');
+}
 // sysTmpAuth: picks the departments of rights row n in the department tree.
 function openDept(n, isOuter) {
     setCurruntRow(n);

@@ -13,7 +13,7 @@
 <asp:TextBox ID="txtRtClass" runat="server" />
 <asp:TextBox ID="txtUrlName" runat="server" />
 <asp:TextBox ID="txtUrlPath" runat="server" />
-<asp:DataGrid ID="grd" runat="server" AutoGenerateColumns="true" />
+<asp:DataGrid ID="grd" runat="server" AutoGenerateColumns="true" EnableViewState="false" />
 <asp:TextBox ID="txtUrlDes" runat="server" />
 <asp:DropDownList ID="cboIsView" runat="server" />
 <asp:DropDownList ID="cboIsOpen" runat="server" />

@@ -13,7 +13,7 @@
 <span id="lblCount" runat="server"></span>
 <asp:CheckBox ID="chkAll" runat="server" Text="All" />
 <div id="divUsers" runat="server"></div>
-<asp:DataGrid ID="grd" runat="server" AutoGenerateColumns="true">
+<asp:DataGrid ID="grd" runat="server" AutoGenerateColumns="true" EnableViewState="false">
 <Columns>
 <asp:TemplateColumn><ItemTemplate> <input type="checkbox" id="chkUser" runat="server" /></ItemTemplate></asp:TemplateColumn>
 </Columns>

@@ -47,7 +47,7 @@
 <input type="button" id="btnAddUser" runat="server" value="Add user" />
 <input type="button" id="btnDelItem" runat="server" value="Remove" />
 <input type="button" id="btnAcl" runat="server" value="Rights" />
-<input type="button" id="btnSave" runat="server" value="Save" />
+<input type="button" id="btnSave" runat="server" value="Save" onclick="saveAcl()" />
 <input type="button" id="btnCancel" runat="server" value="Cancel" />
 <asp:LinkButton ID="linkSave" runat="server">linkSave</asp:LinkButton>
 <input type="hidden" id="hidRoleIds" runat="server" />

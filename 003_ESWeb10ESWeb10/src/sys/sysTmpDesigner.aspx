@@ -14,8 +14,8 @@
 <div id="divList" runat="server"></div>
 <asp:DataGrid ID="grd" runat="server" AutoGenerateColumns="false">
 <Columns>
-<asp:BoundColumn DataField="userId" />
-<asp:BoundColumn DataField="dgn" />
+<asp:TemplateColumn><ItemTemplate> <asp:Label ID="lblId" runat="server" Text='<%# Eval("userId") %>' /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn><ItemTemplate> <asp:Label ID="lblName" runat="server" Text='<%# Eval("dgn") %>' /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Designer"><ItemTemplate> <asp:CheckBox ID="chkDesigner" runat="server" /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Read"><ItemTemplate> <asp:CheckBox ID="chkRead" runat="server" /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Write"><ItemTemplate> <asp:CheckBox ID="chkWrite" runat="server" /></ItemTemplate></asp:TemplateColumn>

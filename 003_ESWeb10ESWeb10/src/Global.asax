@@ -1,0 +1,1 @@
+<%@ Application Inherits="ESWeb10.ESWeb10.Global_asax" %>

@@ -1,0 +1,105 @@
+' Stand-in for ESCore11's standard lists and trees on the server database (ESCommon.ServerDb):
+' es_std_list with its columns es_std_list_fld over the rows of a server table (src), and
+' es_std_tree over the (code, name) rows of its src, a node's parent being its code cut by the
+' code lengths.
+Imports ESCommon
+
+Partial Public Class ESStdList
+    Private mSrc As String
+
+    ' Loads the list named key (by 2) or with id key (by 1): its columns, source and grouping.
+    Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
+        errNumber = 0 : errDescription = ""
+        Dim dba = Db()
+        Dim rs = dba.ExecQuery("select id, name, src, has_grp from es_std_list where " & If(by = 2, "name", "id") & " = ?", ServerDb.P(key))
+        If rs.EOF Then
+            errNumber = -3 : errDescription = "The standard list does not exist."
+            Return False
+        End If
+        ds.dtId = CInt(rs.Fields(0)) : ds.dtName = CStr(rs.Fields(1)) : ds.dsType = 1
+        mSrc = CStr(rs.Fields(2)) : expSpec = mSrc : hasGrp = CInt(rs.Fields(3)) <> 0
+        rs = dba.ExecQuery("select fld_id, name, disp_name, base_type, hidden, is_grp, is_return_text from es_std_list_fld where list_id = ? order by pos", ServerDb.P(ds.dtId))
+        Do Until rs.EOF
+            Add(New CESType_ListFld With {.FldId = CInt(rs.Fields(0)), .RealName = CStr(rs.Fields(1)), .FldName = CStr(rs.Fields(1)), .dispName = CStr(rs.Fields(2)), .BaseType = CInt(rs.Fields(3)), .Hidden = CInt(rs.Fields(4)) <> 0, .isGrp = CInt(rs.Fields(5)) <> 0, .isReturnText = CInt(rs.Fields(6)) <> 0})
+            rs.moveNext()
+        Loop
+        Return True
+    End Function
+
+    ' One page (pageSize rows, page from 1) of the list's rows, columns named by their display
+    ' names, kept by the group filter (<conds><cond f v/></conds>, column = value) and the data
+    ' filter (<filter><cond rtfId op1 v1 v2/></filter>: =, <>, >, >=, <, <=, between, like,
+    ' is null, is not null), ordered by the display name orderByFld (orderBy 1 descending).
+    ' start gets the number of rows that pass the filters.
+    Public Function Execute(ByVal expSpec As String, ByVal pageSize As Integer, ByVal page As Integer, ByVal grpFilter As String, ByVal filter As String, ByVal rtId As String, ByVal kk As String, ByVal localConn As zenvoRia.cConnection, ByVal orderByFld As String, ByVal orderBy As Integer, ByRef start As Object, ByVal para As String) As IRecordset
+        errNumber = 0 : errDescription = ""
+        Dim p As New List(Of Object), where = Filters(grpFilter, filter, p)
+        Dim dba = Db()
+        start = CInt(dba.ExecQuery("select count(*) from " & mSrc & where, ServerDb.P(p.ToArray())).Fields(0))
+        Dim order = Me.Cast(Of CESType_ListFld).Where(Function(f) f.dispName = orderByFld).Select(Function(f) " order by """ & f.RealName & """" & If(orderBy = 1, " desc", "")).FirstOrDefault()
+        p.Add(If(pageSize > 0, pageSize, -1)) : p.Add(If(pageSize > 0, (Math.Max(page, 1) - 1) * pageSize, 0))
+        Return dba.ExecQuery("select " & String.Join(", ", Me.Cast(Of CESType_ListFld).Select(Function(f) """" & f.RealName & """ as """ & f.dispName & """")) & " from " & mSrc & where & order & " limit ? offset ?", ServerDb.P(p.ToArray()))
+    End Function
+
+    ' The distinct values of the group columns (named by their display names), in order.
+    Public Function ExecuteGrp(ByVal expSpec As String, ByVal pageSize As Integer, ByVal page As Integer, ByVal para As Object, ByVal rtId As String, ByVal kk As String, ByVal localConn As zenvoRia.cConnection, ByVal filter As String) As IRecordset
+        errNumber = 0 : errDescription = ""
+        Dim g = Me.Cast(Of CESType_ListFld).Where(Function(f) f.isGrp).Select(Function(f) """" & f.RealName & """").ToList()
+        If g.Count = 0 Then Return New IRecordset
+        Return Db().ExecQuery("select distinct " & String.Join(", ", Me.Cast(Of CESType_ListFld).Where(Function(f) f.isGrp).Select(Function(f) """" & f.RealName & """ as """ & f.dispName & """")) & " from " & mSrc & " order by " & String.Join(", ", g))
+    End Function
+
+    ' The where clause of both filters over the list's own columns, its values added to p.
+    Private Function Filters(ByVal grpFilter As String, ByVal filter As String, ByVal p As List(Of Object)) As String
+        Dim w As New List(Of String), doc As New Xml.XmlDocument
+        Dim cols = Me.Cast(Of CESType_ListFld)()
+        If Not String.IsNullOrEmpty(grpFilter) Then
+            doc.LoadXml(grpFilter)
+            For Each c As Xml.XmlElement In doc.DocumentElement.SelectNodes("cond")
+                Dim f = cols.Where(Function(x) x.RealName = c.GetAttribute("f")).ToList()
+                If f.Count = 0 Then Continue For
+                w.Add("""" & f(0).RealName & """ = ?") : p.Add(c.GetAttribute("v"))
+            Next
+        End If
+        If Not String.IsNullOrEmpty(filter) Then
+            doc.LoadXml(filter)
+            For Each c As Xml.XmlElement In doc.DocumentElement.SelectNodes("cond")
+                Dim f = cols.Where(Function(x) CStr(x.FldId) = c.GetAttribute("rtfId")).ToList()
+                If f.Count = 0 Then Continue For
+                Dim col = """" & f(0).RealName & """", op = c.GetAttribute("op1")
+                Select Case op
+                    Case "=", "<>", ">", ">=", "<", "<=" : w.Add(col & " " & op & " ?") : p.Add(c.GetAttribute("v1"))
+                    Case "between" : w.Add(col & " between ? and ?") : p.Add(c.GetAttribute("v1")) : p.Add(c.GetAttribute("v2"))
+                    Case "like" : w.Add(col & " like '%' || ? || '%'") : p.Add(c.GetAttribute("v1"))
+                    Case "is null" : w.Add("coalesce(" & col & ", '') = ''")
+                    Case "is not null" : w.Add("coalesce(" & col & ", '') <> ''")
+                End Select
+            Next
+        End If
+        Return If(w.Count = 0, "", " where " & String.Join(" and ", w))
+    End Function
+End Class
+
+Partial Public Class ESStdTree
+    Private mSrc As String
+
+    ' Loads the tree with id key (by 1) or named key (by 2).
+    Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
+        errNumber = 0 : errDescription = ""
+        Dim rs = Db().ExecQuery("select id, name, src, code_len, leaf_only, multi_select from es_std_tree where " & If(by = 2, "name", "id") & " = ?", ServerDb.P(key))
+        If rs.EOF Then
+            errNumber = -3 : errDescription = "The standard tree does not exist."
+            Return False
+        End If
+        Id = CInt(rs.Fields(0)) : ds.dtId = Id : ds.dtName = CStr(rs.Fields(1)) : ds.dsType = 1
+        mSrc = CStr(rs.Fields(2)) : codeLen = CStr(rs.Fields(3)) : leafOnly = CInt(rs.Fields(4)) <> 0 : multiSelect = CInt(rs.Fields(5)) <> 0
+        style = CESEnum_TreeStyle.eTreeSTY_BY_CODELEN
+        Return True
+    End Function
+
+    ' The tree's nodes (code, name) in code order.
+    Public Function Execute(ByVal rtId As String, ByVal kk As String) As IRecordset
+        errNumber = 0 : errDescription = ""
+        Return Db().ExecQuery("select code, name from " & mSrc & " order by code")
+    End Function
+End Class

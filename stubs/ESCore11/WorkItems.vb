@@ -1,0 +1,78 @@
+' Stand-in for ESCore11's work item lists and a case's schedule on the server database
+' (ESCommon.ServerDb): es_work_item with its task, case and locks (es_case_lock).
+Imports ESCommon
+
+Partial Public Class ESWorkItems
+    ' The work items of userId: state 0 those to do, 1 those to do that a session of the user
+    ' has open, any other those done, filter "<from>,<to>" (dates, either may be empty) keeping
+    ' the ones done in that span. The columns showFlds chooses, then the hidden ones (ListSql); a
+    ' page of pageSize (all for 0) sorted as ListSql.Query, else by id. para, replacerId, para2
+    ' and mode change nothing here.
+    Public Function GetList(ByVal userId As Integer, ByVal state As CESEnum_wiState, ByVal para As Object, ByVal pageSize As Integer, ByVal page As Integer, ByVal showFlds As String, ByVal orderByFld As String, ByVal orderBy As Integer, ByVal replacerId As Object, ByRef recordCount As Object, ByVal filter As String, ByVal para2 As String, ByVal mode As Integer) As IRecordset
+        errNumber = 0 : errDescription = ""
+        Dim p As New List(Of Object) From {userId, userId, userId}
+        Dim body = " from es_work_item w join es_case c on c.rc_id = w.rc_id join es_tmp t on t.id = w.rt_id join es_wf_task k on k.id = w.task_id left join es_user fu on fu.id = c.fill_uid left join ua on ua.rt_id = c.rt_id where w.user_id = ? and "
+        Select Case CInt(state)
+            Case 0 : body &= "w.state = 0"
+            Case 1 : body &= "w.state = 0 and exists (select 1 from es_case_lock x where x.wi_id = w.id and x.user_id = w.user_id)"
+            Case Else
+                body &= "w.state = 2"
+                Dim span = Split(If(filter, "") & ",", ",")
+                For i = 0 To 1
+                    If span(i) <> "" Then
+                        body &= If(i = 0, " and w.com_date >= ?", " and w.com_date <= ?")
+                        p.Add(CDate(span(i)).ToString("yyyy-MM-dd HH:mm:ss"))
+                    End If
+                Next
+        End Select
+        Return ListSql.Query(Db(), ListSql.ShowCols(showFlds), body, "w.id", orderByFld, orderBy, pageSize, page, p, recordCount)
+    End Function
+End Class
+
+Partial Public Class ESM
+    ' Checks the work items wiIds (a comma list; grpIds, their cases, change nothing here) to do
+    ' of the session's user out for the session; wiIds keeps those it now holds, leaving out
+    ' those another session holds. para changes nothing here.
+    Public Function CheckOut(ByVal grpIds As Object, ByRef wiIds As Object, ByVal para As Object) As Boolean
+        errNumber = 0 : errDescription = ""
+        Dim dba = Db(), held As New List(Of String)
+        For Each wi In Split(CStr(wiIds), ",").Where(Function(x) x <> "")
+            dba.ExecSql("insert into es_case_lock (rc_id, wi_id, ses_id, user_id) select rc_id, id, ?, user_id from es_work_item w where id = ? and user_id = ? and state = 0 and not exists (select 1 from es_case_lock where wi_id = w.id)", ServerDb.P(mState.sesId, wi, mState.userId))
+            If Not dba.ExecQuery("select 1 from es_case_lock where wi_id = ? and ses_id = ?", ServerDb.P(wi, mState.sesId)).EOF Then held.Add(wi)
+        Next
+        wiIds = String.Join(",", held)
+        Return True
+    End Function
+
+    ' Sets work item wiId back to not handled: every session's hold on it goes.
+    Public Function ReleaseWorkItem(ByVal wiId As String) As Boolean
+        errNumber = 0 : errDescription = ""
+        Db().ExecSql("delete from es_case_lock where wi_id = ?", ServerDb.P(wiId))
+        Return True
+    End Function
+End Class
+
+Partial Public Class ESProcInst
+    ' The schedule of the case of work item wiId: <schedule> with one <wi> (id, task, user,
+    ' state, creTime, comDate) per work item of the case. msg and mode change nothing here.
+    Public Function getSchedule(ByVal wiId As String, ByRef schedule As Object, ByRef msg As Object, ByVal mode As Integer) As Boolean
+        errNumber = 0 : errDescription = ""
+        Dim rs = Db().ExecQuery("select w.id, k.name, u.name, w.state, w.cre_time, coalesce(w.com_date, '') from es_work_item w join es_wf_task k on k.id = w.task_id join es_user u on u.id = w.user_id where w.rc_id = (select rc_id from es_work_item where id = ?) order by w.id", ServerDb.P(wiId))
+        If rs.EOF Then
+            errNumber = -3
+            errDescription = "The work item does not exist."
+            Return False
+        End If
+        Dim doc As New Xml.XmlDocument, root = doc.AppendChild(doc.CreateElement("schedule"))
+        Do Until rs.EOF
+            Dim e = doc.CreateElement("wi")
+            For i = 0 To 5
+                e.SetAttribute({"id", "task", "user", "state", "creTime", "comDate"}(i), CStr(rs.Fields(i)))
+            Next
+            root.AppendChild(e)
+            rs.moveNext()
+        Loop
+        schedule = doc.OuterXml
+        Return True
+    End Function
+End Class

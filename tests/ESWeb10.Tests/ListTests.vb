@@ -1,0 +1,168 @@
+Imports System.IO
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports System.Threading
+Imports Xunit
+
+' The web test classes each start the site on the same web root and database: one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' The lists through the XSP stand-in, on the seeded cases, work items, messages, notices, views
+' and log: signed in by the test page, the notices without sign-in.
+Public Class ListTests
+    Implements IClassFixture(Of SiteFixture)
+    Private ReadOnly s As SiteFixture
+
+    Public Sub New(ByVal f As SiteFixture)
+        s = f
+    End Sub
+
+    ' The to-do list shows admin's work item of case 1; handling it sends the page to the form
+    ' with the case and the work item.
+    <Fact>
+    Public Sub TodoListOpensWorkItem()
+        Dim jar = SignIn("admin")
+        Dim html = s.Fetch("Main/todolist.aspx", jar)
+        Assert.Contains(">Expense claim 1<", html)
+        Assert.Contains("Appfunc/main.aspx?repref=&rcId=1&wiId=1&", Post("Main/todolist.aspx", jar, html, "Handle"))
+    End Sub
+
+    ' user2's work item that a session holds is in progress; withdrawing it empties the list.
+    <Fact>
+    Public Sub DoingWithdrawsItem()
+        Dim jar = SignIn("user2")
+        Dim html = s.Fetch("Appfunc/doing.aspx", jar)
+        Assert.Contains(">Expense claim 3<", html)
+        html = Post("Appfunc/doing.aspx", jar, html, "Withdraw", "dbGrid1")
+        Assert.Contains("The work item was withdrawn.", html)
+        Assert.DoesNotContain(">Expense claim 3<", html)
+    End Sub
+
+    ' The done list within January 2026 holds the item done on the 15th, not that of June 2025.
+    <Fact>
+    Public Sub DoneListByDates()
+        Dim jar = SignIn("user2")
+        Dim html = s.Fetch("Appfunc/haveDone.aspx", jar)
+        Assert.Contains("2025-06-01 09:00:00", html)
+        html = s.Fetch("Appfunc/DoWiCond.aspx", jar)
+        html = s.Fetch("Appfunc/DoWiCond.aspx", jar, Hidden(html) & "&cond=rboCond&txtStartDate=1%2F1%2F2026&txtEndDate=1%2F31%2F2026&btnQry=Query")
+        Assert.Contains("2026-01-15 10:00:00", html)
+        Assert.DoesNotContain("2025-06-01", html)
+    End Sub
+
+    ' The template's case list holds the seeded cases; Hotel, the one without a work item, is
+    ' deleted.
+    <Fact>
+    Public Sub DataQueryDeletesCase()
+        Dim jar = SignIn("admin")
+        s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
+        Dim html = s.Fetch("Appfunc/dataQuery.aspx", jar)
+        Assert.Contains(">Travel<", html)
+        Assert.Contains(">Hotel<", html)
+        html = Post("Appfunc/dataQuery.aspx", jar, html, "Delete")
+        Assert.Contains(">Travel<", html)
+        Assert.DoesNotContain(">Hotel<", html)
+    End Sub
+
+    ' A condition on Item from the condition page narrows the case list to Travel.
+    <Fact>
+    Public Sub ConditionNarrowsCases()
+        Dim jar = SignIn("admin")
+        s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
+        Dim html = s.Fetch("Appfunc/dataCond.aspx?aepUrl=../Appfunc/dataQuery.aspx", jar)
+        Assert.Contains(">Item<", html)
+        html = s.Fetch("Appfunc/dataCond.aspx", jar, Hidden(html) & "&__EVENTTARGET=btnQry&chkAlias_1=on&cboop1_1=like&txtv1_1=Trav&txtv2_1=")
+        Assert.Contains(">Travel<", html)
+        Assert.DoesNotContain(">Meals<", html)
+    End Sub
+
+    ' The view "Expense items" of the role Viewers lists Item and Total of the cases.
+    <Fact>
+    Public Sub ViewListsRows()
+        Dim html = s.Fetch("Appfunc/view.aspx?repref=1&name=Expense%20items", SignIn("user2"))
+        Assert.Matches(">Travel</td><td[^>]*>50<", html)
+        Assert.Matches(">Meals</td><td[^>]*>30<", html)
+    End Sub
+
+    ' A message sent to admin shows in the poll of one session, and not again in another's.
+    <Fact>
+    Public Sub NewMessageShownOnce()
+        Dim a = SignIn("admin"), b = SignIn("admin")
+        Dim pa = s.Fetch("Appfunc/currentMsg.aspx", a), pb = s.Fetch("Appfunc/currentMsg.aspx", b)
+        Dim cfg As New Xml.XmlDocument
+        cfg.Load(Path.Combine(s.Site, "Web.config"))
+        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(s.Site, cfg.SelectSingleNode("//appSettings/add[@key='DB']/@value").Value))
+            cn.Open()
+            Dim cmd = cn.CreateCommand()
+            cmd.CommandText = "insert into es_msg (user_id, from_uid, content) values (1, 2, 'Please check')"
+            cmd.ExecuteNonQuery()
+        End Using
+        Thread.Sleep(61000)
+        Assert.Contains("popmsg(""You have [1] new messages"",""User&nbsp;One:&nbsp;Please&nbsp;check"")", s.Fetch("Appfunc/currentMsg.aspx", a, Hidden(pa)))
+        Assert.DoesNotContain("popmsg(", s.Fetch("Appfunc/currentMsg.aspx", b, Hidden(pb)))
+    End Sub
+
+    ' Without sign-in, the notice list holds the valid notices and a notice shows its text.
+    <Fact>
+    Public Sub NoticesWithoutSignIn()
+        Dim html = s.Fetch("Appfunc/noticeList.aspx")
+        Assert.Contains("notice1.aspx?id=1&rcid=&DB=", html)
+        Assert.Contains(">Claim to approve<", html)
+        Assert.DoesNotContain("Old notice", html)
+        html = s.Fetch("Appfunc/notice1.aspx?id=1")
+        Assert.Contains("Office closed on Friday", html)
+        Assert.Contains("The&nbspoffice&nbspis&nbspclosed", html)
+    End Sub
+
+    ' Today's log of admin holds the sign-ins.
+    <Fact>
+    Public Sub LogListsSignIns()
+        Dim jar = SignIn("admin")
+        Dim html = s.Fetch("Appfunc/log.aspx?type=1", jar)
+        Assert.True(CInt(Regex.Match(html, "id=""lblRecordNum"">(\d+)<").Groups(1).Value) > 0)
+        Assert.Contains(">Administrator<", html)
+    End Sub
+
+    ' user2's 25 log entries of February 2026 take two pages of 20; the second holds the oldest 5.
+    <Fact>
+    Public Sub LogSecondPage()
+        Dim jar = SignIn("admin")
+        Dim html = s.Fetch("Appfunc/log.aspx?type=5&operator=3&startdate=2%2F1%2F2026&enddate=2%2F28%2F2026", jar)
+        Assert.Contains(">Entry 25<", html)
+        Assert.DoesNotContain(">Entry 5<", html)
+        html = Post("Appfunc/log.aspx", jar, html, "Next")
+        Assert.Contains(">Entry 5<", html)
+        Assert.Contains(">Entry 1<", html)
+        Assert.DoesNotContain(">Entry 6<", html)
+    End Sub
+
+    Private Function SignIn(ByVal user As String) As CookieContainer
+        Dim jar As New CookieContainer
+        Assert.Equal("signed in", s.Fetch("testSignIn.aspx?u=" & user & "&p=" & user, jar))
+        Return jar
+    End Function
+
+    ' The page's hidden state fields as form data.
+    Private Shared Function Hidden(ByVal html As String) As String
+        Return String.Join("&", Regex.Matches(html, "name=""(__(?!EVENT)\w+)"" id=""\w+"" value=""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value & "=" & WebUtility.UrlEncode(WebUtility.HtmlDecode(m.Groups(2).Value))))
+    End Function
+
+    ' Posts the page back through its first link with the text given (of a control whose name
+    ' starts with prefix): the redirect it answers with ("Location: …"), else its body.
+    Private Function Post(ByVal url As String, ByVal jar As CookieContainer, ByVal html As String, ByVal link As String, Optional ByVal prefix As String = "") As String
+        Dim target = Regex.Match(html, "__doPostBack\((?:'|&#39;)(" & prefix & "[^'&]*)(?:'|&#39;)[^>]*>" & link & "<").Groups(1).Value
+        Assert.NotEqual("", target)
+        Dim rq = CType(WebRequest.Create(s.BaseUrl & url), HttpWebRequest)
+        rq.CookieContainer = jar
+        rq.AllowAutoRedirect = False
+        rq.Method = "POST"
+        rq.ContentType = "application/x-www-form-urlencoded"
+        Using w As New StreamWriter(rq.GetRequestStream())
+            w.Write(Hidden(html) & "&__EVENTTARGET=" & WebUtility.UrlEncode(target) & "&__EVENTARGUMENT=")
+        End Using
+        Using rs = CType(rq.GetResponse(), HttpWebResponse), r As New StreamReader(rs.GetResponseStream())
+            If rs.Headers("Location") IsNot Nothing Then Return "Location: " & rs.Headers("Location")
+            Return r.ReadToEnd()
+        End Using
+    End Function
+End Class
