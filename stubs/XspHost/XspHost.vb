@@ -54,6 +54,10 @@ Module XspHost
             q.Verb = rq.HttpMethod
             q.Path = Uri.UnescapeDataString(rq.Url.AbsolutePath)
             q.Query = rq.Url.Query.TrimStart("?"c)
+            ' A folder is served by its default page, as XSP does.
+            For Each d As String In If(q.Path.EndsWith("/"), {"index.aspx", "Default.aspx"}, {})
+                If File.Exists(Path.Combine(root, q.Path.TrimStart("/"c), d)) Then q.Path &= d : Exit For
+            Next
             q.Remote = rq.RemoteEndPoint.Address.ToString()
             q.LocalPort = rq.LocalEndPoint.Port
             q.Headers = New String(rq.Headers.Count - 1, 1) {}
