@@ -36,8 +36,13 @@ Public Class SiteFixture
         BaseUrl = "http://127.0.0.1:" & port & "/"
         Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" --root ""{1}"" --address 127.0.0.1 --port {2} --nonstop", Path.Combine(here, "XspHost.exe"), Site, port))
         psi.UseShellExecute = False
+        ' The host's output is read and dropped: a write to the test runner's closed output would end it.
+        psi.RedirectStandardOutput = True
+        psi.RedirectStandardError = True
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         mHost = Process.Start(psi)
+        mHost.BeginOutputReadLine()
+        mHost.BeginErrorReadLine()
         For i = 1 To 240
             Try
                 Fetch("index.aspx")
