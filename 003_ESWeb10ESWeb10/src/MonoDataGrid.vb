@@ -1,9 +1,25 @@
 ' Mono's DataGrid (System.Web 4.5) reads the table style it saved (width, padding, spacing set
 ' by code) back as the columns it made from the data source, and every postback of such a grid
 ' fails with an invalid cast. Web.config maps asp:DataGrid to this class, which keeps that
-' style apart.
+' style apart. Its HyperLinkColumn makes no link in the selected row, whose later controls
+' then take other ids on a postback than they had: that row gets an item's link cells (new
+' cells, so the links take their ids in order with the rest).
 Public Class MonoDataGrid
     Inherits DataGrid
+
+    Protected Overrides Sub OnItemCreated(ByVal e As DataGridItemEventArgs)
+        If e.Item.ItemType = ListItemType.SelectedItem Then
+            For i = 0 To Columns.Count - 1
+                If TypeOf Columns(i) Is HyperLinkColumn Then
+                    Dim c As New TableCell
+                    Columns(i).InitializeCell(c, i, ListItemType.Item)
+                    e.Item.Cells.RemoveAt(i)
+                    e.Item.Cells.AddAt(i, c)
+                End If
+            Next
+        End If
+        MyBase.OnItemCreated(e)
+    End Sub
 
     Protected Overrides Function SaveViewState() As Object
         Dim s = CType(MyBase.SaveViewState(), Object())

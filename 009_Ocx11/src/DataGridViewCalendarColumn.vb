@@ -45,9 +45,9 @@ End Class
 Public Class DataGridViewCalendarEditingControl
     Inherits DateTimePicker
     Implements IDataGridViewEditingControl
-    Private grid As DataGridView
-    Private row As Integer
-    Private changed As Boolean
+    Public Property EditingControlDataGridView() As DataGridView Implements IDataGridViewEditingControl.EditingControlDataGridView
+    Public Property EditingControlRowIndex() As Integer Implements IDataGridViewEditingControl.EditingControlRowIndex
+    Public Property EditingControlValueChanged() As Boolean Implements IDataGridViewEditingControl.EditingControlValueChanged
 
     Public Sub New()
         Format = DateTimePickerFormat.Short
@@ -55,40 +55,16 @@ Public Class DataGridViewCalendarEditingControl
 
     Protected Overrides Sub OnValueChanged(ByVal e As EventArgs)
         MyBase.OnValueChanged(e)
-        changed = True
-        If grid IsNot Nothing Then grid.NotifyCurrentCellDirty(True)
+        EditingControlValueChanged = True
+        If EditingControlDataGridView IsNot Nothing Then EditingControlDataGridView.NotifyCurrentCellDirty(True)
     End Sub
 
-    Public Property EditingControlDataGridView() As DataGridView Implements IDataGridViewEditingControl.EditingControlDataGridView
-        Get
-            Return grid
-        End Get
-        Set(ByVal value As DataGridView)
-            grid = value
-        End Set
-    End Property
     Public Property EditingControlFormattedValue() As Object Implements IDataGridViewEditingControl.EditingControlFormattedValue
         Get
             Return Value.ToShortDateString()
         End Get
         Set(ByVal value As Object)
             If IsDate(value) Then Me.Value = CDate(value)
-        End Set
-    End Property
-    Public Property EditingControlRowIndex() As Integer Implements IDataGridViewEditingControl.EditingControlRowIndex
-        Get
-            Return row
-        End Get
-        Set(ByVal value As Integer)
-            row = value
-        End Set
-    End Property
-    Public Property EditingControlValueChanged() As Boolean Implements IDataGridViewEditingControl.EditingControlValueChanged
-        Get
-            Return changed
-        End Get
-        Set(ByVal value As Boolean)
-            changed = value
         End Set
     End Property
     Public ReadOnly Property EditingPanelCursor() As Cursor Implements IDataGridViewEditingControl.EditingPanelCursor

@@ -54,9 +54,9 @@ Public Class DataGridViewPopButtonEditingControl
     Public Event Popup(ByVal rowIndex As Integer, ByVal columnIndex As Integer)
     Public Event popClear(ByVal rowIndex As Integer, ByVal columnIndex As Integer)
     Private WithEvents btn As New Button With {.Dock = DockStyle.Right, .Width = 22, .Cursor = Cursors.Default}
-    Private grid As DataGridView
-    Private row As Integer
-    Private changed As Boolean
+    Public Property EditingControlDataGridView() As DataGridView Implements IDataGridViewEditingControl.EditingControlDataGridView
+    Public Property EditingControlRowIndex() As Integer Implements IDataGridViewEditingControl.EditingControlRowIndex
+    Public Property EditingControlValueChanged() As Boolean Implements IDataGridViewEditingControl.EditingControlValueChanged
 
     Public Sub New()
         [ReadOnly] = True
@@ -65,8 +65,8 @@ Public Class DataGridViewPopButtonEditingControl
 
     ''' <summary>The host's handler sets the cell value; the editor then shows it.</summary>
     Friend Sub PerformPopup() Handles btn.Click
-        RaiseEvent Popup(row, grid.CurrentCell.ColumnIndex)
-        grid.RefreshEdit()
+        RaiseEvent Popup(EditingControlRowIndex, EditingControlDataGridView.CurrentCell.ColumnIndex)
+        EditingControlDataGridView.RefreshEdit()
     End Sub
 
     Private Sub btn_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles btn.Paint
@@ -77,41 +77,17 @@ Public Class DataGridViewPopButtonEditingControl
         MyBase.OnKeyDown(e)
         If e.KeyCode <> Keys.Delete AndAlso e.KeyCode <> Keys.Back Then Return
         Text = ""
-        changed = True
-        grid.NotifyCurrentCellDirty(True)
-        RaiseEvent popClear(row, grid.CurrentCell.ColumnIndex)
+        EditingControlValueChanged = True
+        EditingControlDataGridView.NotifyCurrentCellDirty(True)
+        RaiseEvent popClear(EditingControlRowIndex, EditingControlDataGridView.CurrentCell.ColumnIndex)
     End Sub
 
-    Public Property EditingControlDataGridView() As DataGridView Implements IDataGridViewEditingControl.EditingControlDataGridView
-        Get
-            Return grid
-        End Get
-        Set(ByVal value As DataGridView)
-            grid = value
-        End Set
-    End Property
     Public Property EditingControlFormattedValue() As Object Implements IDataGridViewEditingControl.EditingControlFormattedValue
         Get
             Return Text
         End Get
         Set(ByVal value As Object)
             Text = CStr(value)
-        End Set
-    End Property
-    Public Property EditingControlRowIndex() As Integer Implements IDataGridViewEditingControl.EditingControlRowIndex
-        Get
-            Return row
-        End Get
-        Set(ByVal value As Integer)
-            row = value
-        End Set
-    End Property
-    Public Property EditingControlValueChanged() As Boolean Implements IDataGridViewEditingControl.EditingControlValueChanged
-        Get
-            Return changed
-        End Get
-        Set(ByVal value As Boolean)
-            changed = value
         End Set
     End Property
     Public ReadOnly Property EditingPanelCursor() As Cursor Implements IDataGridViewEditingControl.EditingPanelCursor

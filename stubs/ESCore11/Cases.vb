@@ -27,6 +27,31 @@ Friend Module XmlParts
 End Module
 
 Partial Public Class ESM
+    ' The latest case of template linkRtId whose fields named para(0, i) hold para(2, i), for
+    ' the parameters 0 to paraCount marked as conditions (para(3, i) = 1), into linkRcId ("" when
+    ' none); hasTmpAcl is True when the user may read but not change that template's cases.
+    ' rcId and linkEditMode change nothing here.
+    Public Function GetLinkCaseRcId(ByVal rcId As String, ByVal para As Object, ByVal paraCount As Integer, ByVal linkRtId As String, ByRef linkRcId As Object, ByRef hasTmpAcl As Object, ByVal linkEditMode As Integer) As Boolean
+        errNumber = 0 : errDescription = ""
+        Dim dba = Db(), sql = "select rc_id from es_case where rt_id = ?", p As New List(Of Object) From {linkRtId}
+        For i = 0 To paraCount
+            If CInt(para(3, i)) <> 1 Then Continue For
+            Dim f = dba.ExecQuery("select f.id, f.tab_id from es_tmp_field f join es_tmp_table t on t.id = f.tab_id where t.rt_id = ? and f.name = ?", ServerDb.P(linkRtId, para(0, i)))
+            If f.EOF Then Return Fail("The linked template has no field " & CStr(para(0, i)) & ".")
+            sql &= " and rc_id in (select rc_id from T" & CInt(f.Fields(1)) & " where F" & CInt(f.Fields(0)) & " = ?)" : p.Add(para(2, i))
+        Next
+        Dim rs = dba.ExecQuery(sql & " order by rc_id desc limit 1", ServerDb.P(p.ToArray()))
+        linkRcId = If(rs.EOF, "", CStr(rs.Fields(0)))
+        hasTmpAcl = Not GetTmpAcl_withUser(linkRtId, mState.userId, Enum_TmpAcl.Enum_Acl_UseNode)
+        Return True
+    End Function
+
+    ' Whether userId may change the cases of template rtId (acl changes nothing here).
+    Public Function GetTmpAcl_withUser(ByVal rtId As String, ByVal userId As Integer, ByVal acl As Enum_TmpAcl) As Boolean
+        Dim rs = Db().ExecQuery("with " & ESMenu.UserAcl & " select u from ua where rt_id = ?", ServerDb.P(userId, userId, rtId))
+        Return Not rs.EOF AndAlso CInt(rs.Fields(0)) <> 0
+    End Function
+
     ' A new case of template rtId for the session's user: a new book key kk and the template's
     ' local tables; the case gets its id when it is saved. Refused without the right to create.
     Public Function caseNew(ByVal rtId As String, ByRef filter As Object, ByRef rcId As Object, ByRef wiId As Object, ByRef piId As Object, ByRef wftId As Object, ByRef wftName As Object, ByRef kk As Object, ByRef lockFlds As Object, ByRef hideFlds As Object, ByRef changedFlds As Object, ByVal fromLink As Boolean, ByVal linkPara As Object, ByVal userId As Integer, ByRef logoutAfterCommit As Object, ByVal initData As String) As Boolean
@@ -39,7 +64,8 @@ Partial Public Class ESM
 
     ' Opens the case rcId, or the case of the work item wiId: its template, task, and its data in
     ' the local tables under a new kk. An editable open (not isReadOnly, not noLock) locks the
-    ' case for the session; a case another session holds opens read-only.
+    ' case for the session; a case another session holds opens read-only. The user needs the
+    ' right to read the template's cases unless a notice or a link opens the case.
     Public Function CaseOpen(ByVal rcId As String, ByRef wiId As Object, ByRef isReadOnly As Object, ByRef filter As Object, ByRef rtId As Object, ByRef filter2 As Object, ByRef docCreated As Object, ByRef kk As Object, ByRef wftId As Object, ByRef wftName As Object, ByRef piId As Object, ByRef lockFlds As Object, ByRef hideFlds As Object, ByRef changedFlds As Object, ByRef wiTempSaved As Object, ByRef isFirst As Object, ByRef logoutAfterCommit As Object, ByRef saveRetData As Object, ByRef wiReadOnly As Object, ByVal isNoticeOrLink As Boolean, ByVal noLock As Boolean) As Boolean
         Dim dba = Db()
         wftId = 0 : wftName = "" : piId = "" : lockFlds = "" : hideFlds = "" : changedFlds = ""
@@ -52,7 +78,7 @@ Partial Public Class ESM
         Dim c = dba.ExecQuery("select rt_id from es_case where rc_id = ?", ServerDb.P(rcId))
         If c.EOF Then Return Refuse(-3, "The case does not exist.")
         rtId = CStr(c.Fields(0))
-        If Not HasRight(rtId, "r") Then Return Refuse(-2, "No right to read cases of this template.")
+        If Not isNoticeOrLink AndAlso Not HasRight(rtId, "r") Then Return Refuse(-2, "No right to read cases of this template.")
         If Not CBool(isReadOnly) AndAlso Not noLock Then
             If Not dba.ExecQuery("select 1 from es_case_lock where rc_id = ? and ses_id <> ?", ServerDb.P(rcId, mState.sesId)).EOF Then
                 isReadOnly = True
@@ -201,13 +227,9 @@ End Class
 
 Partial Public Class ESACMgr
     ' The user's rights on template rtId: canExport when the user may read its cases, canPrint
-    ' when the template has print settings. False when the user has no right on it at all.
+    ' when the template has print settings.
     Public Function UserTmpAcl(ByVal userId As Integer, ByVal rtId As String, ByRef canExport As Object, ByRef canPrint As Object, ByVal quiet As Boolean) As Boolean
-        Dim rs = Db().ExecQuery("with " & ESMenu.UserAcl & " select r, (select count(*) from es_tmp_print where rt_id = ?) from ua where rt_id = ?", ServerDb.P(userId, userId, rtId, rtId))
-        If rs.EOF Then
-            errNumber = -2 : errDescription = "No right on this template."
-            Return False
-        End If
+        Dim rs = Db().ExecQuery("with " & ESMenu.UserAcl & " select coalesce((select r from ua where rt_id = ?), 0), (select count(*) from es_tmp_print where rt_id = ?)", ServerDb.P(userId, userId, rtId, rtId))
         canExport = CInt(rs.Fields(0)) > 0
         canPrint = CInt(rs.Fields(1)) > 0
         Return True
@@ -232,8 +254,8 @@ Partial Public Class ESxlField
     ' Reads the field's standard values (es_tmp_field_std), link (es_tmp_field_link), and the
     ' condition (es_tmp_field_dyn) that picks one of its standards (es_tmp_field_stdlist) per cell.
     Friend Sub LoadSettings(ByVal dba As IDBAccessor)
-        Dim rs = dba.ExecQuery("select s.std_type, s.std_id, s.std_name, l.link_type, l.link_rt_id, l.link_url, l.link_para, l.link_edit_mode, d.cond from es_tmp_field f left join es_tmp_field_std s on s.fld_id = f.id left join es_tmp_field_link l on l.fld_id = f.id left join es_tmp_field_dyn d on d.fld_id = f.id where f.id = ?", ServerDb.P(Id))
-        If Not IsDBNull(rs.Fields(0)) Then stdType = CInt(rs.Fields(0)) : stdId = CStr(rs.Fields(1)) : stdName = CStr(rs.Fields(2))
+        Dim rs = dba.ExecQuery("select s.std_type, s.std_id, s.std_name, l.link_type, l.link_rt_id, l.link_url, l.link_para, l.link_edit_mode, d.cond, s.multi_sel from es_tmp_field f left join es_tmp_field_std s on s.fld_id = f.id left join es_tmp_field_link l on l.fld_id = f.id left join es_tmp_field_dyn d on d.fld_id = f.id where f.id = ?", ServerDb.P(Id))
+        If Not IsDBNull(rs.Fields(0)) Then stdType = CInt(rs.Fields(0)) : stdId = CStr(rs.Fields(1)) : stdName = CStr(rs.Fields(2)) : multiSelList = CInt(rs.Fields(9)) <> 0
         If Not IsDBNull(rs.Fields(3)) Then linkType = CInt(rs.Fields(3)) : linkRtId = CStr(rs.Fields(4)) : linkUrl = CStr(rs.Fields(5)) : linkPara = CStr(rs.Fields(6)) : linkEditMode = CInt(rs.Fields(7))
         If Not IsDBNull(rs.Fields(8)) Then OpCondSpec = CStr(rs.Fields(8))
         rs = dba.ExecQuery("select no, std_type, std_name, mia from es_tmp_field_stdlist where fld_id = ? order by no", ServerDb.P(Id))

@@ -2,29 +2,16 @@
 ' the base every server object shares (its connection and last error), the lists the library
 ' hands out, and xlFunc's A1 addresses.
 
-' A server object keeps the connection state it was given; members that ask the application
-' server throw NotImplementedException until the server's database stands behind them.
+' A server object keeps the connection state it was given (ESCommon.ServerObject) and the
+' local connection.
 Public MustInherit Class ESServerObject
-    Public errNumber As Integer
-    Public errDescription As String = ""
-    Protected mState As ESCommon.CESType_ConnState
+    Inherits ESCommon.ServerObject
     Protected mLocal As zenvoRia.cConnection
 
     Protected Friend Sub Attach(ByVal state As ESCommon.CESType_ConnState, ByVal localConn As zenvoRia.cConnection)
-        mState = state
         mLocal = localConn
-        errNumber = 0
-        errDescription = ""
+        SetState(state)
     End Sub
-
-    ' The server database of the connection state.
-    Protected Function Db() As ESCommon.IDBAccessor
-        Return ESCommon.ServerDb.Open(mState)
-    End Function
-
-    Protected Shared Function ServerPending() As Exception
-        Return New NotImplementedException("The application server stand-in does not serve this call yet.")
-    End Function
 End Class
 
 ' A list the server fills: 1-based positions, or keys when the index is a String; an absent key

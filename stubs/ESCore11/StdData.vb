@@ -7,20 +7,21 @@ Imports ESCommon
 Partial Public Class ESStdList
     Private mSrc As String
 
-    ' Loads the list named key (by 2) or with id key (by 1): its columns, source and grouping.
+    ' Loads the list named key (by 2) or with id key (by 1): its columns, source and grouping
+    ' (by its group columns, or by the standard tree of a column: GrpType 2).
     Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
         errNumber = 0 : errDescription = ""
         Dim dba = Db()
-        Dim rs = dba.ExecQuery("select id, name, src, has_grp from es_std_list where " & If(by = 2, "name", "id") & " = ?", ServerDb.P(key))
+        Dim rs = dba.ExecQuery("select id, name, src, has_grp, grp_type from es_std_list where " & If(by = 2, "name", "id") & " = ?", ServerDb.P(key))
         If rs.EOF Then
             errNumber = -3 : errDescription = "The standard list does not exist."
             Return False
         End If
         ds.dtId = CInt(rs.Fields(0)) : ds.dtName = CStr(rs.Fields(1)) : ds.dsType = 1
-        mSrc = CStr(rs.Fields(2)) : expSpec = mSrc : hasGrp = CInt(rs.Fields(3)) <> 0
-        rs = dba.ExecQuery("select fld_id, name, disp_name, base_type, hidden, is_grp, is_return_text from es_std_list_fld where list_id = ? order by pos", ServerDb.P(ds.dtId))
+        mSrc = CStr(rs.Fields(2)) : expSpec = mSrc : hasGrp = CInt(rs.Fields(3)) <> 0 : GrpType = CInt(rs.Fields(4))
+        rs = dba.ExecQuery("select fld_id, name, disp_name, base_type, hidden, is_grp, is_return_text, tree_id, tree_fld_id from es_std_list_fld where list_id = ? order by pos", ServerDb.P(ds.dtId))
         Do Until rs.EOF
-            Add(New CESType_ListFld With {.FldId = CInt(rs.Fields(0)), .RealName = CStr(rs.Fields(1)), .FldName = CStr(rs.Fields(1)), .dispName = CStr(rs.Fields(2)), .BaseType = CInt(rs.Fields(3)), .Hidden = CInt(rs.Fields(4)) <> 0, .isGrp = CInt(rs.Fields(5)) <> 0, .isReturnText = CInt(rs.Fields(6)) <> 0})
+            Add(New CESType_ListFld With {.FldId = CInt(rs.Fields(0)), .RealName = CStr(rs.Fields(1)), .FldName = CStr(rs.Fields(1)), .dispName = CStr(rs.Fields(2)), .BaseType = CInt(rs.Fields(3)), .Hidden = CInt(rs.Fields(4)) <> 0, .isGrp = CInt(rs.Fields(5)) <> 0, .isReturnText = CInt(rs.Fields(6)) <> 0, .TreeId = CInt(rs.Fields(7)), .TreeFldId = CInt(rs.Fields(8))})
             rs.moveNext()
         Loop
         Return True
@@ -101,5 +102,26 @@ Partial Public Class ESStdTree
     Public Function Execute(ByVal rtId As String, ByVal kk As String) As IRecordset
         errNumber = 0 : errDescription = ""
         Return Db().ExecQuery("select code, name from " & mSrc & " order by code")
+    End Function
+
+    ' Fills the session's table Tree_<Id> (id, k, v, fk) with the tree's nodes, a node's parent
+    ' being its code cut by the last code length it spans; dataRs gets the nodes. dba and mode
+    ' change nothing here.
+    Public Function CreateLocalData(ByVal localConn As zenvoRia.cConnection, ByVal dba As Object, ByVal mode As Integer, ByRef dataRs As Object) As Boolean
+        localConn.Execute("create table if not exists Tree_" & Id & " (id int not null, k nvarchar(50) not null, v nvarchar(50) not null, fk nvarchar(50) null, flag int default 0 not null, primary key(id))")
+        localConn.Execute("delete from Tree_" & Id)
+        Dim rs = Execute("", ""), i = 0
+        Do Until rs.EOF
+            Dim k = CStr(rs.Fields(0)), n = 0
+            For Each l In codeLen.Split(","c)
+                If n + CInt(l) >= k.Length Then Exit For
+                n += CInt(l)
+            Next
+            i += 1
+            localConn.Execute("insert into Tree_" & Id & " (id, k, v, fk) values (?, ?, ?, ?)", New Object() {i, k, CStr(rs.Fields(1)), k.Substring(0, n)})
+            rs.moveNext()
+        Loop
+        dataRs = Execute("", "")
+        Return True
     End Function
 End Class

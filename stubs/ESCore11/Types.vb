@@ -9,24 +9,6 @@ Partial Public Class ESM
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState, Optional ByVal localConn As zenvoRia.cConnection = Nothing, Optional ByVal mode As Integer = 1)
         Attach(state, localConn)
     End Sub
-    Public Function MarkOpen(ByVal rcId As String, ByVal wiId As String, ByRef continueFor As Object, ByVal force As Boolean, ByVal mode As Integer) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function RepearWorkItem(ByVal wiId As String, ByVal mode As Object, ByVal note As String) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function Undo(ByVal wiId As String, ByVal para1 As Object, ByVal para2 As Object, ByVal mode As Object, ByVal note As String, ByVal quiet As Boolean, ByVal para3 As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function DeleteProc(ByVal wiId As String, ByVal para1 As Object, ByVal para2 As Object) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetLinkCaseRcId(ByVal rcId As String, ByVal para As Object, ByVal paraCount As Integer, ByVal linkRtId As String, ByRef linkRcId As Object, ByRef hasTmpAcl As Object, ByVal linkEditMode As Integer) As Boolean
-        Throw ServerPending()
-    End Function
-    Public Function GetTmpAcl_withUser(ByVal rtId As String, ByVal userId As Integer, ByVal acl As Enum_TmpAcl) As Boolean
-        Throw ServerPending()
-    End Function
     ' The case tables of the session's local database: drop-down lists (case_dd), the cells
     ' they bind to (case_dd_rf) and their values (case_dd_v), the case's pictures and files.
     Public Sub CreateLocalTabs()
@@ -536,9 +518,6 @@ Partial Public Class ESStdTree
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function CreateLocalData(ByVal localConn As zenvoRia.cConnection, ByVal dba As Object, ByVal mode As Integer, ByRef dataRs As Object) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 Public Class ESExpression

@@ -1,5 +1,6 @@
-' Stand-in for ESCore11's work item lists and a case's schedule on the server database
-' (ESCommon.ServerDb): es_work_item with its task, case and locks (es_case_lock).
+' Stand-in for ESCore11's work item lists, their withdrawal, undo and deletion, and a case's
+' schedule on the server database (ESCommon.ServerDb): es_work_item with its task, case and
+' locks (es_case_lock, es_case_fix).
 Imports ESCommon
 
 Partial Public Class ESWorkItems
@@ -48,6 +49,53 @@ Partial Public Class ESM
     Public Function ReleaseWorkItem(ByVal wiId As String) As Boolean
         errNumber = 0 : errDescription = ""
         Db().ExecSql("delete from es_case_lock where wi_id = ?", ServerDb.P(wiId))
+        Return True
+    End Function
+
+    ' Marks case rcId open (lock state 0) before its process is withdrawn: the holds on it go;
+    ' refused while an administrator locked it or another session holds it, unless force.
+    ' wiId, continueFor and mode change nothing here.
+    Public Function MarkOpen(ByVal rcId As String, ByVal wiId As String, ByRef continueFor As Object, ByVal force As Boolean, ByVal mode As Integer) As Boolean
+        errNumber = 0 : errDescription = ""
+        Dim dba = Db()
+        If Not force AndAlso Not dba.ExecQuery("select 1 from es_case_fix where rc_id = ? union all select 1 from es_case_lock where rc_id = ? and ses_id <> ?", ServerDb.P(rcId, rcId, mState.sesId)).EOF Then Return Refuse(-4, "The case is locked or open in another session.")
+        dba.ExecSql("delete from es_case_fix where rc_id = ?", ServerDb.P(rcId))
+        dba.ExecSql("delete from es_case_lock where rc_id = ?", ServerDb.P(rcId))
+        Return True
+    End Function
+
+    ' Repeals work item wiId: it and the work items of its case made after it go, with the holds
+    ' on them; refused when one made after it is done. mode and note change nothing here.
+    Public Function RepearWorkItem(ByVal wiId As String, ByVal mode As Object, ByVal note As String) As Boolean
+        Return DropItems(wiId, True, 0)
+    End Function
+
+    ' Takes work item wiId back to be handled again: it is to do, and the work items of its case
+    ' made after it go, with the holds on them; refused when one made after it is done. The
+    ' other parameters change nothing here.
+    Public Function Undo(ByVal wiId As String, ByVal para1 As Object, ByVal para2 As Object, ByVal mode As Object, ByVal note As String, ByVal quiet As Boolean, ByVal para3 As Object) As Boolean
+        If Not DropItems(wiId, True, 1) Then Return False
+        Db().ExecSql("update es_work_item set state = 0, com_date = null where id = ?", ServerDb.P(wiId))
+        Return True
+    End Function
+
+    ' Deletes the process of work item wiId's case: all its work items and the holds on them.
+    ' para1 and para2 change nothing here.
+    Public Function DeleteProc(ByVal wiId As String, ByVal para1 As Object, ByVal para2 As Object) As Boolean
+        Return DropItems(wiId, False, Integer.MinValue)
+    End Function
+
+    ' Drops the work items of wiId's case from id wiId + after on, with the holds on them;
+    ' refused when wiId does not exist or, with checkNext, when one made after it is done.
+    Private Function DropItems(ByVal wiId As String, ByVal checkNext As Boolean, ByVal after As Integer) As Boolean
+        errNumber = 0 : errDescription = ""
+        Dim dba = Db()
+        Dim rs = dba.ExecQuery("select rc_id, exists (select 1 from es_work_item x where x.rc_id = w.rc_id and x.id > w.id and x.state = 2) from es_work_item w where id = ?", ServerDb.P(wiId))
+        If rs.EOF Then Return Refuse(-3, "The work item does not exist.")
+        If checkNext AndAlso CInt(rs.Fields(1)) <> 0 Then Return Refuse(-5, "The next step of this work item is handled.")
+        Dim items = " in (select id from es_work_item where rc_id = ? and id >= ?)", p = ServerDb.P(rs.Fields(0), CLng(wiId) + after)
+        dba.ExecSql("delete from es_case_lock where wi_id" & items, p)
+        dba.ExecSql("delete from es_work_item where id" & items, p)
         Return True
     End Function
 End Class

@@ -6,15 +6,7 @@ Partial Public Class ESDept
     ' Loads one department, by id (by = 1) or by name (2); False with errDescription when there
     ' is none.
     Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
-        errNumber = 0 : errDescription = ""
-        Dim rs = Db().ExecQuery("select * from es_dept where " & If(by = 2, "name", "id") & " = ?", ServerDb.P(key))
-        If rs.EOF Then
-            errNumber = -1
-            errDescription = "No such department."
-            Return False
-        End If
-        Fill(rs)
-        Return True
+        Return FillOne(AddressOf Fill, "No such department.", "select * from es_dept where " & If(by = 2, "name", "id") & " = ?", key)
     End Function
 
     Friend Sub Fill(ByVal rs As IRecordset)
@@ -42,9 +34,7 @@ Partial Public Class ESDept
             dba.ExecSql("insert into es_dept (name, no, super_id, is_org, is_outer) values (?, ?, ?, ?, ?)", p)
             Id = CInt(dba.ExecQuery("select last_insert_rowid()").Fields(0))
         ElseIf dba.ExecSql("update es_dept set name = ?, no = ?, super_id = ?, is_org = ?, is_outer = ? where id = ?", p) = 0 Then
-            errNumber = -1
-            errDescription = "No such department."
-            Return False
+            Return Fail("No such department.")
         End If
         Return True
     End Function
@@ -57,8 +47,7 @@ Partial Public Class ESDept
     Public Sub SetAdmin(ByVal admin As String, ByVal deptId As Integer)
         errNumber = 0 : errDescription = ""
         If Db().ExecSql("update es_dept set admin = ? where id = ?", ServerDb.P(If(admin, ""), deptId)) > 0 Then Exit Sub
-        errNumber = -1
-        errDescription = "No such department."
+        Fail("No such department.")
     End Sub
 End Class
 
@@ -71,26 +60,21 @@ Partial Public Class ESDepts
     ' superId taken as 0: mode 0 the inner ones, 1 the outer ones, -1 both.
     Public Function GetAll(ByVal mode As Integer, ByVal rootDeptId As Object) As Boolean
         Dim root = CStr(If(rootDeptId, ""))
-        Return Load(Tree & "where ? = -1 or d.is_outer = ? order by t.lvl, d.id", root, root, mode, mode)
+        Return AddRows(AddressOf Dept, Tree & "where ? = -1 or d.is_outer = ? order by t.lvl, d.id", root, root, mode, mode)
     End Function
 
     ' Lists the departments of the comma list deptIds (all when it is empty) in tree order.
     Public Function GetAllInDepts(ByVal deptIds As Object, ByVal para As Object) As Boolean
         Dim ids = CStr(If(deptIds, ""))
-        Return Load(Tree & "where ? = '' or instr(',' || ? || ',', ',' || d.id || ',') > 0 order by t.lvl, d.id", "", "", ids, ids)
+        Return AddRows(AddressOf Dept, Tree & "where ? = '' or instr(',' || ? || ',', ',' || d.id || ',') > 0 order by t.lvl, d.id", "", "", ids, ids)
     End Function
 
-    Private Function Load(ByVal sql As String, ByVal ParamArray values() As Object) As Boolean
-        errNumber = 0 : errDescription = ""
-        Dim rs = Db().ExecQuery(sql, ServerDb.P(values))
-        Do Until rs.EOF
-            Dim d As New ESDept
-            d.conn(mState)
-            d.Fill(rs)
-            If CInt(rs.Fields("lvl")) = 0 Then d.superId = 0
-            Add(d)
-            rs.moveNext()
-        Loop
-        Return True
+    ' The department of a tree row, the root's superId taken as 0.
+    Private Function Dept(ByVal rs As IRecordset) As ESDept
+        Dim d As New ESDept
+        d.conn(mState)
+        d.Fill(rs)
+        If CInt(rs.Fields("lvl")) = 0 Then d.superId = 0
+        Return d
     End Function
 End Class

@@ -3,25 +3,13 @@
 ' log. Connecting stores the state; asking the server throws until the server's database stands
 ' behind it. The stand-in holds no licence.
 
+' A server object keeps the connection state it was given (ESCommon.ServerObject).
 Public MustInherit Class ESServerObject
-    Public errNumber As Integer
-    Public errDescription As String = ""
-    Protected mState As ESCommon.CESType_ConnState
+    Inherits ESCommon.ServerObject
 
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
-        mState = state
-        errNumber = 0
-        errDescription = ""
+        SetState(state)
     End Sub
-
-    ' The server database of the connection state.
-    Protected Function Db() As ESCommon.IDBAccessor
-        Return ESCommon.ServerDb.Open(mState)
-    End Function
-
-    Protected Shared Function ServerPending() As Exception
-        Return New NotImplementedException("The application server stand-in does not serve this call yet.")
-    End Function
 End Class
 
 ' A list the server fills, by 1-based position.
@@ -45,6 +33,18 @@ Public Class ESList(Of T)
     Public Sub Add(ByVal value As T)
         mItems.Add(value)
     End Sub
+
+    ' Clears the last error and adds what item makes of each row the server database gives for
+    ' sql with values.
+    Protected Function AddRows(ByVal item As Func(Of ESCommon.IRecordset, T), ByVal sql As String, ByVal ParamArray values() As Object) As Boolean
+        errNumber = 0 : errDescription = ""
+        Dim rs = Db().ExecQuery(sql, ESCommon.ServerDb.P(values))
+        Do Until rs.EOF
+            Add(item(rs))
+            rs.moveNext()
+        Loop
+        Return True
+    End Function
 
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
         Return mItems.GetEnumerator()

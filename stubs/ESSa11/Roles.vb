@@ -5,15 +5,7 @@ Partial Public Class ESRole
     ' Loads one role, by id (by = 1) or by name (2); False with errDescription when there is
     ' none. withUsers changes nothing here.
     Public Function GetOne(ByVal by As Integer, ByVal key As Object, ByVal withUsers As Boolean) As Boolean
-        errNumber = 0 : errDescription = ""
-        Dim rs = Db().ExecQuery("select id, name, builtin from es_role where " & If(by = 2, "name", "id") & " = ?", ServerDb.P(key))
-        If rs.EOF Then
-            errNumber = -1
-            errDescription = "No such role."
-            Return False
-        End If
-        Fill(rs)
-        Return True
+        Return FillOne(AddressOf Fill, "No such role.", "select id, name, builtin from es_role where " & If(by = 2, "name", "id") & " = ?", key)
     End Function
 
     Friend Sub Fill(ByVal rs As IRecordset)
@@ -31,16 +23,14 @@ Partial Public Class ESRoles
 
     ' Lists the roles of the comma list roleIds; every role when it is empty.
     Public Function GetAllInRoles(ByVal roleIds As Object) As Boolean
-        errNumber = 0 : errDescription = ""
         Dim ids = CStr(If(roleIds, ""))
-        Dim rs = Db().ExecQuery("select id, name, builtin from es_role where ? = '' or instr(',' || ? || ',', ',' || id || ',') > 0 order by id", ServerDb.P(ids, ids))
-        Do Until rs.EOF
-            Dim r As New ESRole
-            r.conn(mState)
-            r.Fill(rs)
-            Add(r)
-            rs.moveNext()
-        Loop
-        Return True
+        Return AddRows(AddressOf Role, "select id, name, builtin from es_role where ? = '' or instr(',' || ? || ',', ',' || id || ',') > 0 order by id", ids, ids)
+    End Function
+
+    Private Function Role(ByVal rs As IRecordset) As ESRole
+        Dim r As New ESRole
+        r.conn(mState)
+        r.Fill(rs)
+        Return r
     End Function
 End Class

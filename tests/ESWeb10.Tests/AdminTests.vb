@@ -16,7 +16,7 @@ Public Class AdminTests
     ' number is refused.
     <Fact>
     Public Sub AddedDepartmentInPickerTree()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Dim u = "sys/sysDept.aspx?superDeptId=1&superDeptName=Head+Office"
         Assert.Contains("window.parent.ReturnDeptsSet(true)", Post(u, jar, "txtNo=07&txtName=Sales&hidSuperId=1&btnOk=OK"))
         Assert.Matches("<a id=""T\d+""[^>]*>Sales</a>", s.Fetch("sys/sysSelectDepts.aspx", jar))
@@ -26,7 +26,7 @@ Public Class AdminTests
     ' The administrator checked in sysDeptAdmin is checked when the page opens again.
     <Fact>
     Public Sub DepartmentAdministratorSet()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Dim u = "sys/sysDeptAdmin.aspx?deptId=1&deptName=Head+Office"
         Assert.DoesNotContain("checked", Regex.Match(s.Fetch(u, jar), "<input[^>]*chkUser[^>]*>").Value)
         Assert.Contains("window.parent.AfterDeptAdmin()", Post(u, jar, "grd$ctl01$chkUser=on&btnOk=OK"))
@@ -36,14 +36,14 @@ Public Class AdminTests
     ' OK hands the ids of the checked members to the parent window.
     <Fact>
     Public Sub CheckedRoleMembersReachParent()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Assert.Contains("window.parent.AfterRoleUser('2')", Post("sys/sysRoleUser.aspx?roleId=2&roleName=Staff", jar, "grd$ctl02$chkUser=on&btnOk=OK"))
     End Sub
 
     ' The rights rows posted through linkSave replace the template's rights and are shown again.
     <Fact>
     Public Sub TemplateRightsSavedThroughLinkSave()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Dim u = "sys/sysTmpAuth.aspx?rtId=1&rtName=Expense+claim"
         Dim rows = "Role|Staff|0|||true|true|true|true|true|false|true|false|0|0|0|0|||1|2|0||||0" & vbLf &
                    "User|User One|1|1|Head Office|true|false|false|false|true|true|false|false|1|0|0|0|||0|2|0||||1"
@@ -56,7 +56,7 @@ Public Class AdminTests
     ' Designers are saved only with one who has read, write and map; then all four are checked.
     <Fact>
     Public Sub DesignersSetAndReadBack()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Dim u = "sys/sysTmpDesigner.aspx?rtId=1&rtName=Expense+claim"
         Assert.Contains("Give at least one designer", Post(u, jar, "grd$ctl01$chkRead=on&grd$ctl01$chkWrite=on&btnOk=OK"))
         Assert.Contains("window.parent.closeAcl()", Post(u, jar, "grd$ctl01$chkRead=on&grd$ctl01$chkWrite=on&grd$ctl01$chkMap=on&btnOk=OK"))
@@ -66,7 +66,7 @@ Public Class AdminTests
     ' A link saved for the Administrators role is listed in admin's navigation tree.
     <Fact>
     Public Sub OuterLinkSavedAndListed()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Assert.Contains("IsAddNextRecord()", Post("sys/DefinedUrl.aspx?sType=AddRs", jar, "txtUrlName=Intranet&txtUrlPath=intra.example%2F&cboIsView=Yes&cboIsOpen=No&hidRoleIds=1&hidRoles=1%7CAdministrators&hidDepts=%7C&btnSave=Save"))
         Assert.Contains(">Intranet</a>", s.Fetch("Main/left_begin.aspx", jar))
     End Sub
@@ -83,7 +83,7 @@ Public Class AdminTests
         Assert.Contains("Your registration was sent.", Post(u, jar, "txtName=Cy+Po&txtLogin=cy&btnSubmit=Submit"))
         Assert.Contains("alert('Enter your name.')", Post(u, jar, "txtName=&txtLogin=dd&btnSubmit=Submit"))
         Assert.Contains("The login name cy is taken.", Post(u, jar, "txtName=Cy+Two&txtLogin=cy&btnSubmit=Submit"))
-        jar = SignIn()
+        jar = s.SignIn()
         Dim dept1 = s.Fetch("Appfunc/SelGrid.aspx?u=1&p=Dept", jar), dept0 = s.Fetch("Appfunc/SelGrid.aspx?u=0&p=Dept", jar)
         Assert.Contains(">Ann Lee</option>", dept1)
         Assert.Contains(">Cy Po</option>", dept0)
@@ -92,7 +92,7 @@ Public Class AdminTests
     ' The template pages: the class tree, the templates of class 1, the picker of templates.
     <Fact>
     Public Sub TemplatesByClass()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Assert.Contains("<a id=""T1""", s.Fetch("sys/sysTmpSet.aspx", jar))
         Assert.Matches(">EC01</td><td[^>]*>Expense claim</td><td[^>]*>Forms<", s.Fetch("sys/sysShowTmpList.aspx?n=T1", jar))
         Assert.Contains("<a id=""1""", s.Fetch("Appfunc/ShowRt.aspx", jar))
@@ -102,18 +102,12 @@ Public Class AdminTests
     ' user pickers show the department tree.
     <Fact>
     Public Sub Pickers()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Assert.Matches("id=""lstSelRoles"">\s*<option value=""2"">Staff<", s.Fetch("Appfunc/ShowSelectRoles.aspx?Ids=2", jar))
         Assert.Matches("id=""lstUsers"">\s*<option value=""2"">User One</option>\s*</select>", s.Fetch("Appfunc/SelGrid.aspx?u=3&p=Role", jar))
         Assert.Contains(">Head Office</a>", s.Fetch("Appfunc/selUser1.aspx", jar))
         Assert.Contains(">Head Office</a>", s.Fetch("sys/sysUsersSet.aspx", jar))
     End Sub
-
-    Private Function SignIn() As CookieContainer
-        Dim jar As New CookieContainer
-        Assert.Equal("signed in", s.Fetch("testSignIn.aspx?u=admin&p=admin", jar))
-        Return jar
-    End Function
 
     ' Posts fields back to the page at url as the page's own form, with the hidden state the
     ' fields do not set.

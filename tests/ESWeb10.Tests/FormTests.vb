@@ -8,11 +8,11 @@ Imports Xunit
 Public Class FormTests
     Implements IClassFixture(Of SiteFixture)
     Private ReadOnly s As SiteFixture
-    Private ReadOnly jar As New CookieContainer
+    Private ReadOnly jar As CookieContainer
 
     Public Sub New(ByVal f As SiteFixture)
         s = f
-        Assert.Equal("signed in", s.Fetch("testSignIn.aspx?u=admin&p=admin", jar))
+        jar = s.SignIn()
     End Sub
 
     ' Opens a new case of template 1 for editing; returns the page and the book key.
@@ -99,6 +99,34 @@ Public Class FormTests
         Assert.Contains("<td>T02</td><td>Hotel</td><td>Trips</td>", r)
     End Sub
 
+    ' Item takes several expense types: its pick list offers a check box on each row and all.
+    <Fact>
+    Public Sub PopupListOffersMultiSelect()
+        Dim k As String = Nothing
+        NewCase(k)
+        Dim page = s.Fetch("Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Expense%20types&paras=", jar)
+        Assert.Contains("<input type='checkbox' id='chkAll'/>", page)
+        Assert.Contains("initDtGrid('dtGrid',0,true);", page)
+    End Sub
+
+    ' The Staff list, grouped by the cost-center tree, shows it; a page size below 16 counts as
+    ' 16, so page 2 holds the last four of twenty people; the node Help desk keeps its five.
+    <Fact>
+    Public Sub PopupListPagesAndGroupsByTree()
+        Dim k As String = Nothing
+        NewCase(k)
+        Dim url = "Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Staff&paras="
+        Dim page = s.Fetch(url, jar)
+        Assert.Matches("(?s)>Sales</.*>Sales North</.*>Sales South</.*>Service</.*>Help desk</", page)
+        Dim r = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=btnNext&txtPageSize=5"))
+        Assert.Contains("<td>S17</td><td>Person 17</td><td>0101</td>", r)
+        Assert.DoesNotContain("<td>S16</td>", r)
+        Assert.Contains("Page <span id=""lblCurPage"">2</span>", r)
+        r = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_1_0"))
+        Assert.Contains("Records: <span id=""lblRecordNum"">5</span>", r)
+        Assert.Contains("<td>S20</td><td>Person 20</td><td>0201</td>", r)
+    End Sub
+
     ' The Description cell's pick tree fills the session's Tree_1 from the standard tree and
     ' shows its nodes under their parents (codes cut by the lengths "2,2").
     <Fact>
@@ -139,6 +167,16 @@ Public Class FormTests
         Assert.False(IO.File.Exists(IO.Path.Combine(s.Site, "chart", "p7_dot.gif")))
     End Sub
 
+    ' insertPic offers its picture field to the signed-in session; without one it reports that
+    ' the session has ended.
+    <Fact>
+    Public Sub InsertPicNeedsSession()
+        Dim page = s.Fetch("Appfunc/insertPic.aspx", jar)
+        Assert.Contains("<input name=""myFile"" id=""myFile"" type=""file"" />", page)
+        Assert.DoesNotContain("errNumber=3859", page)
+        Assert.Contains("errNumber=3859", s.Fetch("Appfunc/insertPic.aspx"))
+    End Sub
+
     ' The fingerprint data of a cell are the users holding templates, with their templates.
     <Fact>
     Public Sub FpMatchDataListsUsersWithTemplates()
@@ -173,6 +211,17 @@ Public Class FormTests
         Using rs = rq.GetResponse()
             Assert.Equal("https://www.example.com/find?item=Travel", rs.Headers("Location"))
         End Using
+    End Sub
+
+    ' Description's link opens the saved claim whose Item is the row's Description, read-only;
+    ' with no such claim the window closes.
+    <Fact>
+    Public Sub OpenLinkOpensLinkedCase()
+        Dim k As String = Nothing
+        NewCase(k)
+        Dim open = Function(v As String) s.Fetch("RequestUrl/openLink.aspx?k=" & k & "&fld=6&r=8&c=2&v=" & WebUtility.UrlEncode("[{""t"":0,""r"":8,""c"":2,""v"":""" & v & """}]"), jar)
+        Assert.Contains("<td x=""3"" y=""2"" s=""-1"" fid=""2"" bt=""1"">12.5</td>", open("Travel"))
+        Assert.Contains("window.close()", open("Taxi"))
     End Sub
 
     ' The form's chart of the Details rows is drawn when the page opens, and drawn again by

@@ -21,7 +21,7 @@ Public Class ListTests
     ' with the case and the work item.
     <Fact>
     Public Sub TodoListOpensWorkItem()
-        Dim jar = SignIn("admin")
+        Dim jar = s.SignIn("admin")
         Dim html = s.Fetch("Main/todolist.aspx", jar)
         Assert.Contains(">Expense claim 1<", html)
         Assert.Contains("Appfunc/main.aspx?repref=&rcId=1&wiId=1&", Post("Main/todolist.aspx", jar, html, "Handle"))
@@ -30,7 +30,7 @@ Public Class ListTests
     ' user2's work item that a session holds is in progress; withdrawing it empties the list.
     <Fact>
     Public Sub DoingWithdrawsItem()
-        Dim jar = SignIn("user2")
+        Dim jar = s.SignIn("user2")
         Dim html = s.Fetch("Appfunc/doing.aspx", jar)
         Assert.Contains(">Expense claim 3<", html)
         html = Post("Appfunc/doing.aspx", jar, html, "Withdraw", "dbGrid1")
@@ -41,7 +41,7 @@ Public Class ListTests
     ' The done list within January 2026 holds the item done on the 15th, not that of June 2025.
     <Fact>
     Public Sub DoneListByDates()
-        Dim jar = SignIn("user2")
+        Dim jar = s.SignIn("user2")
         Dim html = s.Fetch("Appfunc/haveDone.aspx", jar)
         Assert.Contains("2025-06-01 09:00:00", html)
         html = s.Fetch("Appfunc/DoWiCond.aspx", jar)
@@ -54,7 +54,7 @@ Public Class ListTests
     ' deleted.
     <Fact>
     Public Sub DataQueryDeletesCase()
-        Dim jar = SignIn("admin")
+        Dim jar = s.SignIn("admin")
         s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
         Dim html = s.Fetch("Appfunc/dataQuery.aspx", jar)
         Assert.Contains(">Travel<", html)
@@ -67,7 +67,7 @@ Public Class ListTests
     ' A condition on Item from the condition page narrows the case list to Travel.
     <Fact>
     Public Sub ConditionNarrowsCases()
-        Dim jar = SignIn("admin")
+        Dim jar = s.SignIn("admin")
         s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
         Dim html = s.Fetch("Appfunc/dataCond.aspx?aepUrl=../Appfunc/dataQuery.aspx", jar)
         Assert.Contains(">Item<", html)
@@ -79,7 +79,7 @@ Public Class ListTests
     ' The view "Expense items" of the role Viewers lists Item and Total of the cases.
     <Fact>
     Public Sub ViewListsRows()
-        Dim html = s.Fetch("Appfunc/view.aspx?repref=1&name=Expense%20items", SignIn("user2"))
+        Dim html = s.Fetch("Appfunc/view.aspx?repref=1&name=Expense%20items", s.SignIn("user2"))
         Assert.Matches(">Travel</td><td[^>]*>50<", html)
         Assert.Matches(">Meals</td><td[^>]*>30<", html)
     End Sub
@@ -87,16 +87,9 @@ Public Class ListTests
     ' A message sent to admin shows in the poll of one session, and not again in another's.
     <Fact>
     Public Sub NewMessageShownOnce()
-        Dim a = SignIn("admin"), b = SignIn("admin")
+        Dim a = s.SignIn("admin"), b = s.SignIn("admin")
         Dim pa = s.Fetch("Appfunc/currentMsg.aspx", a), pb = s.Fetch("Appfunc/currentMsg.aspx", b)
-        Dim cfg As New Xml.XmlDocument
-        cfg.Load(Path.Combine(s.Site, "Web.config"))
-        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(s.Site, cfg.SelectSingleNode("//appSettings/add[@key='DB']/@value").Value))
-            cn.Open()
-            Dim cmd = cn.CreateCommand()
-            cmd.CommandText = "insert into es_msg (user_id, from_uid, content) values (1, 2, 'Please check')"
-            cmd.ExecuteNonQuery()
-        End Using
+        Exec("insert into es_msg (user_id, from_uid, content) values (1, 2, 'Please check')")
         Thread.Sleep(61000)
         Assert.Contains("popmsg(""You have [1] new messages"",""User&nbsp;One:&nbsp;Please&nbsp;check"")", s.Fetch("Appfunc/currentMsg.aspx", a, Hidden(pa)))
         Assert.DoesNotContain("popmsg(", s.Fetch("Appfunc/currentMsg.aspx", b, Hidden(pb)))
@@ -114,10 +107,38 @@ Public Class ListTests
         Assert.Contains("The&nbspoffice&nbspis&nbspclosed", html)
     End Sub
 
+    ' A visitor opens the case of the notice "Claim to approve" from the notice list.
+    <Fact>
+    Public Sub NoticeOpensCase()
+        Dim html = s.Fetch("Appfunc/notice1.aspx?" & Regex.Match(s.Fetch("Appfunc/noticeList.aspx"), "notice1\.aspx\?([^']*)'[^>]*>Claim to approve<").Groups(1).Value)
+        Assert.Contains(">Travel<", html)
+        Assert.DoesNotContain("showError", html)
+    End Sub
+
+    ' admin withdraws from the to-do list the process he started on case 8.
+    <Fact>
+    Public Sub TodoListWithdrawsStart()
+        Exec("insert into es_case (rc_id, rt_id, fill_uid) values (8, 1, 1); insert into es_work_item (id, rc_id, rt_id, task_id, user_id) values (8, 8, 1, 1, 1)")
+        Dim jar = s.SignIn("admin")
+        Dim html = s.Fetch("Main/todolist.aspx", jar)
+        Assert.Contains(">Expense claim 8<", html)
+        Assert.DoesNotContain(">Expense claim 8<", Post("Main/todolist.aspx", jar, html, "Delete"))
+    End Sub
+
+    ' Undo on the first row of admin's done list (the selected row of the postback) makes that
+    ' work item one to do again.
+    <Fact>
+    Public Sub DoneListUndoesFirstRow()
+        Exec("insert into es_case (rc_id, rt_id, fill_uid) values (9, 1, 3); insert into es_work_item (id, rc_id, rt_id, task_id, user_id, state, com_date) values (9, 9, 1, 1, 1, 2, '2026-01-20 10:00:00')")
+        Dim jar = s.SignIn("admin")
+        Post("Appfunc/haveDone.aspx", jar, s.Fetch("Appfunc/haveDone.aspx", jar), "Undo")
+        Assert.Contains(">Expense claim 9<", s.Fetch("Main/todolist.aspx", jar))
+    End Sub
+
     ' Today's log of admin holds the sign-ins.
     <Fact>
     Public Sub LogListsSignIns()
-        Dim jar = SignIn("admin")
+        Dim jar = s.SignIn("admin")
         Dim html = s.Fetch("Appfunc/log.aspx?type=1", jar)
         Assert.True(CInt(Regex.Match(html, "id=""lblRecordNum"">(\d+)<").Groups(1).Value) > 0)
         Assert.Contains(">Administrator<", html)
@@ -126,7 +147,7 @@ Public Class ListTests
     ' user2's 25 log entries of February 2026 take two pages of 20; the second holds the oldest 5.
     <Fact>
     Public Sub LogSecondPage()
-        Dim jar = SignIn("admin")
+        Dim jar = s.SignIn("admin")
         Dim html = s.Fetch("Appfunc/log.aspx?type=5&operator=3&startdate=2%2F1%2F2026&enddate=2%2F28%2F2026", jar)
         Assert.Contains(">Entry 25<", html)
         Assert.DoesNotContain(">Entry 5<", html)
@@ -136,11 +157,17 @@ Public Class ListTests
         Assert.DoesNotContain(">Entry 6<", html)
     End Sub
 
-    Private Function SignIn(ByVal user As String) As CookieContainer
-        Dim jar As New CookieContainer
-        Assert.Equal("signed in", s.Fetch("testSignIn.aspx?u=" & user & "&p=" & user, jar))
-        Return jar
-    End Function
+    ' Runs sql on the site's server database.
+    Private Sub Exec(ByVal sql As String)
+        Dim cfg As New Xml.XmlDocument
+        cfg.Load(Path.Combine(s.Site, "Web.config"))
+        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(s.Site, cfg.SelectSingleNode("//appSettings/add[@key='DB']/@value").Value))
+            cn.Open()
+            Dim cmd = cn.CreateCommand()
+            cmd.CommandText = sql
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
 
     ' The page's hidden state fields as form data.
     Private Shared Function Hidden(ByVal html As String) As String

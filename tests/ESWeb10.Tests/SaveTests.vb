@@ -8,11 +8,11 @@ Imports Xunit
 Public Class SaveTests
     Implements IClassFixture(Of SiteFixture)
     Private ReadOnly s As SiteFixture
-    Private ReadOnly jar As New CookieContainer
+    Private ReadOnly jar As CookieContainer
 
     Public Sub New(ByVal f As SiteFixture)
         s = f
-        Assert.Equal("signed in", s.Fetch("testSignIn.aspx?u=admin&p=admin", jar))
+        jar = s.SignIn()
     End Sub
 
     ' Opens the form at url; returns the book key and the form's save dialog (Appfunc/…).
@@ -103,8 +103,7 @@ Public Class SaveTests
         Assert.Contains("parent.handleSaveResponse(", s.Fetch(saveUrl, jar, Hidden(dialog) & "&" & user & "=3&__EVENTTARGET=btnSave&__EVENTARGUMENT="))
         Assert.Equal(2L, Scalar("select state from es_work_item where id = 1"))
         Dim wiId = Scalar("select id from es_work_item where rc_id = 1 and task_id = 2 and user_id = 3 and state = 0")
-        Dim user2 As New CookieContainer
-        s.Fetch("testSignIn.aspx?u=user2&p=user2", user2)
+        Dim user2 = s.SignIn("user2")
         Handle(user2, wiId, saveUrl)
         Assert.Contains("parent.handleSaveResponse(", s.Fetch(saveUrl & "&submit=btnUntreadWi", user2))
         Assert.Equal(1L, Scalar("select count(*) from es_work_item where rc_id = 1 and task_id = 1 and user_id = 1 and state = 0"))
@@ -138,8 +137,7 @@ Public Class SaveTests
         End Using
         Dim url = Member(s.Fetch("RequestUrl/getDloadRtUrl.aspx?sTid=1", jar), "sRturl")
         Assert.Equal(IO.File.ReadAllBytes(file), IO.File.ReadAllBytes(IO.Path.Combine(s.Site, url.Substring(3))))
-        Dim viewer As New CookieContainer
-        s.Fetch("testSignIn.aspx?u=user2&p=user2", viewer)
+        Dim viewer = s.SignIn("user2")
         s.Fetch("Appfunc/view.aspx?repref=1&name=Expense%20items", viewer)
         r = s.Fetch("RequestUrl/getExportViewUrl.aspx?exportAll=true&sPath=" & WebUtility.UrlEncode("C:\views"), viewer)
         Dim lines = IO.File.ReadAllLines(IO.Path.Combine(s.Site, "chart", Member(r, "sFileName")))

@@ -78,6 +78,13 @@ Public Class SiteFixture
         End Try
     End Function
 
+    ' A new session signed in by the test page as user, whose password is the same.
+    Public Function SignIn(Optional ByVal user As String = "admin") As CookieContainer
+        Dim jar As New CookieContainer
+        Xunit.Assert.Equal("signed in", Fetch("testSignIn.aspx?u=" & user & "&p=" & user, jar))
+        Return jar
+    End Function
+
     ' The server database's sessions of the user userId that are not ended.
     Public Function OpenSessions(ByVal userId As Integer) As Long
         Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & mDb & ";Read Only=True")

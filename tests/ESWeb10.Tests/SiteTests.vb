@@ -54,7 +54,7 @@ Public Class SiteTests
     ' licence figures, and both navigation trees list the to-do item and the seeded template.
     <Fact>
     Public Sub FramesOfSignedInSession()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Assert.Contains("<title>Welcome, [Administrator]</title>", s.Fetch("Main/frameset.aspx", jar))
         Dim head = s.Fetch("Main/head.aspx", jar)
         Assert.Contains("Unknown Edition", head)
@@ -68,16 +68,10 @@ Public Class SiteTests
     ' Sign out ends the server's session and the site's.
     <Fact>
     Public Sub SignOutEndsSession()
-        Dim jar = SignIn()
+        Dim jar = s.SignIn()
         Dim open = s.OpenSessions(1)
         s.Fetch("RequestUrl/leave.aspx", jar, "useBy=checkout")
         Assert.Equal(open - 1, s.OpenSessions(1))
         Assert.Contains("Welcome, []", s.Fetch("Main/frameset.aspx", jar))
     End Sub
-
-    Private Function SignIn() As CookieContainer
-        Dim jar As New CookieContainer
-        Assert.Equal("signed in", s.Fetch("testSignIn.aspx?u=admin&p=admin", jar))
-        Return jar
-    End Function
 End Class

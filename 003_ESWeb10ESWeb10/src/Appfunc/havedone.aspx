@@ -17,7 +17,7 @@
 <asp:HyperLinkColumn Text="proc" Target="_blank" DataNavigateUrlFormatString="../Appfunc/ProcStateTree.aspx?wiId={0}" />
 <asp:ButtonColumn CommandName="openLnk" Text="openLnk" />
 <asp:ButtonColumn CommandName="redo" Text="redo" />
-<asp:ButtonColumn CommandName="delProc" Text="delProc" />
+<asp:ButtonColumn CommandName="undo" Text="undo" />
 <asp:ButtonColumn CommandName="delete" Text="delete" />
 </Columns>
 </asp:DataGrid>

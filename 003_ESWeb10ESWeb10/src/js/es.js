@@ -6,24 +6,11 @@ ES.parse = function (text) {
     try { return (new Function('return (' + text + ');'))(); }
     catch (e) { return (new Function('return (' + (new Function('return "' + text + '";'))() + ');'))(); }
 };
-// POSTs fields (an object) to url with the xh-id header the endpoints echo; cb(reply object).
-ES.post = function (url, fields, cb) {
-    var x = new XMLHttpRequest(), body = [];
-    for (var k in fields) body.push(encodeURIComponent(k) + '=' + encodeURIComponent(fields[k]));
-    x.open('POST', url, true);
-    x.setRequestHeader('Content-Type', 'application/x-www-form-urlencoded');
-    x.setRequestHeader('xh-id', String(++ES.reqNo));
-    x.onreadystatechange = function () {
-        if (x.readyState != 4) return;
-        var r;
-        try { r = ES.parse(x.responseText); } catch (e) { r = { isOk: false, errMsg: x.responseText }; }
-        cb(r);
-    };
-    x.send(body.join('&'));
-};
-ES.get = function (url, cb) {
+// Sends a request to url with the xh-id header the endpoints echo; cb(reply object).
+ES.send = function (method, url, type, body, cb) {
     var x = new XMLHttpRequest();
-    x.open('GET', url, true);
+    x.open(method, url, true);
+    if (type) x.setRequestHeader('Content-Type', type);
     x.setRequestHeader('xh-id', String(++ES.reqNo));
     x.onreadystatechange = function () {
         if (x.readyState != 4) return;
@@ -31,8 +18,15 @@ ES.get = function (url, cb) {
         try { r = ES.parse(x.responseText); } catch (e) { r = { isOk: false, errMsg: x.responseText }; }
         cb(r);
     };
-    x.send(null);
+    x.send(body);
 };
+// POSTs fields (an object) to url; cb(reply object).
+ES.post = function (url, fields, cb) {
+    var body = [];
+    for (var k in fields) body.push(encodeURIComponent(k) + '=' + encodeURIComponent(fields[k]));
+    ES.send('POST', url, 'application/x-www-form-urlencoded', body.join('&'), cb);
+};
+ES.get = function (url, cb) { ES.send('GET', url, null, null, cb); };
 ES.byId = function (id) { return document.getElementById(id); };
 // Hides the waiting notice a parent frame shows while a child page works.
 ES.hidWaiting = function () { var w = ES.byId('esWaiting'); if (w) w.style.display = 'none'; };

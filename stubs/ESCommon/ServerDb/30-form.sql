@@ -9,8 +9,9 @@ CREATE TABLE es_tmp_prop (rt_id INTEGER PRIMARY KEY, make_web INTEGER NOT NULL D
   prompt_print INTEGER NOT NULL DEFAULT 0, prompt_next INTEGER NOT NULL DEFAULT 0, no_save_no_print INTEGER NOT NULL DEFAULT 0, web_fillable INTEGER NOT NULL DEFAULT 1);
 CREATE TABLE es_tmp_css (rt_id INTEGER PRIMARY KEY, xml TEXT NOT NULL);
 CREATE TABLE es_tmp_print (rt_id INTEGER PRIMARY KEY, xml TEXT NOT NULL);
--- A field's standard values: std_type 3 a drop-down, 4 a tree, 5 a list; std_id names es_std_list or es_std_tree.
-CREATE TABLE es_tmp_field_std (fld_id INTEGER PRIMARY KEY, std_type INTEGER NOT NULL, std_id INTEGER NOT NULL, std_name TEXT NOT NULL DEFAULT '', mia INTEGER NOT NULL DEFAULT 0);
+-- A field's standard values: std_type 3 a drop-down, 4 a tree, 5 a list; std_id names es_std_list or es_std_tree;
+-- multi_sel 1 lets several rows of a list be picked.
+CREATE TABLE es_tmp_field_std (fld_id INTEGER PRIMARY KEY, std_type INTEGER NOT NULL, std_id INTEGER NOT NULL, std_name TEXT NOT NULL DEFAULT '', mia INTEGER NOT NULL DEFAULT 0, multi_sel INTEGER NOT NULL DEFAULT 0);
 -- A rule of a template: op the comma list of when it runs (7 chosen by the user), app_menu 1 to
 -- show it in the menu, wft_id 0 for every task; it fills the fields data_flds of the table
 -- dest_tab (local names) with the rows of the server query src_sql, whose ? take the book's
@@ -31,10 +32,13 @@ INSERT INTO es_tmp_table (id, rt_id, sheet_id, name, style) VALUES (2, 1, 1, 'De
 INSERT INTO es_tmp_field (id, tab_id, name, base_type, r, c, r2) VALUES (5, 2, 'Date', 2, 8, 1, 9), (6, 2, 'Description', 2, 8, 2, 9), (7, 2, 'Amount', 1, 8, 3, 9);
 CREATE TABLE T2 (rc_id INTEGER NOT NULL, rn INTEGER NOT NULL DEFAULT 1, F5 TEXT, F6 TEXT, F7 REAL, PRIMARY KEY (rc_id, rn));
 INSERT INTO T2 (rc_id, rn, F5, F6, F7) VALUES (1, 1, '2026-01-05', 'Train', 30), (1, 2, '2026-01-06', 'Taxi', 20), (1, 3, '2026-01-07', 'Bus', 2.5);
--- Standard lists: the rows of server table src, shown by the columns es_std_list_fld names.
-CREATE TABLE es_std_list (id INTEGER PRIMARY KEY, name TEXT NOT NULL UNIQUE, src TEXT NOT NULL, has_grp INTEGER NOT NULL DEFAULT 0);
+-- Standard lists: the rows of server table src, shown by the columns es_std_list_fld names;
+-- grouped by its is_grp columns (has_grp) or, grp_type 2, by the standard tree tree_id of a
+-- column, whose nodes' codes (tree_fld_id not 0) or names it holds.
+CREATE TABLE es_std_list (id INTEGER PRIMARY KEY, name TEXT NOT NULL UNIQUE, src TEXT NOT NULL, has_grp INTEGER NOT NULL DEFAULT 0, grp_type INTEGER NOT NULL DEFAULT 0);
 CREATE TABLE es_std_list_fld (list_id INTEGER NOT NULL, pos INTEGER NOT NULL, fld_id INTEGER NOT NULL, name TEXT NOT NULL, disp_name TEXT NOT NULL,
-  base_type INTEGER NOT NULL DEFAULT 2, hidden INTEGER NOT NULL DEFAULT 0, is_grp INTEGER NOT NULL DEFAULT 0, is_return_text INTEGER NOT NULL DEFAULT 0, PRIMARY KEY (list_id, pos));
+  base_type INTEGER NOT NULL DEFAULT 2, hidden INTEGER NOT NULL DEFAULT 0, is_grp INTEGER NOT NULL DEFAULT 0, is_return_text INTEGER NOT NULL DEFAULT 0,
+  tree_id INTEGER NOT NULL DEFAULT 0, tree_fld_id INTEGER NOT NULL DEFAULT 0, PRIMARY KEY (list_id, pos));
 -- Standard trees: the (code, name) rows of src; a code's parent is the code cut by the last of
 -- the code lengths it spans ("2,2": 01 heads 0101).
 CREATE TABLE es_std_tree (id INTEGER PRIMARY KEY, name TEXT NOT NULL UNIQUE, src TEXT NOT NULL, code_len TEXT NOT NULL, leaf_only INTEGER NOT NULL DEFAULT 0, multi_select INTEGER NOT NULL DEFAULT 0);
@@ -47,7 +51,14 @@ INSERT INTO es_std_list_fld (list_id, pos, fld_id, name, disp_name, is_grp, is_r
 INSERT INTO std_expense_type (code, name, grp, rate) VALUES ('T01', 'Travel', 'Trips', 40), ('T02', 'Hotel', 'Trips', 90), ('T03', 'Meals', 'Trips', 25), ('O01', 'Office supplies', 'Office', 15), ('O02', 'Postage', 'Office', 5);
 INSERT INTO es_std_tree (id, name, src, code_len) VALUES (1, 'Cost centers', 'std_cost_center', '2,2');
 INSERT INTO std_cost_center (code, name) VALUES ('01', 'Sales'), ('0101', 'Sales North'), ('0102', 'Sales South'), ('02', 'Service'), ('0201', 'Help desk');
-INSERT INTO es_tmp_field_std (fld_id, std_type, std_id, std_name) VALUES (1, 5, 1, 'Expense types'), (6, 4, 1, 'Cost centers');
+INSERT INTO es_tmp_field_std (fld_id, std_type, std_id, std_name, multi_sel) VALUES (1, 5, 1, 'Expense types', 1), (6, 4, 1, 'Cost centers', 0);
+-- The list "Staff", twenty people grouped by the cost-center tree through their center's code.
+CREATE TABLE std_staff (code TEXT PRIMARY KEY, name TEXT NOT NULL, center TEXT NOT NULL);
+INSERT INTO es_std_list (id, name, src, grp_type) VALUES (2, 'Staff', 'std_staff', 2);
+INSERT INTO es_std_list_fld (list_id, pos, fld_id, name, disp_name, is_return_text, tree_id, tree_fld_id) VALUES
+  (2, 1, 1, 'code', 'Code', 0, 0, 0), (2, 2, 2, 'name', 'Name', 1, 0, 0), (2, 3, 3, 'center', 'Center', 0, 1, 1);
+WITH RECURSIVE n(i) AS (SELECT 1 UNION ALL SELECT i + 1 FROM n WHERE i < 20)
+  INSERT INTO std_staff (code, name, center) SELECT printf('S%02d', i), 'Person ' || i, CASE i % 4 WHEN 0 THEN '0201' WHEN 1 THEN '0101' ELSE '0102' END FROM n;
 -- Pictures of saved cases (no, the picture's number) and users' fingerprint templates (base64).
 CREATE TABLE es_case_pic (no TEXT PRIMARY KEY, rc_id INTEGER NOT NULL, name TEXT NOT NULL DEFAULT '', type TEXT NOT NULL DEFAULT '', data BLOB NOT NULL);
 CREATE TABLE es_user_fp (user_id INTEGER PRIMARY KEY, tmpl TEXT NOT NULL);
@@ -61,6 +72,8 @@ INSERT INTO es_rule (id, rt_id, name, app_menu, dest_tab, data_flds, src_sql, pa
 CREATE TABLE es_tmp_field_link (fld_id INTEGER PRIMARY KEY, link_type INTEGER NOT NULL, link_rt_id TEXT NOT NULL DEFAULT '', link_url TEXT NOT NULL DEFAULT '',
   link_para TEXT NOT NULL DEFAULT '', link_edit_mode INTEGER NOT NULL DEFAULT 0);
 INSERT INTO es_tmp_field_link (fld_id, link_type, link_url, link_para) VALUES (1, 2, 'https://www.example.com/find', 'item=1');
+-- Description opens, read-only, the claim whose Item is the row's Description.
+INSERT INTO es_tmp_field_link (fld_id, link_type, link_rt_id, link_para) VALUES (6, 1, '1', 'Item=6');
 -- A field whose standard is picked per cell: cond (<cond tabs params>server query</cond>, its ?
 -- taking the book's values of the fields params of the tables tabs) gives the no of one of the
 -- field's standards in es_tmp_field_stdlist (std_type on ESCore11's scale: 4 a tree, 5 a list).
