@@ -65,6 +65,17 @@ Public Class SiteTests
         Next
     End Sub
 
+    ' The trees' branches: a template's groups are the Item values of its cases, and of the cases
+    ' waiting at a task for the task's branch.
+    <Fact>
+    Public Sub TemplateGroupsByTask()
+        Dim jar = s.SignIn()
+        Dim all = s.Fetch("RequestUrl/getTreeGrp.aspx?flag=0&rtId=1&url=main.aspx", jar)
+        Assert.Contains("Text=""Hotel""", all)
+        Assert.Contains("Text=""Travel""", all)
+        Assert.Equal("<TREENODES><TREENODE Text=""Travel"" NavigateUrl=""main.aspx&amp;fldId=F1_$&amp;fldV=Travel_$"" /></TREENODES>", s.Fetch("RequestUrl/getTreeGrp.aspx?flag=1&rtId=1_1&url=main.aspx", jar))
+    End Sub
+
     ' Sign out ends the server's session and the site's.
     <Fact>
     Public Sub SignOutEndsSession()
