@@ -46,14 +46,8 @@ namespace ESCBase11
     
     public delegate void __CM_ImportDataEventHandler(string a, ref Scripting.Dictionary b);
     
-    /// <summary>
-    /// The only callback whose argument is a native-sized integer rather than a string or object.
-    /// </summary>
     public delegate void __CM_connClosedEventHandler();
     
-    /// <summary>
-    /// The only callback that returns a value. Its caller receives the string the handler produces.
-    /// </summary>
     public delegate void __CM_ReadXlsDataEventHandler(string a, ref object b);
     
     public delegate void __CM_popTmpPropEventHandler(string a, string b, short c);

@@ -1,6 +1,5 @@
 ' Stand-in for the base the application server's objects share (ESCore11's and ESSa11's): the
-' connection state it was given and its last error. Members that ask the application server
-' throw NotImplementedException until the server's database stands behind them.
+' connection state it was given and its last error.
 Public MustInherit Class ServerObject
     Public errNumber As Integer
     Public errDescription As String = ""
@@ -33,9 +32,5 @@ Public MustInherit Class ServerObject
     ' The server database of the connection state.
     Protected Function Db() As IDBAccessor
         Return ServerDb.Open(mState)
-    End Function
-
-    Protected Shared Function ServerPending() As Exception
-        Return New NotImplementedException("The application server stand-in does not serve this call yet.")
     End Function
 End Class

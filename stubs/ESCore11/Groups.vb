@@ -73,8 +73,8 @@ Partial Public Class ESxlTable
         If cols.Count = 0 Then Return New IRecordset
         Dim sel = String.Join(", ", cols.Select(Function(c) "coalesce(cast(d." & c & " as text), '') as " & c))
         Dim cond = If(withFlow = 0, "c.rt_id in (select rt_id from ua where r > 0)",
-            "exists (select 1 from es_work_item w where w.rc_id = c.rc_id and w.user_id = ? and w.state = " & If(withFlow = 1, 0, 2) & " and (? <= 0 or w.task_id = ?))")
+            "exists (select 1 from es_work_item w where w.rc_id = c.rc_id and w.user_id = ? and w.state = ? and (? <= 0 or w.task_id = ?))")
         Return dba.ExecQuery("with " & ESMenu.UserAcl & " select distinct " & sel & " from T" & Id & " d join es_case c on c.rc_id = d.rc_id where " & cond & " order by " & String.Join(", ", cols),
-            If(withFlow = 0, ServerDb.P(userId, userId), ServerDb.P(userId, userId, userId, CInt(taskId), CInt(taskId))))
+            If(withFlow = 0, ServerDb.P(userId, userId), ServerDb.P(userId, userId, userId, If(withFlow = 1, 0, 2), CInt(taskId), CInt(taskId))))
     End Function
 End Class

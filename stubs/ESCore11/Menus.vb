@@ -1,6 +1,6 @@
 ' Stand-in for ESCore11's menus on the server database (ESCommon.ServerDb): the templates a user
 ' may open (es_tmp by its class path, es_tmp_acl), the views on them (es_qry) and the user's
-' work items (es_work_item) by template and task.
+' work items (es_work_item) by template and task, and the users an agent works for (es_agent).
 Imports ESCommon
 
 Partial Public Class ESMenu
@@ -73,4 +73,12 @@ Partial Public Class ESMenu
         Loop
         Return True
     End Function
+End Class
+
+Partial Public Class ESAgentSet
+    ' The users userId may work for as their agent (es_agent), comma-joined into rtIds.
+    Public Sub GetClients(ByVal userId As Integer, ByRef rtIds As Object)
+        errNumber = 0 : errDescription = ""
+        rtIds = CStr(Db().ExecQuery("select coalesce(group_concat(user_id), '') from (select user_id from es_agent where agent_id = ? order by user_id)", ServerDb.P(userId)).Fields(0))
+    End Sub
 End Class

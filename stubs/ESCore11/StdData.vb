@@ -1,7 +1,7 @@
 ' Stand-in for ESCore11's standard lists and trees on the server database (ESCommon.ServerDb):
 ' es_std_list with its columns es_std_list_fld over the rows of a server table (src), and
 ' es_std_tree over the (code, name) rows of its src, a node's parent being its code cut by the
-' code lengths.
+' code lengths; a field's filter on them as a server query.
 Imports ESCommon
 
 Partial Public Class ESStdList
@@ -123,5 +123,21 @@ Partial Public Class ESStdTree
         Loop
         dataRs = Execute("", "")
         Return True
+    End Function
+End Class
+
+Partial Public Class ESxlField
+    ' The condition whose rows are those of the standard value (an ESStdTree: its nodes' code
+    ' and name in code order; else an ESStdList: its source's rows) that the field's filter keeps:
+    ' filter <cond tabs params>a condition on the source's columns</cond> becomes <cond tabs
+    ' params>the server query</cond>, whose ? ESRuleAgent.ApplySimple fills with the book's
+    ' values. fldId, rtId, forTree, para and newExp change nothing here.
+    Public Function UpdFilterSpec(ByVal fldId As Integer, ByVal filter As String, ByVal rtId As String, ByRef value As Object, Optional ByVal forTree As Boolean = False, Optional ByVal para As Object = Nothing, Optional ByRef newExp As ESExpression = Nothing) As String
+        errNumber = 0 : errDescription = ""
+        Dim isTree = TypeOf value Is ESStdTree, c = New Xml.XmlDocument
+        c.LoadXml(filter)
+        Dim src = CStr(Db().ExecQuery("select src from " & If(isTree, "es_std_tree", "es_std_list") & " where id = ?", ServerDb.P(value.ds.dtId)).Fields(0))
+        c.DocumentElement.InnerText = If(isTree, "select code, name from ", "select * from ") & src & " where " & c.DocumentElement.InnerText & If(isTree, " order by code", "")
+        Return c.DocumentElement.OuterXml
     End Function
 End Class

@@ -1,7 +1,6 @@
 ' Stand-in for ESCore11's server objects: cases and work items (ESM), templates (ESTmp), a
 ' template's tables and fields (ESxlTables), rules, queries, standard lists and trees, menus,
-' notices and access control. Connecting stores the state; asking the server throws until the
-' server's database stands behind it.
+' notices and access control. Connecting stores the state.
 
 ' Sign-in log, sessions and check-in: Sessions.vb; the tables of a template: Groups.vb.
 Partial Public Class ESM
@@ -210,9 +209,6 @@ Partial Public Class ESxlField
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function UpdFilterSpec(ByVal fldId As Integer, ByVal filter As String, ByVal rtId As String, ByRef value As Object, Optional ByVal forTree As Boolean = False, Optional ByVal para As Object = Nothing, Optional ByRef newExp As ESExpression = Nothing) As String
-        Throw ServerPending()
-    End Function
 End Class
 
 ' GetGrpTree: Groups.vb.
@@ -328,13 +324,11 @@ Partial Public Class ESStdAutoId
     End Sub
 End Class
 
-Public Class ESAgentSet
+' GetClients: Menus.vb.
+Partial Public Class ESAgentSet
     Inherits ESServerObject
     Public Sub conn(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
-    End Sub
-    Public Sub GetClients(ByVal userId As Integer, ByRef rtIds As Object)
-        Throw ServerPending()
     End Sub
 End Class
 
@@ -365,16 +359,14 @@ Partial Public Class ESWorkItems
     End Sub
 End Class
 
-Public Class ESWorkItem
+' GetOne: WorkItems.vb.
+Partial Public Class ESWorkItem
     Inherits ESServerObject
     Public RcId As String
     Public rtId As String
     Public Sub connect(ByVal state As ESCommon.CESType_ConnState)
         Attach(state, Nothing)
     End Sub
-    Public Function GetOne(ByVal wiId As String, ByVal para As Object) As Boolean
-        Throw ServerPending()
-    End Function
 End Class
 
 ' Lists: WorkItems.vb, Queries.vb, Notices.vb.

@@ -1,4 +1,4 @@
-' Stand-in for ESCore11's work item lists, their withdrawal, undo and deletion, and a case's
+' Stand-in for ESCore11's work items, their lists, withdrawal, undo and deletion, and a case's
 ' schedule on the server database (ESCommon.ServerDb): es_work_item with its task, case and
 ' locks (es_case_lock, es_case_fix).
 Imports ESCommon
@@ -122,5 +122,14 @@ Partial Public Class ESProcInst
         Loop
         schedule = doc.OuterXml
         Return True
+    End Function
+End Class
+
+Partial Public Class ESWorkItem
+    ' Reads work item wiId: its case and template. para changes nothing here.
+    Public Function GetOne(ByVal wiId As String, ByVal para As Object) As Boolean
+        Return FillOne(Sub(rs)
+                           RcId = CStr(rs.Fields(0)) : rtId = CStr(rs.Fields(1))
+                       End Sub, "The work item does not exist.", "select rc_id, rt_id from es_work_item where id = ?", wiId)
     End Function
 End Class

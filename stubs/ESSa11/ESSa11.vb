@@ -1,7 +1,6 @@
 ' Stand-in for ESSa11, the application server's system and administration agent: sign-in and
 ' connection state (ESAgent), the home settings, users, departments, roles, sessions and the
-' log. Connecting stores the state; asking the server throws until the server's database stands
-' behind it. The stand-in holds no licence.
+' log. Connecting stores the state. The stand-in holds no licence.
 
 ' A server object keeps the connection state it was given (ESCommon.ServerObject).
 Public MustInherit Class ESServerObject

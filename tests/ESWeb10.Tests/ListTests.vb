@@ -27,6 +27,12 @@ Public Class ListTests
         Assert.Contains("Appfunc/main.aspx?repref=&rcId=1&wiId=1&", Post("Main/todolist.aspx", jar, html, "Handle"))
     End Sub
 
+    ' A link to work item 1 (id ":1") opens its case for editing.
+    <Fact>
+    Public Sub OpenLinkOpensWorkItem()
+        Assert.Contains("v=""12.5"" s=""0"" fid=""2""", s.Fetch("RequestUrl/openLink.aspx?id=:1", s.SignIn("admin")))
+    End Sub
+
     ' user2's work item that a session holds is in progress; withdrawing it empties the list.
     <Fact>
     Public Sub DoingWithdrawsItem()

@@ -17,8 +17,8 @@ Public Class DmTests
         Return f
     End Function
 
-    Private Sub Exec(sql As String)
-        Assert.True(dba.ExecSql(sql, New cESParams) AndAlso dba.CommitTrans(), dba.errDescription)
+    Private Sub Exec(sql As String, Optional p As cESParams = Nothing)
+        Assert.True(dba.ExecSql(sql, If(p, New cESParams)) AndAlso dba.CommitTrans(), dba.errDescription)
     End Sub
 
     <Fact>
@@ -71,7 +71,9 @@ Public Class DmTests
     <Fact>
     Public Sub CheckedOutDocIsFoundOnlyUnderPath()
         Dim root As DmFolder = NewFolder("Projects")
-        Exec("INSERT INTO DM_DOC(docid, status, path_id) VALUES(1, 0, '" & root.folderId & "=')")
+        Dim p As New cESParams
+        p.SetText(1, "path_id", root.folderId & "=")
+        Exec("INSERT INTO DM_DOC(docid, status, path_id) VALUES(1, 0, ?)", p)
         Dim ret As Boolean
         Assert.True(root.HasCheckedOutDoc(root.folderId & "=", ret))
         Assert.False(ret)
