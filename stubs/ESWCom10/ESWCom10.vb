@@ -1,6 +1,6 @@
 ' Stand-in for ESWCom10, the web components' grid-style and outer-link library. What these
-' classes load and store lives on the application server: those members are declared here and
-' are filled in by the job issues that use them.
+' classes load and store lives on the server database (GridStyle.vb, OuterLinks.vb,
+' OuterLinkAdmin.vb).
 Imports ESCommon
 
 ' The grid style of a user: header (Tit…) and body (CIn…) colours, fonts and flags.
