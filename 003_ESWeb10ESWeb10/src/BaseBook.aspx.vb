@@ -343,9 +343,9 @@ Partial Public Class BaseBook
             Exit Sub
         End If
         editstyle_ = CInt(oCell("s"))
-        ' Lock, unlock and dropdown changes apply only to styles of -3 or below. The branches are
+        ' Lock, unlock and dropdown changes apply only to styles above -3. The branches are
         ' tried in order: dropdown creation, then lock, then dropdown clearing, then plain unlock.
-        notEditable = (editstyle_.ToString = "" OrElse editstyle_ > -3) '不可编辑的话，不做锁定处理
+        notEditable = (editstyle_.ToString = "" OrElse editstyle_ <= -3) '不可编辑的话，不做锁定处理
 
         If Not notEditable Then
             lockTag = False
@@ -411,8 +411,8 @@ Partial Public Class BaseBook
                 End If
             End If
             PubWeb.appendProp(oCell, "txt", sfDsp)
-            ' Cells that cannot be edited leave here after their text is set, so they are never
-            ' pushed to mhResult.
+            ' Hidden cells leave here after their text is set, so they are never pushed to
+            ' mhResult.
             If notEditable Then Exit Sub '不可编辑
 
             '只存储srd需要的单元格

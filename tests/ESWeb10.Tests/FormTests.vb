@@ -264,14 +264,15 @@ Public Class FormTests
     End Sub
 
     ' Rule 2's input variable is listed by InputVar; applied with the group "Office" given there,
-    ' it fills the Details rows with that group's two expense types.
+    ' it fills the Details rows with that group's two expense types and answers those cells.
     <Fact>
     Public Sub RuleInputVariableDrivesFill()
         Dim k As String = Nothing
         NewCase(k)
         Assert.Contains("<td>2</td><td>Rates of a group</td><td>grp</td><td>2</td>", s.Fetch("Appfunc/InputVar.aspx?k=" & k & "&sSelRules=2", jar))
-        s.Fetch("RequestUrl/applyRules.aspx?k=" & k, jar, "rules=2&input=2,grp,Office&t=grid0&r=2&c=2&data=")
-        Dim r = s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=8&n=3&header=0", jar)
+        Dim r = s.Fetch("RequestUrl/applyRules.aspx?k=" & k, jar, "rules=2&input=2,grp,Office&t=grid0&r=2&c=2&data=")
+        Assert.Contains("\""v\"":\""Office supplies\""", r)
+        r = s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=8&n=3&header=0", jar)
         Assert.Contains("<td x=8 y=2 auto='4' v='Office supplies'", r)
         Assert.Contains("<td x=9 y=3 auto='4' v='5'", r)
         Assert.Contains("<td x=10 y=2></td>", r)
