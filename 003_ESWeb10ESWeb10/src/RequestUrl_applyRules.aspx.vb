@@ -43,6 +43,7 @@ Partial Public Class RequestUrl_applyRules
             sDebug = ""
             Try
                 thisBookKey = Request.QueryString.Item("k")
+                If Not mhBookDatas.ContainsKey(thisBookKey) Then Throw New Exception(mRm.GetString("S00643"))
             moBaseBook = New BaseBook(thisConn, mhBookDatas(thisBookKey), True)
             ' Client cell edits from "data" are merged into the session book before rules run, so
             ' rules see the values the user typed.
@@ -195,11 +196,11 @@ Partial Public Class RequestUrl_applyRules
         End Try
         End If
 
-' Reached on success, on errors and on early exits; the book is saved back to the session each
-' time.
+' Reached on success, on errors and on early exits; the book, when it was open, is saved back to
+' the session each time.
 RTN:
 
-        SaveBookToSession(Me, moBaseBook)
+        If moBaseBook IsNot Nothing Then SaveBookToSession(Me, moBaseBook)
 
         Dim hasResult As New Hashtable
 

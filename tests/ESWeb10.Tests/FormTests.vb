@@ -201,6 +201,14 @@ Public Class FormTests
         Assert.Contains("<td x=11 y=2></td>", r)
     End Sub
 
+    ' applyRules with a book key the session does not hold answers that the form is not open.
+    <Fact>
+    Public Sub ApplyRulesUnknownBook()
+        Dim k As String = Nothing
+        NewCase(k)
+        Assert.Contains("The form is no longer open", s.Fetch("RequestUrl/applyRules.aspx?k=nope", jar, "rules=1&input=&t=grid0&r=2&c=2&data="))
+    End Sub
+
     ' Item's link goes to its web address with the cell's value as the parameter "item".
     <Fact>
     Public Sub OpenLinkFollowsUrl()
