@@ -76,7 +76,7 @@ Public Class RequestUrl_expendForm
 
                 moBaseBook.expandForm(type, CLng(sAddNum), tgR2, refNode, True, False)
 
-                Dim sCalc As ArrayList
+                Dim sCalc As New ArrayList
                 moBaseBook.moArrV = joinClnArrV(moBaseBook.moArrV, sParams, False, Nothing, sCalc, True, moBaseBook)
 
                 '------------------生成需要计算的单元格数组------------------------

@@ -74,6 +74,14 @@ Public Class FormTests
         Assert.Contains("<td x=12 y=3></td>", r)
     End Sub
 
+    ' An expansion with no changed cells adds the rows all the same.
+    <Fact>
+    Public Sub ExpendFormWithoutChangedCells()
+        Dim k As String = Nothing
+        NewCase(k)
+        Assert.Equal("{""expandForm"":true,""isOk"":true,""expand"":true}", s.Fetch("RequestUrl/expendForm.aspx?k=" & k, jar, "cs=0&cr=8&cc=2&num=2&fillnum=1&flds=&data="))
+    End Sub
+
     ' The hidden fields of a page's form, URL-encoded, with the extra fields given instead.
     Private Shared Function PostBack(ByVal page As String, ByVal extra As String) As String
         Dim f = Regex.Matches(page, "<input (?:type=""hidden"" )?name=""([^""]+)"" id=""[^""]*"" (?:type=""hidden"" )?value=""([^""]*)""").Cast(Of Match)().Where(Function(m) Not extra.Contains(m.Groups(1).Value & "=")).Select(Function(m) m.Groups(1).Value & "=" & WebUtility.UrlEncode(WebUtility.HtmlDecode(m.Groups(2).Value)))
