@@ -204,7 +204,7 @@ Public Class getChart
             ' 上面已经将前台的clnArrv更新并放在session中
 
             If chartPath = "" Or chartType = "" Then
-                mbHasError = False
+                mbHasError = True
                 miErrNum = -69
                 msErrMsg = "未指定图表类型或路径。"
             Else

@@ -256,6 +256,14 @@ Public Class FormTests
         IO.File.Delete(file)
     End Sub
 
+    ' getChart without a chart type or path answers the code's error -69.
+    <Fact>
+    Public Sub GetChartNeedsTypeAndPath()
+        Dim k As String = Nothing
+        NewCase(k)
+        Assert.Contains("""isOk"":false,""errNum"":-69", s.Fetch("RequestUrl/getChart.aspx?k=" & k, jar, "t=&p=&data="))
+    End Sub
+
     ' Main1's Insert row adds a Details row after the current one (rows 8-10), and its Delete row
     ' takes it away again (rows 8-9).
     <Fact>
