@@ -264,6 +264,15 @@ Partial Public Class BaseBook
         delRc_procNode(tNodes, insertAt, lBaseRc, lDelNumOnTp, "down", False, True, True)
       End If
     End If
+    If Not moChartsRoot Is Nothing Then
+      ' A chart's ranges on this sheet (1-based "sheet") shrink and move as the expansion grew them.
+      tNodes = moChartsRoot.SelectNodes(".//item[@sheet=" & sh & " and @" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>=" & lBaseRc & "]")
+      If tNodes.Count > 0 Then delRc_procNode(tNodes, insertAt, lBaseRc, lDelNumOnTp, "up", False, False, False)
+      tNodes = moChartsRoot.SelectNodes(".//item[@sheet=" & sh & " and @" & insertAt & "1>" & lBaseRc & " and @" & insertAt & "1<" & lBaseRc + lDelNumOnTp & "]")
+      If tNodes.Count > 0 Then delRc_procNode(tNodes, insertAt, lBaseRc, lDelNumOnTp, "middle", False, False, False)
+      tNodes = moChartsRoot.SelectNodes(".//item[@sheet=" & sh & " and @" & insertAt & "1>=" & lBaseRc + lDelNumOnTp & "]")
+      If tNodes.Count > 0 Then delRc_procNode(tNodes, insertAt, lBaseRc, lDelNumOnTp, "down", False, False, False)
+    End If
     ' no need to reload tpp, as we do not make changes there.
 
     ' last, reload caches.  insure it gets reloaded.

@@ -277,6 +277,18 @@ Public Class FormTests
         Assert.Contains("<td x=""10"" y=""1""></td>", page)
     End Sub
 
+    ' Two Details rows inserted (rows 8-11) and two deleted leave rows 8-9, and the chart of
+    ' them with its range.
+    <Fact>
+    Public Sub Main1DeletesTwoOfFourRows()
+        Dim k As String = Nothing
+        Const url = "Appfunc/main.aspx?repref=1&isReadOnly=0"
+        Dim page = s.Fetch(url, jar, PostBack(NewCase(k), "__EVENTTARGET=btnInsertRow&hidCurR=8&hidCurC=2&hidNumIns=2&txtCurSheet=0"))
+        Assert.Contains("<td x=""11"" y=""1"" v="""" s=""0"" fid=""5""", page)
+        page = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=btnDelRow&hidCurR=9&hidCurC=2&hidNumDel=2&txtCurSheet=0"))
+        Assert.Contains("<td x=""10"" y=""1""></td>", page)
+    End Sub
+
     ' The Date cell's standard depends on Item: the cost-center tree for "Trips", else the list.
     <Fact>
     Public Sub StdInfoPicksStandardByCondition()
