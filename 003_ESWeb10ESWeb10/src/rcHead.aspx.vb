@@ -14,6 +14,7 @@ Partial Public Class Appfunc_rcHead
                 btnAdd.Visible = False
                 Dim lActionFlag As String
                 lActionFlag = CStr(Session("flag"))
+                ' The menu's flag: T a template, R to read, W to fill, C to create; Q query-only.
                 ' Only TRWC, TW and Q may show the add button; a report that is not web-fillable
                 ' hides it again below.
                 If lActionFlag = "TRWC" Or lActionFlag = "TW" Or lActionFlag = "Q" Then
@@ -59,7 +60,7 @@ Partial Public Class Appfunc_rcHead
                 ' Stored as "key,1" or "key,0"; for example, repref R7 that is web-fillable gives
                 ' "R7,1".
                 Session("webFillable") = lDokey & "," & IIf(lESTmp.Prop.WebFillable <> 0, 1, 0)
-                If Not lESTmp.Prop.WebFillable Then
+                If lESTmp.Prop.WebFillable = 0 Then
                     btnAdd.Visible = False
                 End If
             End If

@@ -13,8 +13,8 @@ Partial Public Class ESMenu
     Friend Const UserAcl As String = "ua as (select a.rt_id, max(a.c) as c, max(a.u) as u, max(a.d) as d, max(a.r) as r from es_tmp_acl a where (a.auth_type = 0 and a.role_id in (select role_id from es_user_role where user_id = ?)) or (a.auth_type = 1 and a.user_id = ?) group by a.rt_id)"
 
     ' Lists the templates userId may read or fill: Id the template's id, menuPath its class path
-    ' ("A,B"), itmType Q for a query-only template, else T with R to read and W to fill; then the
-    ' user's views (ViewOf), itmType V, keys "V" & id.
+    ' ("A,B"), itmType Q for a query-only template, else T with R to read, W to fill and, after
+    ' R, C to create (TRWC); then the user's views (ViewOf), itmType V, keys "V" & id.
     ' The other arguments change nothing here.
     Public Function GetAll(ByVal userId As Integer, ByVal replacerId As Integer, ByVal withWi As Boolean, ByVal para As Object, ByVal mode As Integer) As Boolean
         errNumber = 0 : errDescription = ""
@@ -26,7 +26,7 @@ Partial Public Class ESMenu
             m.Id = CStr(rs.Fields("id"))
             m.Name = CStr(rs.Fields("name"))
             m.menuPath = CStr(rs.Fields("path"))
-            m.itmType = If(CInt(rs.Fields("qry_only")) <> 0, "Q", "T" & If(CInt(rs.Fields("r")) <> 0, "R", "") & If(CInt(rs.Fields("c")) + CInt(rs.Fields("u")) <> 0, "W", ""))
+            m.itmType = If(CInt(rs.Fields("qry_only")) <> 0, "Q", "T" & If(CInt(rs.Fields("r")) <> 0, "R", "") & If(CInt(rs.Fields("c")) + CInt(rs.Fields("u")) <> 0, "W", "") & If(CInt(rs.Fields("r")) * CInt(rs.Fields("c")) <> 0, "C", ""))
             m.hasGrp = CInt(rs.Fields("has_grp")) <> 0
             m.objType = CInt(rs.Fields("obj_type"))
             Add(m, m.Id)

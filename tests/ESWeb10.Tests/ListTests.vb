@@ -70,6 +70,16 @@ Public Class ListTests
         Assert.DoesNotContain(">Hotel<", html)
     End Sub
 
+    ' The template's entry in the menu opens its case list with a New button for admin, who may
+    ' create cases.
+    <Fact>
+    Public Sub CaseListOffersNew()
+        Dim jar = s.SignIn("admin")
+        Dim flag = Regex.Match(s.Fetch("Main/left_begin1.aspx", jar), "rcFrame\.aspx\?repref=1&amp;flag=(\w+)").Groups(1).Value
+        s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=" & flag, jar)
+        Assert.Contains("id=""btnAdd""", s.Fetch("Appfunc/rcHead.aspx", jar))
+    End Sub
+
     ' A condition on Item from the condition page narrows the case list to Travel.
     <Fact>
     Public Sub ConditionNarrowsCases()
