@@ -193,7 +193,7 @@ Public Class RequestUrl_getRows1
 					Else
 						' "v" is written only when the style is zero or greater.
 						If hsa.ContainsKey("v") AndAlso dTmp >= 0 Then
-							sbMain.Append(" v='" & hsa.Item("v") & "'")
+							sbMain.Append(" v='" & HttpUtility.HtmlAttributeEncode(hsa.Item("v")) & "'")
 						End If
 						For q = 0 To cell.moAtts.Length - 1
 							If hsa.ContainsKey(cell.moAtts(q)) Then

@@ -82,6 +82,15 @@ Public Class FormTests
         Assert.Equal("{""expandForm"":true,""isOk"":true,""expand"":true}", s.Fetch("RequestUrl/expendForm.aspx?k=" & k, jar, "cs=0&cr=8&cc=2&num=2&fillnum=1&flds=&data="))
     End Sub
 
+    ' A value with a quote (typed into Item) stays whole in getRows1's cell markup.
+    <Fact>
+    Public Sub GetRowsEncodesQuote()
+        Dim k As String = Nothing
+        NewCase(k)
+        s.Fetch("RequestUrl/requestCal.aspx?k=" & k, jar, "t=0&r=2&c=2&auto=0&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":2,""c"":2,""v"":""O'Brien""}]"))
+        Assert.Contains(" v='O&#39;Brien' ", s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=1&n=5&header=0", jar))
+    End Sub
+
     ' The hidden fields of a page's form, URL-encoded, with the extra fields given instead.
     Private Shared Function PostBack(ByVal page As String, ByVal extra As String) As String
         Dim f = Regex.Matches(page, "<input (?:type=""hidden"" )?name=""([^""]+)"" id=""[^""]*"" (?:type=""hidden"" )?value=""([^""]*)""").Cast(Of Match)().Where(Function(m) Not extra.Contains(m.Groups(1).Value & "=")).Select(Function(m) m.Groups(1).Value & "=" & WebUtility.UrlEncode(WebUtility.HtmlDecode(m.Groups(2).Value)))
