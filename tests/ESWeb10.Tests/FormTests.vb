@@ -116,6 +116,16 @@ Public Class FormTests
         Assert.Contains("<td>T02</td><td>Hotel</td><td>Trips</td>", r)
     End Sub
 
+    ' The pick list sorted by Name (ascending first) runs from Hotel to Travel.
+    <Fact>
+    Public Sub PopupListSortsAscending()
+        Dim k As String = Nothing
+        NewCase(k)
+        Dim url = "Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Expense%20types&paras="
+        Dim r = s.Fetch(url, jar, PostBack(s.Fetch(url, jar), "__EVENTTARGET=dtGrid%24ctl00%24ctl02&__EVENTARGUMENT="))
+        Assert.Matches("(?s)>Hotel<.*>Meals<.*>Office supplies<.*>Postage<.*>Travel<", r)
+    End Sub
+
     ' Item takes several expense types: its pick list offers a check box on each row and all.
     <Fact>
     Public Sub PopupListOffersMultiSelect()
