@@ -68,7 +68,10 @@ Partial Public Class ESStdList
                 Dim f = cols.Where(Function(x) CStr(x.FldId) = c.GetAttribute("rtfId")).ToList()
                 If f.Count = 0 Then Continue For
                 Dim col = """" & f(0).RealName & """", op = c.GetAttribute("op1")
+                ' A node of the column's standard tree stands for its codes and those below it, space-joined.
+                If op = "=" AndAlso f(0).TreeId <> 0 Then op = "in"
                 Select Case op
+                    Case "in" : Dim vs = Split(c.GetAttribute("v1"), " ") : w.Add(col & " in (" & String.Join(", ", vs.Select(Function(x) "?")) & ")") : p.AddRange(vs)
                     Case "=", "<>", ">", ">=", "<", "<=" : w.Add(col & " " & op & " ?") : p.Add(c.GetAttribute("v1"))
                     Case "between" : w.Add(col & " between ? and ?") : p.Add(c.GetAttribute("v1")) : p.Add(c.GetAttribute("v2"))
                     Case "like" : w.Add(col & " like '%' || ? || '%'") : p.Add(c.GetAttribute("v1"))

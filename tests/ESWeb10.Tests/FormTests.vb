@@ -154,6 +154,15 @@ Public Class FormTests
         Assert.Contains("<td>S20</td><td>Person 20</td><td>0201</td>", r)
     End Sub
 
+    ' The Staff list's tree node Sales keeps the fifteen people of the centers below it.
+    <Fact>
+    Public Sub PopupListParentNodeKeepsItsCenters()
+        Dim k As String = Nothing
+        NewCase(k)
+        Dim url = "Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Staff&paras="
+        Assert.Contains("Records: <span id=""lblRecordNum"">15</span>", s.Fetch(url, jar, PostBack(s.Fetch(url, jar), "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_0")))
+    End Sub
+
     ' The Description cell's pick tree fills the session's Tree_1 from the standard tree and
     ' shows its nodes under their parents (codes cut by the lengths "2,2").
     <Fact>
