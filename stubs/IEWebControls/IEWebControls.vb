@@ -69,7 +69,7 @@ Public Class TreeView
             If Not String.IsNullOrEmpty(img) Then w.Write("<img src=""{0}"" alt="""" onclick=""var u=this.parentNode.getElementsByTagName('ul')[0];if(u)u.style.display=u.style.display?'':'none';"" />", HttpUtility.HtmlAttributeEncode(img))
             w.Write("<a{0} href=""{1}"" target=""{2}"" onclick=""document.getElementById('{3}_sel').value='{4}';"">{5}</a>",
                 If(String.IsNullOrEmpty(n.ID), "", " id=""" & HttpUtility.HtmlAttributeEncode(n.ID) & """"), HttpUtility.HtmlAttributeEncode(If(n.NavigateUrl, "#")),
-                HttpUtility.HtmlAttributeEncode(If(n.Target, Target)), ClientID, idx, HttpUtility.HtmlEncode(n.Text))
+                HttpUtility.HtmlAttributeEncode(If(n.Target, Target)), ClientID, idx, n.Text)
             RenderNodes(w, n.Nodes, idx & ".", n.Expanded)
             w.Write("</li>")
         Next

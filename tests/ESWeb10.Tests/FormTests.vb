@@ -356,7 +356,8 @@ Public Class FormTests
         Assert.Contains("\""re\"":true}", cal("3"))
     End Sub
 
-    ' Scratch, the older pick tree, fills Tree_1 the same way and nests the nodes by their codes.
+    ' Scratch, the older pick tree, fills Tree_1 the same way and nests the nodes by their codes;
+    ' a name's spaces show as spaces.
     <Fact>
     Public Sub ScratchNestsTreeByCodes()
         Dim k As String = Nothing
@@ -364,5 +365,6 @@ Public Class FormTests
         Dim page = s.Fetch("Appfunc/Scratch.aspx?k=" & k & "&t=0&r=8&c=2&id=6&paras=&treeName=Cost%20centers&value=", jar)
         Assert.Matches("<a id=""01""[^>]*>Sales</a><ul[^>]*><li class=""leaf""><a id=""0101""", page)
         Assert.Matches("<a id=""02""[^>]*>Service</a><ul[^>]*><li class=""leaf""><a id=""0201""", page)
+        Assert.Contains(">Sales&nbspNorth</a>", page)
     End Sub
 End Class
