@@ -197,12 +197,12 @@ End Class
 
 Partial Public Class ESxlTables
     ' The field XML of template rtId's tables as the page reads it (n the local names T<id> and
-    ' F<id>): <ts><t i n sh s r1 c1 r2 c2><f i n sh r1 c1 r2 c2 hm bt s nn st sn mia tree/></t></ts>,
+    ' F<id>): <ts><t i n sh s r1 c1 r2 c2><f i n sh r1 c1 r2 c2 hm bt s nn rules st sn mia tree/></t></ts>,
     ' s the field's standard type (0 none, 3 a drop-down, 4 a tree, 5 a list, 6 dynamic), nn 1 when
-    ' it must be filled.
+    ' it must be filled, rules the rules a change of it runs.
     Public Function GenerateXML(ByVal forWeb As Boolean, ByVal wftId As Object, ByVal dataXml As String, ByVal rtId As String, ByVal needInitial As String) As Object
         Dim doc As New Xml.XmlDocument, ts = doc.AppendChild(doc.CreateElement("ts"))
-        Dim rs = Db().ExecQuery("select t.id, t.sheet_id, t.style, f.id, f.r, f.c, f.base_type, max(f.r, f.r2), coalesce(s.std_type, 0), coalesce(s.std_id, ''), coalesce(s.std_name, ''), coalesce(s.mia, 0), f.not_null " &
+        Dim rs = Db().ExecQuery("select t.id, t.sheet_id, t.style, f.id, f.r, f.c, f.base_type, max(f.r, f.r2), coalesce(s.std_type, 0), coalesce(s.std_id, ''), coalesce(s.std_name, ''), coalesce(s.mia, 0), f.not_null, f.rules " &
             "from es_tmp_table t join es_tmp_field f on f.tab_id = t.id left join es_tmp_field_std s on s.fld_id = f.id where t.rt_id = ? order by t.id, f.id", ServerDb.P(rtId))
         Dim t As Xml.XmlElement = Nothing
         Do Until rs.EOF
@@ -211,7 +211,7 @@ Partial Public Class ESxlTables
                 SetAttrs(t, "i", rs.Fields(0), "n", "T" & CStr(rs.Fields(0)), "sh", rs.Fields(1), "s", rs.Fields(2), "r1", rs.Fields(4), "c1", rs.Fields(5), "r2", rs.Fields(7), "c2", rs.Fields(5))
             End If
             Dim f = CType(t.AppendChild(doc.CreateElement("f")), Xml.XmlElement)
-            SetAttrs(f, "i", rs.Fields(3), "n", "F" & CStr(rs.Fields(3)), "sh", rs.Fields(1), "r1", rs.Fields(4), "c1", rs.Fields(5), "r2", rs.Fields(7), "c2", rs.Fields(5), "hm", 0, "bt", rs.Fields(6), "s", rs.Fields(8), "nn", rs.Fields(12))
+            SetAttrs(f, "i", rs.Fields(3), "n", "F" & CStr(rs.Fields(3)), "sh", rs.Fields(1), "r1", rs.Fields(4), "c1", rs.Fields(5), "r2", rs.Fields(7), "c2", rs.Fields(5), "hm", 0, "bt", rs.Fields(6), "s", rs.Fields(8), "nn", rs.Fields(12), "rules", rs.Fields(13))
             If CStr(rs.Fields(9)) <> "" Then SetAttrs(f, "st", rs.Fields(9), "sn", rs.Fields(10), "tree", rs.Fields(9), "mia", rs.Fields(11))
             For Each a In New String() {"r1", "c1"}
                 t.SetAttribute(a, CStr(Math.Min(CInt(t.GetAttribute(a)), CInt(f.GetAttribute(a)))))

@@ -245,6 +245,15 @@ Public Class FormTests
         Assert.Contains("The form is no longer open", s.Fetch("RequestUrl/applyRules.aspx?k=nope", jar, "rules=1&input=&t=grid0&r=2&c=2&data="))
     End Sub
 
+    ' A change of Item runs its rule 1: "Trips" fills the Details rows with that group's types.
+    <Fact>
+    Public Sub ItemChangeRunsItsRule()
+        Dim k As String = Nothing
+        NewCase(k)
+        s.Fetch("RequestUrl/requestCal.aspx?k=" & k, jar, "t=0&r=2&c=2&auto=2&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":2,""c"":2,""v"":""Trips""}]"))
+        Assert.Contains("<td x=10 y=2 auto='4' v='Meals'", s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=8&n=4&header=0", jar))
+    End Sub
+
     ' Item's link goes to its web address with the cell's value as the parameter "item".
     <Fact>
     Public Sub OpenLinkFollowsUrl()

@@ -63,10 +63,13 @@ WITH RECURSIVE n(i) AS (SELECT 1 UNION ALL SELECT i + 1 FROM n WHERE i < 20)
 CREATE TABLE es_case_pic (no TEXT PRIMARY KEY, rc_id INTEGER NOT NULL, name TEXT NOT NULL DEFAULT '', type TEXT NOT NULL DEFAULT '', data BLOB NOT NULL);
 CREATE TABLE es_user_fp (user_id INTEGER PRIMARY KEY, tmpl TEXT NOT NULL);
 INSERT INTO es_user_fp (user_id, tmpl) VALUES (1, 'AAECAwQFBgcICQ=='), (2, 'CgsMDQ4PEBESEw==');
--- Rule 1, chosen by the user: the Details rows get the expense types of the group named in Item
--- with their standard rates.
+-- Rule 1, chosen by the user and run when Item changes (a field's rules, the rules a change of
+-- it runs): the Details rows get the expense types of the group named in Item with their
+-- standard rates.
 INSERT INTO es_rule (id, rt_id, name, app_menu, dest_tab, data_flds, src_sql, params, read_tabs) VALUES
   (1, 1, 'Standard rates', 1, 'T2', 'F6,F7', 'select name, rate from std_expense_type where grp = ? order by code', 'F1', '1');
+ALTER TABLE es_tmp_field ADD COLUMN rules TEXT NOT NULL DEFAULT '';
+UPDATE es_tmp_field SET rules = '1' WHERE id = 1;
 -- A field's link: link_type 2 a web address (link_url), else a case of template link_rt_id;
 -- link_para the values it passes, "name=field id" comma-joined.
 CREATE TABLE es_tmp_field_link (fld_id INTEGER PRIMARY KEY, link_type INTEGER NOT NULL, link_rt_id TEXT NOT NULL DEFAULT '', link_url TEXT NOT NULL DEFAULT '',
