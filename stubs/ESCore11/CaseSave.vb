@@ -51,8 +51,9 @@ Partial Public Class ESM
         Return True
     End Function
 
-    ' The tasks that follow a task (?): id, name, roles.
-    Private Const NextTasks As String = "select n.id, n.name, n.roles from es_wf_task k join es_wf_task n on instr(',' || k.next_ids || ',', ',' || n.id || ',') > 0 where k.id = ? order by n.id"
+    ' The tasks that follow a task (?): id, name, roles, departments, whether the user who hands
+    ' the case on is left out of its users, its assigned users.
+    Private Const NextTasks As String = "select n.id, n.name, n.roles, n.depts, n.except_com, n.assigned_users from es_wf_task k join es_wf_task n on instr(',' || k.next_ids || ',', ',' || n.id || ',') > 0 where k.id = ? order by n.id"
 
     ' Replaces the data of case rcId in each table of template rtId by the rows of book kk, and
     ' keeps the book's uploaded pictures (local case_pic) as the case's (es_case_pic).
@@ -92,7 +93,7 @@ Partial Public Class ESM
         Dim doc As New Xml.XmlDocument, root = doc.AppendChild(doc.CreateElement("Tasks"))
         Dim rs = Db().ExecQuery(NextTasks, ServerDb.P(wftId))
         Do Until rs.EOF
-            SetAttrs(CType(root.AppendChild(doc.CreateElement("Task")), Xml.XmlElement), "Id", rs.Fields(0), "Name", rs.Fields(1), "Roles", rs.Fields(2), "Depts", "", "ExceptCom", "0", "AssignedUsers", "")
+            SetAttrs(CType(root.AppendChild(doc.CreateElement("Task")), Xml.XmlElement), "Id", rs.Fields(0), "Name", rs.Fields(1), "Roles", rs.Fields(2), "Depts", rs.Fields(3), "ExceptCom", rs.Fields(4), "AssignedUsers", rs.Fields(5))
             rs.moveNext()
         Loop
         nextWftsXml = If(root.HasChildNodes, doc.OuterXml, "")
