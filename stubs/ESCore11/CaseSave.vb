@@ -143,8 +143,8 @@ Partial Public Class ESTmp
     ' Reads template rtId (GetOne_Local) and its settings. mode changes nothing here.
     Public Function GetOne(ByVal rtId As String, Optional ByVal mode As Integer = 0) As Boolean
         If Not GetOne_Local(rtId, Nothing) Then Return False
-        Dim rs = Db().ExecQuery("select prompt_print, prompt_next, web_fillable from es_tmp_prop where rt_id = ?", ServerDb.P(rtId))
-        If Not rs.EOF Then Prop.PromptPrint = CInt(rs.Fields(0)) : Prop.PromptNext = CInt(rs.Fields(1)) : Prop.WebFillable = CInt(rs.Fields(2))
+        Dim rs = Db().ExecQuery("select prompt_print, prompt_next, web_fillable, pop_win_on_save from es_tmp_prop where rt_id = ?", ServerDb.P(rtId))
+        If Not rs.EOF Then Prop.PromptPrint = CInt(rs.Fields(0)) : Prop.PromptNext = CInt(rs.Fields(1)) : Prop.WebFillable = CInt(rs.Fields(2)) : Prop.PopWinOnSave = CInt(rs.Fields(3)) <> 0
         Return True
     End Function
 End Class

@@ -34,7 +34,7 @@ Public Class ESTmpProp
     Public PromptNext As Integer
     Public NoSaveNoPrint As Boolean
     Public WebFillable As Integer
-    Public PopWinOnSave As Integer
+    Public PopWinOnSave As Boolean
     Public canDownLoad As Boolean
 End Class
 

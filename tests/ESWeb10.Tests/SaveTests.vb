@@ -47,9 +47,9 @@ Public Class SaveTests
         Return WebUtility.UrlEncode(String.Format("[{{""t"":0,""r"":2,""c"":2,""v"":""{0}""}},{{""t"":0,""r"":3,""c"":2,""v"":""{1}""}},{{""t"":0,""r"":4,""c"":2,""v"":""{2}""}},{{""t"":0,""r"":5,""c"":2,""v"":""{3}""}}]", item, price, qty, price * qty))
     End Function
 
-    ' One value of the server database.
+    ' One value of the server database (Nothing for a change).
     Private Function Scalar(ByVal sql As String, ByVal ParamArray values() As Object) As Object
-        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(s.Site, "App_Data", "es.db") & ";Read Only=True")
+        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(s.Site, "App_Data", "es.db"))
             cn.Open()
             Dim cmd = cn.CreateCommand()
             cmd.CommandText = sql
@@ -80,6 +80,19 @@ Public Class SaveTests
         Assert.Contains(">120</td>", page)
         s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
         Assert.Contains(">Seminar<", s.Fetch("Appfunc/dataQuery.aspx", jar))
+    End Sub
+
+    ' A template that asks for the save dialog shows it before a new case is saved.
+    <Fact>
+    Public Sub SaveDialogWhenTemplateAsks()
+        Dim saveUrl As String = Nothing
+        Open("Appfunc/main.aspx?repref=1&isReadOnly=0", saveUrl)
+        Scalar("update es_tmp_prop set pop_win_on_save = 1 where rt_id = 1")
+        Try
+            Assert.Contains("window.parent.preSaveDialogIsShow();", s.Fetch(saveUrl, jar))
+        Finally
+            Scalar("update es_tmp_prop set pop_win_on_save = 0 where rt_id = 1")
+        End Try
     End Sub
 
     ' A work item saved for later keeps its changed values and stays to do; saved for good it is

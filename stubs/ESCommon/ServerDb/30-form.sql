@@ -5,8 +5,10 @@
 -- print settings and rules; a repeating table "Details" (rows 8-9) of the template. A field of
 -- a table of records in rows (style 2) spans rows r..r2.
 ALTER TABLE es_tmp_field ADD COLUMN r2 INTEGER NOT NULL DEFAULT 0;
+-- A template's settings; pop_win_on_save 1 shows the save dialog also when no next task asks for it.
 CREATE TABLE es_tmp_prop (rt_id INTEGER PRIMARY KEY, make_web INTEGER NOT NULL DEFAULT 1, lock_formula INTEGER NOT NULL DEFAULT 0,
-  prompt_print INTEGER NOT NULL DEFAULT 0, prompt_next INTEGER NOT NULL DEFAULT 0, no_save_no_print INTEGER NOT NULL DEFAULT 0, web_fillable INTEGER NOT NULL DEFAULT 1);
+  prompt_print INTEGER NOT NULL DEFAULT 0, prompt_next INTEGER NOT NULL DEFAULT 0, no_save_no_print INTEGER NOT NULL DEFAULT 0, web_fillable INTEGER NOT NULL DEFAULT 1,
+  pop_win_on_save INTEGER NOT NULL DEFAULT 0);
 CREATE TABLE es_tmp_css (rt_id INTEGER PRIMARY KEY, xml TEXT NOT NULL);
 CREATE TABLE es_tmp_print (rt_id INTEGER PRIMARY KEY, xml TEXT NOT NULL);
 -- A field's standard values: std_type 3 a drop-down, 4 a tree, 5 a list; std_id names es_std_list or es_std_tree;
