@@ -26,17 +26,17 @@ Partial Public Class sysTmpSet
             End If
 
             BuildTree()
-            InitData()
         End If
+        InitData()
     End Sub
 
     Private Sub InitData()
         Dim sRtName As String
 
         If tvTreeView.SelectedNodeIndex <> "" Then
-            If CDbl(tvTreeView.SelectedNodeIndex) >= 0 Then
+            If Val(tvTreeView.SelectedNodeIndex) >= 0 Then
                 '选中单位节点
-                sRtName = tvTreeView.Nodes(CInt(tvTreeView.SelectedNodeIndex)).ID
+                sRtName = tvTreeView.GetNodeFromIndex(tvTreeView.SelectedNodeIndex).ID
             End If
 
             '填充数据

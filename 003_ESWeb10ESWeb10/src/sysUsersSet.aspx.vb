@@ -16,8 +16,8 @@ Public Class sysUsersSet
                 Exit Sub
             End If
             BuildTree()
-            InitData()
         End If
+        InitData()
     End Sub
 
     Private Sub InitData()
@@ -25,11 +25,11 @@ Public Class sysUsersSet
         Dim nodeName As String
         ' An empty index means no node is selected, and the frame then gets no src.
         If tvTreeView.SelectedNodeIndex = "" Then Exit Sub
-        If tvTreeView.SelectedNodeIndex >= 0 Then
+        If Val(tvTreeView.SelectedNodeIndex) >= 0 Then
             ' Node IDs are "T" plus the department id, so Mid(..., 2) strips the prefix: "T15"
             ' gives 15.
-            nodeId = Mid(CType(tvTreeView.Nodes(CInt(tvTreeView.SelectedNodeIndex)), BaseChildNode).ID, 2)
-            nodeName = tvTreeView.Nodes(CInt(tvTreeView.SelectedNodeIndex)).Text
+            nodeId = Mid(CType(tvTreeView.GetNodeFromIndex(tvTreeView.SelectedNodeIndex), BaseChildNode).ID, 2)
+            nodeName = tvTreeView.GetNodeFromIndex(tvTreeView.SelectedNodeIndex).Text
         End If
         frmGrd.Attributes.Add("src", "../sys/sysShowGrd.aspx?t=user" & _
         "&rootDeptId=" & nodeId & _

@@ -1,6 +1,7 @@
 ' Stand-in for the Internet-Explorer web controls (Microsoft.Web.UI.WebControls TreeView/TreeNode):
 ' a plain server control that renders its nodes as nested lists, keeps them in view state and
-' posts back the index ("0", "0.2" …) of the node last clicked as SelectedNodeIndex.
+' posts back the index ("0", "0.2" …) of the node last clicked as SelectedNodeIndex; with
+' AutoPostBack a click on a node's text posts the form at once.
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
@@ -14,6 +15,7 @@ Public Class TreeView
     Public Property Target As String = ""
     Public Property ImageUrl As String = ""
     Public Property ExpandedImageUrl As String = ""
+    Public Property AutoPostBack As Boolean
 
     Public Sub New()
         MyBase.New(HtmlTextWriterTag.Div)
@@ -24,6 +26,16 @@ Public Class TreeView
             Return m_nodes
         End Get
     End Property
+
+    ' The node at index ("0.2": the third child of the first node).
+    Public Function GetNodeFromIndex(ByVal index As String) As TreeNode
+        Dim n As TreeNode = Nothing, c = m_nodes
+        For Each i In index.Split("."c)
+            n = c(CInt(i))
+            c = n.Nodes
+        Next
+        Return n
+    End Function
 
     Public Property SelectedNodeIndex() As String
         Get
@@ -67,7 +79,7 @@ Public Class TreeView
             If n.CheckBox Then w.Write("<input type=""checkbox"" value=""{0}""{1} />", idx, If(n.Checked, " checked=""checked""", ""))
             Dim img = If(n.Expanded, If(n.ExpandedImageUrl, ExpandedImageUrl), If(n.ImageUrl, ImageUrl))
             If Not String.IsNullOrEmpty(img) Then w.Write("<img src=""{0}"" alt="""" onclick=""var u=this.parentNode.getElementsByTagName('ul')[0];if(u)u.style.display=u.style.display?'':'none';"" />", HttpUtility.HtmlAttributeEncode(img))
-            w.Write("<a{0} href=""{1}"" target=""{2}"" onclick=""document.getElementById('{3}_sel').value='{4}';"">{5}</a>",
+            w.Write("<a{0} href=""{1}"" target=""{2}"" onclick=""document.getElementById('{3}_sel').value='{4}';" & If(AutoPostBack, "document.getElementById('{3}_sel').form.submit();return false;", "") & """>{5}</a>",
                 If(String.IsNullOrEmpty(n.ID), "", " id=""" & HttpUtility.HtmlAttributeEncode(n.ID) & """"), HttpUtility.HtmlAttributeEncode(If(n.NavigateUrl, "#")),
                 HttpUtility.HtmlAttributeEncode(If(n.Target, Target)), ClientID, idx, HttpUtility.HtmlEncode(n.Text))
             RenderNodes(w, n.Nodes, idx & ".", n.Expanded)

@@ -12,7 +12,7 @@
 <body>
 <form id="Form1" runat="server">
 <table style="width:100%;height:95%"><tr>
-<td style="width:220px;vertical-align:top"><iewc:TreeView ID="tvTreeView" runat="server" /></td>
+<td style="width:220px;vertical-align:top"><iewc:TreeView ID="tvTreeView" runat="server" AutoPostBack="true" /></td>
 <td style="vertical-align:top">
 <input type="button" value="Rights" onclick="ES.tmpDialog('sysTmpAuth.aspx')" />
 <input type="button" value="Designers" onclick="ES.tmpDialog('sysTmpDesigner.aspx')" />

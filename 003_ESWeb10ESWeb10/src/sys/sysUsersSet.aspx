@@ -11,7 +11,7 @@
 </head>
 <body>
 <form id="Form1" runat="server">
-<iewc:TreeView ID="tvTreeView" runat="server" />
+<iewc:TreeView ID="tvTreeView" runat="server" AutoPostBack="true" />
 <iframe id="frmGrd" name="frmGrd" runat="server" frameborder="0" style="width:100%;height:100%"></iframe>
 </form>
 </body>
