@@ -16,6 +16,8 @@
 <input type="button" id="btnAllRight" runat="server" onclick="moveItems('lstRoles','lstSelRoles',true)" value="&gt;&gt;" />
 <input type="button" id="btnAllLeft" runat="server" onclick="moveItems('lstSelRoles','lstRoles',true)" value="&lt;&lt;" />
 <asp:ListBox ID="lstSelRoles" runat="server" SelectionMode="Multiple" Rows="12" />
+<input type="button" value="OK" onclick="ES.returnList('lstSelRoles')" />
+<input type="button" value="Cancel" onclick="doCancel()" />
 </form>
 </body>
 </html>

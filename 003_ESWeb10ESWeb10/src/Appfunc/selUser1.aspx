@@ -26,7 +26,7 @@
 <input type="hidden" id="hidExceptCom" runat="server" />
 <input type="hidden" id="hidrtId" runat="server" />
 <input type="hidden" id="hidAssignedUsers" runat="server" />
-<asp:Button ID="btnOK" runat="server" OnClientClick="return ES.returnUsers();" Text="OK" />
+<asp:Button ID="btnOK" runat="server" OnClientClick="return ES.returnList('lstSelUsers');" Text="OK" />
 </form>
 </body>
 </html>

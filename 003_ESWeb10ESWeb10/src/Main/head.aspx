@@ -14,7 +14,7 @@
 <div id="pnlMenuSys" runat="server" style="display:inline">
 <a href="../sys/sysUsersSet.aspx" target="main">Users</a> |
 <a href="../sys/sysTmpSet.aspx" target="main">Templates</a> |
-<a href="../sys/DefinedUrl.aspx" target="main">Links</a> |
+<a href="../sys/DefinedUrl.aspx?sType=AddRs" target="main">Links</a> |
 <a href="../Appfunc/log.aspx?type=1" target="main">Log</a> |
 </div>
 <div id="pnlOwn" runat="server" style="display:inline">

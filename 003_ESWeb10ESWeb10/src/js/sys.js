@@ -12,14 +12,25 @@ function showUsersToList(names, ids) {
     for (var i = 0; i < n.length; i++) l.options.add(new Option(n[i], v[i] || ''));
     ES.byId('hidselUser').value = names; ES.byId('hidselIds').value = ids;
 }
-// selUser1's OK: hands the chosen users to the window that opened the picker.
-ES.returnUsers = function () {
-    var l = ES.byId('lstSelUsers'), ids = [], names = [];
-    for (var i = 0; i < l.options.length; i++) { ids.push(l.options[i].value); names.push(l.options[i].text); }
+// A picker's OK: hands the chosen ids and names (comma lists) to the window that opened it, and closes.
+ES.returnPicked = function (ids, names) {
     var o = window.opener || window.parent;
     if (o && o.ES && o.ES.setPicked) o.ES.setPicked(ids.join(','), names.join(','));
     doCancel();
     return false;
+};
+// selUser1's and ShowSelectRoles' OK: the options of list id are the choice.
+ES.returnList = function (id) {
+    var l = ES.byId(id), ids = [], names = [];
+    for (var i = 0; i < l.options.length; i++) { ids.push(l.options[i].value); names.push(l.options[i].text); }
+    return ES.returnPicked(ids, names);
+};
+// sysSelectDepts' OK: the checked departments are the choice (only one with hidnoMulti 1).
+ES.returnDepts = function () {
+    var b = ES.byId('tvTreeView').getElementsByTagName('input'), ids = [], names = [];
+    for (var i = 0; i < b.length; i++) if (b[i].checked) { var a = b[i].parentNode.getElementsByTagName('a')[0]; ids.push(a.id.substring(1)); names.push(a.textContent); }
+    if (ES.byId('hidnoMulti').value == '1' && ids.length > 1) { alert('Choose one department.'); return false; }
+    return ES.returnPicked(ids, names);
 };
 // Moves the selected (or all) options of list from into list to.
 function moveItems(from, to, all) {
@@ -56,6 +67,10 @@ function saveAcl() {
 // sysTmpAuth: picks the departments of rights row n in the department tree.
 function openDept(n, isOuter) {
     setCurruntRow(n);
+    ES.setPicked = function (ids, names) {
+        var c = ES.byId('tbAcl').rows[n].cells;
+        c[3].textContent = ids; c[4].firstChild.nodeValue = names;
+    };
     ES.openDialog('sysSelectDepts.aspx?isAllowOuter=' + (isOuter ? 1 : 0), '50%', '70%');
 }
 // DefinedUrl: a link needs a name and a path before it is saved.
@@ -71,10 +86,25 @@ function IsAddNextRecord() {
 }
 // DefinedUrl: after editing a link, back to the list of links.
 function GoDefinedUrlList() { doCancel(); }
-// DefinedUrl: shows the roles and departments that may use the link.
+// DefinedUrl: shows the roles (comma lists) and their departments ("|" between roles) that may use the
+// link, and keeps them for the save in hidRoles and hidDepts ("id|name" and "deptIds|deptNames", ":" between roles).
 function ShowLinkAcl(roleIds, roleNames, deptIds, deptNames) {
     var d = ES.byId('divRoles'); if (!d) return;
-    d.textContent = [roleNames, deptNames].filter(function (s) { return s; }).join('; ');
+    var ids = roleIds ? roleIds.split(',') : [], n = (roleNames || '').split(','), di = (deptIds || '').split('|'), dn = (deptNames || '').split('|'), r = [], p = [];
+    for (var i = 0; i < ids.length; i++) { r.push(ids[i] + '|' + n[i]); p.push((di[i] || '') + '|' + (dn[i] || '')); }
+    ES.byId('hidRoleIds').value = roleIds || ''; ES.byId('hidRoleNames').value = roleNames || '';
+    ES.byId('hidRoles').value = r.join(':'); ES.byId('hidDepts').value = p.join(':');
+    d.textContent = [roleNames, deptNames].filter(function (s) { return s && s.replace(/\|/g, ''); }).join('; ');
+}
+// DefinedUrl: picks the link's roles in ShowSelectRoles; a role kept keeps its departments.
+function selectRoles() {
+    ES.setPicked = function (ids, names) {
+        var keep = {}, r = ES.byId('hidRoles').value.split(':'), d = ES.byId('hidDepts').value.split(':'), di = [], dn = [];
+        for (var i = 0; i < r.length; i++) keep[r[i].split('|')[0]] = (d[i] || '|').split('|');
+        ids.split(',').forEach(function (id) { var k = keep[id] || ['', '']; di.push(k[0]); dn.push(k[1]); });
+        ShowLinkAcl(ids, names, di.join('|'), dn.join('|'));
+    };
+    ES.openDialog('../Appfunc/ShowSelectRoles.aspx?Ids=' + encodeURIComponent(ES.byId('hidRoleIds').value), '50%', '70%');
 }
 // sysTmpSet: opens page (sysTmpAuth or sysTmpDesigner) for the template chosen in the list frame.
 ES.tmpDialog = function (page) {

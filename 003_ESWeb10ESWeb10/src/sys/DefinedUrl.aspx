@@ -18,6 +18,7 @@
 <asp:DropDownList ID="cboIsView" runat="server" />
 <asp:DropDownList ID="cboIsOpen" runat="server" />
 <div id="divRoles" runat="server"></div>
+<input type="button" value="Roles..." onclick="selectRoles()" />
 <asp:Button ID="btnSave" runat="server" Text="Save" />
 <input type="button" id="cmdClear" runat="server" value="Clear" />
 <input type="hidden" id="hidRtClass" runat="server" />

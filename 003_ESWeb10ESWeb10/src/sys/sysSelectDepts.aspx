@@ -8,11 +8,14 @@
 <link rel="stylesheet" href="../css/es.css" />
 <script type="text/javascript" src="../js/es.js"></script>
 <script type="text/javascript" src="../js/tree.js"></script>
+<script type="text/javascript" src="../js/sys.js"></script>
 </head>
 <body>
 <form id="Form1" runat="server">
 <iewc:TreeView ID="tvTreeView" runat="server" />
 <input type="hidden" id="hidnoMulti" runat="server" />
+<input type="button" value="OK" onclick="ES.returnDepts()" />
+<input type="button" value="Cancel" onclick="doCancel()" />
 </form>
 </body>
 </html>
