@@ -38,13 +38,10 @@ Public Class getTreeGrp
             Else
                 Dim cols As Object
                 ' For a nonzero flag, rtId carries "id_taskId". For example, "12_7" gives msRtId
-                ' "12" and mlTaskId 7.
+                ' "12" and mlTaskId 7; a bare "12" keeps mlTaskId -1, every task.
                 cols = Split(Request.QueryString("rtId"), "_")
-                If UBound(cols) = 0 Then
-                    Response.Write("<TREENODES/>")
-                End If
                 msRtId = cols(0)
-                mlTaskId = cols(1)
+                If UBound(cols) > 0 Then mlTaskId = cols(1)
             End If
 
             msUrl = Request.QueryString("url")

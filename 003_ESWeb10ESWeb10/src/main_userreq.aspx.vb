@@ -117,6 +117,7 @@ Public Class main_userreq
             lblInfo.Text = eshome.RegPrompt
             If eshome.AutoRegUser Then
                 If eshome.AllowOuter Then
+                    rdoOuter.Checked = True
                     showOuter(True)
                 Else
                     showOuter(False)
@@ -194,7 +195,7 @@ Public Class main_userreq
     Private Sub sendEmail(ByVal name As String, ByVal email As String)
     End Sub
     Private Sub doError(ByVal errMsg As String)
-        Response.Write("<script type='text/javascript' language='javaScript'>alert('" & errMsg & "');</script>")
+        Response.Write("<script type='text/javascript' language='javaScript'>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(errMsg) & "');</script>")
     End Sub
 
     Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click

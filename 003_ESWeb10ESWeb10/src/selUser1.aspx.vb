@@ -251,9 +251,11 @@ Public Class selUser1
             Next
         End If
 
-        ' The list is cut back to the single "all" item before SelRole adds departments again, so
-        ' repeated switches add no duplicates.
+        ' The list is cut back to the single "all" item before SelRole adds departments again, and
+        ' the tree is emptied before it is built for the list chosen, so repeated switches add no
+        ' duplicates.
         cboDept.Items.Clear()
+        tvTreeView.Nodes.Clear()
         With cboDept
             .Items.Add(New System.Web.UI.WebControls.ListItem(mRm.GetString("S00606"), "all"))
         End With

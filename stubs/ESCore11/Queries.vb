@@ -181,7 +181,7 @@ Partial Public Class ESQry
         If Count > 0 Then Return True
         rs = Db().ExecQuery("select f.id, f.name, f.base_type from es_qry_fld q join es_tmp_field f on f.id = q.fld_id where q.qry_id = ? order by q.ord", ServerDb.P(id))
         Do Until rs.EOF
-            Add(New ESQryFld With {.FldId = CInt(rs.Fields(0)), .FldName = CStr(rs.Fields(1)), .BaseType = CInt(rs.Fields(2))})
+            Add(New ESQryFld With {.FldId = CInt(rs.Fields(0)), .FldName = CStr(rs.Fields(1)), .BaseType = CInt(rs.Fields(2))}, CStr(rs.Fields(1)))
             rs.moveNext()
         Loop
         Return True
