@@ -109,10 +109,85 @@ Public Class AdminTests
         Assert.Contains(">Head Office</a>", s.Fetch("sys/sysUsersSet.aspx", jar))
     End Sub
 
-    ' Posts fields back to the page at url as the page's own form, with the hidden state the
-    ' fields do not set.
-    Private Function Post(ByVal url As String, ByVal jar As CookieContainer, ByVal fields As String) As String
-        Dim state = Regex.Matches(s.Fetch(url, jar), "name=""(__\w+)"" id=""\w+"" value=""([^""]*)""").Cast(Of Match)().Where(Function(m) Not fields.Contains(m.Groups(1).Value & "=")).Select(Function(m) m.Groups(1).Value & "=" & WebUtility.UrlEncode(WebUtility.HtmlDecode(m.Groups(2).Value)))
+    ' The head's Links entry opens the page for a new link.
+    <Fact>
+    Public Sub LinksEntryOpensNewLink()
+        Dim jar = s.SignIn()
+        Dim u = Regex.Match(s.Fetch("Main/head.aspx", jar), "href=""\.\./(sys/DefinedUrl[^""]*)""").Groups(1).Value
+        Assert.Matches("id=""hidsType""[^>]*value=""AddRs""", s.Fetch(u, jar))
+    End Sub
+
+    ' A click on a class of the tree (index 0.0) posts back and lists the class's templates.
+    <Fact>
+    Public Sub ClassClickListsTemplates()
+        Dim jar = s.SignIn()
+        Dim u = Regex.Match(Post("sys/sysTmpSet.aspx", jar, "tvTreeView=0.0"), "src=""\.\./(sys/sysShowTmpList[^""]*)""").Groups(1).Value
+        Assert.Equal("sys/sysShowTmpList.aspx?n=T1", u)
+        Assert.Contains(">Expense claim</td>", s.Fetch(u, jar))
+    End Sub
+
+    ' A click on a department posts back and lists its users: name, login and department.
+    <Fact>
+    Public Sub DepartmentClickListsUsers()
+        Dim jar = s.SignIn()
+        Dim u = Regex.Match(Post("sys/sysUsersSet.aspx", jar, "tvTreeView=0"), "src=""\.\./(sys/sysShowGrd[^""]*)""").Groups(1).Value
+        Dim t = Regex.Replace(s.Fetch(WebUtility.HtmlDecode(u), jar), "<[^>]*>|\s+", " ")
+        Assert.Matches("User One +user1 +Head Office", t)
+    End Sub
+
+    ' Switching selUser1's list to roles and back shows each tree once.
+    <Fact>
+    Public Sub UserPickerSwitchesLists()
+        Dim jar = s.SignIn()
+        Dim roles = Post("Appfunc/selUser1.aspx", jar, "__EVENTTARGET=cboDR&cboDR=Role")
+        Assert.DoesNotContain(">Head Office</a>", roles)
+        Assert.Equal(1, Regex.Matches(roles, ">Staff</a>").Count)
+        Assert.Equal(1, Regex.Matches(Post("Appfunc/selUser1.aspx", jar, "__EVENTTARGET=cboDR&cboDR=Dept", roles), ">Head Office</a>").Count)
+    End Sub
+
+    ' A to-do branch named without its task answers the groups of every task.
+    <Fact>
+    Public Sub ToDoGroupsWithoutTask()
+        Dim jar = s.SignIn()
+        Dim u = "RequestUrl/getTreeGrp.aspx?url=main.aspx&flag=1&rtId=1"
+        Assert.Equal(s.Fetch(u & "_1", jar), s.Fetch(u, jar))
+    End Sub
+
+    ' A view's groups, for a user of the view, link by the grouped fields' ids.
+    <Fact>
+    Public Sub ViewGroupsForUserOfView()
+        Dim jar = s.SignIn("user2")
+        Assert.Contains("fldId=F1_$", s.Fetch("RequestUrl/getTreeGrp.aspx?flag=3&rtId=1&url=view.aspx", jar))
+    End Sub
+
+    ' A taken login with a quote is refused in an alert that runs.
+    <Fact>
+    Public Sub TakenLoginAlerted()
+        Dim jar As New CookieContainer
+        Dim f = "txtName=Pat&txtLogin=o%27neil&txtPwd=a&txtDept=Head+Office&hidDeptId=1&btnSubmit=Submit"
+        Post("Main/userreq.aspx", jar, f)
+        Assert.Contains("[The login name o\u0027neil is taken.]')", Post("Main/userreq.aspx", jar, f))
+    End Sub
+
+    ' With outside users allowed, userreq opens with the outside choice checked, and the user
+    ' registered with it is an outside one with the company.
+    <Fact>
+    Public Sub OuterUserRegistered()
+        s.Exec("update es_home set allow_outer = 1")
+        Try
+            Dim jar As New CookieContainer
+            Dim kind = Regex.Match(s.Fetch("Main/userreq.aspx", jar), "<input[^>]*value=""(\w+)""[^>]*checked").Groups(1).Value
+            Post("Main/userreq.aspx", jar, "kind=" & kind & "&txtName=Al&txtLogin=al&txtPwd=a&txtCompany=Acme&txtAddress=Main+St&txtTelePhone=1&txtEmail=al%40acme.example&btnSubmit=Submit")
+            Assert.Equal("Acme", s.Exec("select company from es_user where login = 'al' and is_outer <> 0"))
+        Finally
+            s.Exec("update es_home set allow_outer = 0")
+        End Try
+    End Sub
+
+    ' Posts fields back to the page at url (its html when given) as the page's own form, with the
+    ' hidden state the fields do not set.
+    Private Function Post(ByVal url As String, ByVal jar As CookieContainer, ByVal fields As String, Optional ByVal html As String = Nothing) As String
+        Dim state = Regex.Matches(If(html, s.Fetch(url, jar)), "name=""(__\w+)"" id=""\w+"" value=""([^""]*)""").Cast(Of Match)().Where(Function(m) Not fields.Contains(m.Groups(1).Value & "=")).Select(Function(m) m.Groups(1).Value & "=" & WebUtility.UrlEncode(WebUtility.HtmlDecode(m.Groups(2).Value)))
         Return s.Fetch(url, jar, String.Join("&", state) & "&" & fields)
     End Function
 End Class

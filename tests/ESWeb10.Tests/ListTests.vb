@@ -95,7 +95,7 @@ Public Class ListTests
     Public Sub NewMessageShownOnce()
         Dim a = s.SignIn("admin"), b = s.SignIn("admin")
         Dim pa = s.Fetch("Appfunc/currentMsg.aspx", a), pb = s.Fetch("Appfunc/currentMsg.aspx", b)
-        Exec("insert into es_msg (user_id, from_uid, content) values (1, 2, 'Please check')")
+        s.Exec("insert into es_msg (user_id, from_uid, content) values (1, 2, 'Please check')")
         Thread.Sleep(61000)
         Assert.Contains("popmsg(""You have [1] new messages"",""User&nbsp;One:&nbsp;Please&nbsp;check"")", s.Fetch("Appfunc/currentMsg.aspx", a, Hidden(pa)))
         Assert.DoesNotContain("popmsg(", s.Fetch("Appfunc/currentMsg.aspx", b, Hidden(pb)))
@@ -124,7 +124,7 @@ Public Class ListTests
     ' admin withdraws from the to-do list the process he started on case 8.
     <Fact>
     Public Sub TodoListWithdrawsStart()
-        Exec("insert into es_case (rc_id, rt_id, fill_uid) values (8, 1, 1); insert into es_work_item (id, rc_id, rt_id, task_id, user_id) values (8, 8, 1, 1, 1)")
+        s.Exec("insert into es_case (rc_id, rt_id, fill_uid) values (8, 1, 1); insert into es_work_item (id, rc_id, rt_id, task_id, user_id) values (8, 8, 1, 1, 1)")
         Dim jar = s.SignIn("admin")
         Dim html = s.Fetch("Main/todolist.aspx", jar)
         Assert.Contains(">Expense claim 8<", html)
@@ -135,7 +135,7 @@ Public Class ListTests
     ' work item one to do again.
     <Fact>
     Public Sub DoneListUndoesFirstRow()
-        Exec("insert into es_case (rc_id, rt_id, fill_uid) values (9, 1, 3); insert into es_work_item (id, rc_id, rt_id, task_id, user_id, state, com_date) values (9, 9, 1, 1, 1, 2, '2026-01-20 10:00:00')")
+        s.Exec("insert into es_case (rc_id, rt_id, fill_uid) values (9, 1, 3); insert into es_work_item (id, rc_id, rt_id, task_id, user_id, state, com_date) values (9, 9, 1, 1, 1, 2, '2026-01-20 10:00:00')")
         Dim jar = s.SignIn("admin")
         Post("Appfunc/haveDone.aspx", jar, s.Fetch("Appfunc/haveDone.aspx", jar), "Undo")
         Assert.Contains(">Expense claim 9<", s.Fetch("Main/todolist.aspx", jar))
@@ -161,18 +161,6 @@ Public Class ListTests
         Assert.Contains(">Entry 5<", html)
         Assert.Contains(">Entry 1<", html)
         Assert.DoesNotContain(">Entry 6<", html)
-    End Sub
-
-    ' Runs sql on the site's server database.
-    Private Sub Exec(ByVal sql As String)
-        Dim cfg As New Xml.XmlDocument
-        cfg.Load(Path.Combine(s.Site, "Web.config"))
-        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(s.Site, cfg.SelectSingleNode("//appSettings/add[@key='DB']/@value").Value))
-            cn.Open()
-            Dim cmd = cn.CreateCommand()
-            cmd.CommandText = sql
-            cmd.ExecuteNonQuery()
-        End Using
     End Sub
 
     ' The page's hidden state fields as form data.

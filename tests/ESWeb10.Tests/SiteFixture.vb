@@ -96,6 +96,16 @@ Public Class SiteFixture
         End Using
     End Function
 
+    ' Runs sql on the server database; the first value it gives.
+    Public Function Exec(ByVal sql As String) As Object
+        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & mDb)
+            cn.Open()
+            Dim cmd = cn.CreateCommand()
+            cmd.CommandText = sql
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mHost.Kill()
         mHost.WaitForExit()
