@@ -212,7 +212,7 @@ Partial Public Class ESxlTables
             End If
             Dim f = CType(t.AppendChild(doc.CreateElement("f")), Xml.XmlElement)
             SetAttrs(f, "i", rs.Fields(3), "n", "F" & CStr(rs.Fields(3)), "sh", rs.Fields(1), "r1", rs.Fields(4), "c1", rs.Fields(5), "r2", rs.Fields(7), "c2", rs.Fields(5), "hm", 0, "bt", rs.Fields(6), "s", rs.Fields(8), "nn", rs.Fields(12))
-            If CStr(rs.Fields(9)) <> "" Then SetAttrs(f, "st", rs.Fields(9), "sn", rs.Fields(10), "tree", rs.Fields(9), "mia", rs.Fields(11))
+            If CStr(rs.Fields(9)) <> "" Then SetAttrs(f, "st", rs.Fields(9), "sn", rs.Fields(10), "tree", rs.Fields(10), "mia", rs.Fields(11))
             For Each a In New String() {"r1", "c1"}
                 t.SetAttribute(a, CStr(Math.Min(CInt(t.GetAttribute(a)), CInt(f.GetAttribute(a)))))
             Next

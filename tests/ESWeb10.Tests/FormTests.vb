@@ -69,7 +69,7 @@ Public Class FormTests
         Dim r = s.Fetch("RequestUrl/expendForm.aspx?k=" & k, jar, "cs=0&cr=8&cc=2&num=2&fillnum=1&flds=&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":8,""c"":2,""v"":""Hotel""}]"))
         Assert.Equal("{""expandForm"":true,""isOk"":true,""expand"":true}", r)
         r = s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=8&n=5&header=0", jar)
-        Assert.Contains("<td x=8 y=2 auto='4' v='Hotel' s='2' sn='1,6' fid='6'", r)
+        Assert.Contains("<td x=8 y=2 auto='4' v='Hotel' s='2' sn='Cost centers,6' fid='6'", r)
         Assert.Contains("<td x=11 y=3 auto='4' v='' s='0' fid='7'", r)
         Assert.Contains("<td x=12 y=3></td>", r)
     End Sub

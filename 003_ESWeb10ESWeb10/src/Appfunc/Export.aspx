@@ -6,6 +6,7 @@
 <title>Export</title>
 <link rel="stylesheet" href="../css/es.css" />
 <script type="text/javascript" src="../js/es.js"></script>
+<script type="text/javascript" src="../js/book.js"></script>
 </head>
 <body>
 <form id="Form1" runat="server">
@@ -16,7 +17,7 @@
 <asp:CheckBox ID="chkNo" runat="server" Text="" />
 <asp:CheckBox ID="chkProtect" runat="server" Text="" />
 <input type="hidden" id="hidRtId" runat="server" />
-<input type="button" id="tdOk" runat="server" value="OK" />
+<input type="button" id="tdOk" runat="server" value="OK" onclick="ES.book.exportFile()" />
 <table><tr><td id="message" runat="server"></td></tr></table>
 </form>
 </body>

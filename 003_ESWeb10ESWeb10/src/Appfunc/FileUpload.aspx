@@ -15,6 +15,8 @@
 <input type="hidden" id="ExtraParas" runat="server" />
 <input type="hidden" id="hidFldId" runat="server" />
 <input type="hidden" id="OpType" runat="server" />
+<input type="button" value="Upload" onclick="ES.popup.upload()" />
+<input type="button" value="Cancel" onclick="cancelUpload()" />
 </form>
 </body>
 </html>

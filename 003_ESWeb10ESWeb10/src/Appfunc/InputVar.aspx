@@ -12,6 +12,9 @@
 <form id="Form1" runat="server">
 <asp:DataGrid ID="Grid" runat="server" AutoGenerateColumns="true" />
 <input type="hidden" id="hidRecordCount" runat="server" />
+<input type="button" value="OK" onclick="ES.book.inputsOk()" />
+<input type="button" value="Cancel" onclick="doCancel()" />
+<script type="text/javascript">ES.book.inputVars();</script>
 </form>
 </body>
 </html>

@@ -14,7 +14,7 @@
 <input type="hidden" id="txtOldValue" runat="server" />
 <iewc:TreeView ID="tvTreeView" runat="server" />
 <asp:TextBox ID="TextBox1" runat="server" />
-<asp:Button ID="btnOK" runat="server" Text="OK" />
+<asp:Button ID="btnOK" runat="server" Text="OK" OnClientClick="ES.popup.returnValue(document.getElementById('TextBox1').value);return false;" />
 </form>
 </body>
 </html>

@@ -10,7 +10,6 @@
 </head>
 <body>
 <form id="Form1" runat="server">
-<input type="button" id="btnSaveBook" value="Save" onclick="ES.ActiveBook.save()" />
 <table><tr id="trEditorBar" runat="server"><td>
 <button type="button" id="btnInsertRow" runat="server">Insert row</button>
 <button type="button" id="btnInsertCol" runat="server">Insert column</button>

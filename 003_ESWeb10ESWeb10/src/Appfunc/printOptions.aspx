@@ -9,7 +9,9 @@
 </head>
 <body>
 <form id="Form1" runat="server">
-
+<label><input type="checkbox" id="chkActive" /> Only the current sheet</label>
+<input type="button" value="Print" onclick="window.parent.ES.book.print(document.getElementById('chkActive').checked)" />
+<input type="button" value="Cancel" onclick="doCancel()" />
 </form>
 </body>
 </html>

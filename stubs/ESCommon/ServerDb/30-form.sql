@@ -24,10 +24,13 @@ CREATE TABLE es_rule (id INTEGER PRIMARY KEY, rt_id INTEGER NOT NULL, name TEXT 
 INSERT INTO es_tmp_prop (rt_id) VALUES (1);
 INSERT INTO es_tmp_css (rt_id, xml) VALUES (1, '<WebContent>
 <bk><sh i="1" n="Sheet1" r1="1" c1="1" rn="9" cn="3"><att><standard header="1" gridline="1" width="60" height="18"/><rows/><cols/></att></sh></bk>
-<cs><cssh i="1"><c r1="1" c1="1" r2="1" c2="2"><val v="Expense claim"/></c><c r1="2" c1="1"><val v="Item"/></c><c r1="3" c1="1"><val v="Price"/></c><c r1="4" c1="1"><val v="Quantity"/></c><c r1="5" c1="1"><val v="Total"/></c><c r1="7" c1="1"><val v="Date"/></c><c r1="7" c1="2"><val v="Description"/></c><c r1="7" c1="3"><val v="Amount"/></c></cssh></cs>
+<cs><cssh i="1"><c r1="1" c1="1" r2="1" c2="2"><val v="Expense claim"/></c><c r1="2" c1="1"><val v="Item"/></c><c r1="3" c1="1"><val v="Price"/></c><c r1="4" c1="1"><val v="Quantity"/></c><c r1="5" c1="1"><val v="Total"/></c><c r1="6" c1="1"><val v="Receipt"/></c><c r1="7" c1="1"><val v="Date"/></c><c r1="7" c1="2"><val v="Description"/></c><c r1="7" c1="3"><val v="Amount"/></c></cssh></cs>
 <fs/><charts><chart sheet="0" width="240" height="160" left="200" top="20"><chartType>0</chartType><datasource><series><caption>Amount</caption><catagory><item type="0" sheet="1" r1="8" c1="2" r2="9" c2="2"/></catagory><values><item type="0" sheet="1" r1="8" c1="3" r2="9" c2="3"/></values></series></datasource><chartOption><title caption="Details"/><legend ifHas="0"/></chartOption></chart></charts><css><fonts/><borders/></css><sts/><ifsts/><fcsall><fcs><rng sh="1" r1="5" c1="2" r2="5" c2="2" xl=""/><fc type="1" op="5" xl="xlOver"><fm i="1" txt1="100"/></fc></fcs></fcsall><dvsall><dvs><rng sh="1" r1="4" c1="2" r2="4" c2="2"/><dv t="1" op="7" as="1" it="" im="" et="Quantity" em="A whole number of at least 1." ib="True" si="False" se="True" ime="0"><fm i="1" txt1="1"/></dv></dvs></dvsall><options/>
 </WebContent>');
 UPDATE es_tmp_field SET not_null = 1 WHERE id = 1;
+-- Receipt, a picture (base type 6) of table 1.
+INSERT INTO es_tmp_field (id, tab_id, name, base_type, r, c) VALUES (8, 1, 'Receipt', 6, 6, 2);
+ALTER TABLE T1 ADD COLUMN F8 TEXT;
 INSERT INTO es_tmp_table (id, rt_id, sheet_id, name, style) VALUES (2, 1, 1, 'Details', 2);
 INSERT INTO es_tmp_field (id, tab_id, name, base_type, r, c, r2) VALUES (5, 2, 'Date', 2, 8, 1, 9), (6, 2, 'Description', 2, 8, 2, 9), (7, 2, 'Amount', 1, 8, 3, 9);
 CREATE TABLE T2 (rc_id INTEGER NOT NULL, rn INTEGER NOT NULL DEFAULT 1, F5 TEXT, F6 TEXT, F7 REAL, PRIMARY KEY (rc_id, rn));
