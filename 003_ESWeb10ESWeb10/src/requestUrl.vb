@@ -76,7 +76,7 @@ Public Class RequestUrl_expendForm
 
                 moBaseBook.expandForm(type, CLng(sAddNum), tgR2, refNode, True, False)
 
-                Dim sCalc As ArrayList
+                Dim sCalc As New ArrayList
                 moBaseBook.moArrV = joinClnArrV(moBaseBook.moArrV, sParams, False, Nothing, sCalc, True, moBaseBook)
 
                 '------------------生成需要计算的单元格数组------------------------
@@ -204,7 +204,7 @@ Public Class getChart
             ' 上面已经将前台的clnArrv更新并放在session中
 
             If chartPath = "" Or chartType = "" Then
-                mbHasError = False
+                mbHasError = True
                 miErrNum = -69
                 msErrMsg = "未指定图表类型或路径。"
             Else

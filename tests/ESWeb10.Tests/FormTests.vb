@@ -74,6 +74,23 @@ Public Class FormTests
         Assert.Contains("<td x=12 y=3></td>", r)
     End Sub
 
+    ' An expansion with no changed cells adds the rows all the same.
+    <Fact>
+    Public Sub ExpendFormWithoutChangedCells()
+        Dim k As String = Nothing
+        NewCase(k)
+        Assert.Equal("{""expandForm"":true,""isOk"":true,""expand"":true}", s.Fetch("RequestUrl/expendForm.aspx?k=" & k, jar, "cs=0&cr=8&cc=2&num=2&fillnum=1&flds=&data="))
+    End Sub
+
+    ' A value with a quote (typed into Item) stays whole in getRows1's cell markup.
+    <Fact>
+    Public Sub GetRowsEncodesQuote()
+        Dim k As String = Nothing
+        NewCase(k)
+        s.Fetch("RequestUrl/requestCal.aspx?k=" & k, jar, "t=0&r=2&c=2&auto=0&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":2,""c"":2,""v"":""O'Brien""}]"))
+        Assert.Contains(" v='O&#39;Brien' ", s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=1&n=5&header=0", jar))
+    End Sub
+
     ' The hidden fields of a page's form, URL-encoded, with the extra fields given instead.
     Private Shared Function PostBack(ByVal page As String, ByVal extra As String) As String
         Dim f = Regex.Matches(page, "<input (?:type=""hidden"" )?name=""([^""]+)"" id=""[^""]*"" (?:type=""hidden"" )?value=""([^""]*)""").Cast(Of Match)().Where(Function(m) Not extra.Contains(m.Groups(1).Value & "=")).Select(Function(m) m.Groups(1).Value & "=" & WebUtility.UrlEncode(WebUtility.HtmlDecode(m.Groups(2).Value)))
@@ -97,6 +114,16 @@ Public Class FormTests
         Dim r = s.Fetch(url, jar, PostBack(page, "btnSearch=Search&txtPageSize=50"))
         Assert.Contains("Records: <span id=""lblRecordNum"">1</span>", r)
         Assert.Contains("<td>T02</td><td>Hotel</td><td>Trips</td>", r)
+    End Sub
+
+    ' The pick list sorted by Name (ascending first) runs from Hotel to Travel.
+    <Fact>
+    Public Sub PopupListSortsAscending()
+        Dim k As String = Nothing
+        NewCase(k)
+        Dim url = "Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Expense%20types&paras="
+        Dim r = s.Fetch(url, jar, PostBack(s.Fetch(url, jar), "__EVENTTARGET=dtGrid%24ctl00%24ctl02&__EVENTARGUMENT="))
+        Assert.Matches("(?s)>Hotel<.*>Meals<.*>Office supplies<.*>Postage<.*>Travel<", r)
     End Sub
 
     ' Item takes several expense types: its pick list offers a check box on each row and all.
@@ -125,6 +152,15 @@ Public Class FormTests
         r = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_1_0"))
         Assert.Contains("Records: <span id=""lblRecordNum"">5</span>", r)
         Assert.Contains("<td>S20</td><td>Person 20</td><td>0201</td>", r)
+    End Sub
+
+    ' The Staff list's tree node Sales keeps the fifteen people of the centers below it.
+    <Fact>
+    Public Sub PopupListParentNodeKeepsItsCenters()
+        Dim k As String = Nothing
+        NewCase(k)
+        Dim url = "Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Staff&paras="
+        Assert.Contains("Records: <span id=""lblRecordNum"">15</span>", s.Fetch(url, jar, PostBack(s.Fetch(url, jar), "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_0")))
     End Sub
 
     ' The Description cell's pick tree fills the session's Tree_1 from the standard tree and
@@ -201,6 +237,23 @@ Public Class FormTests
         Assert.Contains("<td x=11 y=2></td>", r)
     End Sub
 
+    ' applyRules with a book key the session does not hold answers that the form is not open.
+    <Fact>
+    Public Sub ApplyRulesUnknownBook()
+        Dim k As String = Nothing
+        NewCase(k)
+        Assert.Contains("The form is no longer open", s.Fetch("RequestUrl/applyRules.aspx?k=nope", jar, "rules=1&input=&t=grid0&r=2&c=2&data="))
+    End Sub
+
+    ' A change of Item runs its rule 1: "Trips" fills the Details rows with that group's types.
+    <Fact>
+    Public Sub ItemChangeRunsItsRule()
+        Dim k As String = Nothing
+        NewCase(k)
+        s.Fetch("RequestUrl/requestCal.aspx?k=" & k, jar, "t=0&r=2&c=2&auto=2&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":2,""c"":2,""v"":""Trips""}]"))
+        Assert.Contains("<td x=10 y=2 auto='4' v='Meals'", s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=8&n=4&header=0", jar))
+    End Sub
+
     ' Item's link goes to its web address with the cell's value as the parameter "item".
     <Fact>
     Public Sub OpenLinkFollowsUrl()
@@ -240,6 +293,14 @@ Public Class FormTests
         IO.File.Delete(file)
     End Sub
 
+    ' getChart without a chart type or path answers the code's error -69.
+    <Fact>
+    Public Sub GetChartNeedsTypeAndPath()
+        Dim k As String = Nothing
+        NewCase(k)
+        Assert.Contains("""isOk"":false,""errNum"":-69", s.Fetch("RequestUrl/getChart.aspx?k=" & k, jar, "t=&p=&data="))
+    End Sub
+
     ' Main1's Insert row adds a Details row after the current one (rows 8-10), and its Delete row
     ' takes it away again (rows 8-9).
     <Fact>
@@ -250,6 +311,18 @@ Public Class FormTests
         Assert.Matches("<td x=""10"" y=""1"" v="""" s=""0"" fid=""5""", page)
         page = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=btnDelRow&hidCurR=9&hidCurC=2&hidNumDel=1&txtCurSheet=0"))
         Assert.Contains("<td x=""9"" y=""1"" v="""" s=""0"" fid=""5""", page)
+        Assert.Contains("<td x=""10"" y=""1""></td>", page)
+    End Sub
+
+    ' Two Details rows inserted (rows 8-11) and two deleted leave rows 8-9, and the chart of
+    ' them with its range.
+    <Fact>
+    Public Sub Main1DeletesTwoOfFourRows()
+        Dim k As String = Nothing
+        Const url = "Appfunc/main.aspx?repref=1&isReadOnly=0"
+        Dim page = s.Fetch(url, jar, PostBack(NewCase(k), "__EVENTTARGET=btnInsertRow&hidCurR=8&hidCurC=2&hidNumIns=2&txtCurSheet=0"))
+        Assert.Contains("<td x=""11"" y=""1"" v="""" s=""0"" fid=""5""", page)
+        page = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=btnDelRow&hidCurR=9&hidCurC=2&hidNumDel=2&txtCurSheet=0"))
         Assert.Contains("<td x=""10"" y=""1""></td>", page)
     End Sub
 
@@ -264,14 +337,15 @@ Public Class FormTests
     End Sub
 
     ' Rule 2's input variable is listed by InputVar; applied with the group "Office" given there,
-    ' it fills the Details rows with that group's two expense types.
+    ' it fills the Details rows with that group's two expense types and answers those cells.
     <Fact>
     Public Sub RuleInputVariableDrivesFill()
         Dim k As String = Nothing
         NewCase(k)
         Assert.Contains("<td>2</td><td>Rates of a group</td><td>grp</td><td>2</td>", s.Fetch("Appfunc/InputVar.aspx?k=" & k & "&sSelRules=2", jar))
-        s.Fetch("RequestUrl/applyRules.aspx?k=" & k, jar, "rules=2&input=2,grp,Office&t=grid0&r=2&c=2&data=")
-        Dim r = s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=8&n=3&header=0", jar)
+        Dim r = s.Fetch("RequestUrl/applyRules.aspx?k=" & k, jar, "rules=2&input=2,grp,Office&t=grid0&r=2&c=2&data=")
+        Assert.Contains("\""v\"":\""Office supplies\""", r)
+        r = s.Fetch("RequestUrl/getRows1.aspx?k=" & k & "&sheetNo=0&begin=8&n=3&header=0", jar)
         Assert.Contains("<td x=8 y=2 auto='4' v='Office supplies'", r)
         Assert.Contains("<td x=9 y=3 auto='4' v='5'", r)
         Assert.Contains("<td x=10 y=2></td>", r)
@@ -291,7 +365,8 @@ Public Class FormTests
         Assert.Contains("\""re\"":true}", cal("3"))
     End Sub
 
-    ' Scratch, the older pick tree, fills Tree_1 the same way and nests the nodes by their codes.
+    ' Scratch, the older pick tree, fills Tree_1 the same way and nests the nodes by their codes;
+    ' a name's spaces show as spaces.
     <Fact>
     Public Sub ScratchNestsTreeByCodes()
         Dim k As String = Nothing
@@ -299,5 +374,6 @@ Public Class FormTests
         Dim page = s.Fetch("Appfunc/Scratch.aspx?k=" & k & "&t=0&r=8&c=2&id=6&paras=&treeName=Cost%20centers&value=", jar)
         Assert.Matches("<a id=""01""[^>]*>Sales</a><ul[^>]*><li class=""leaf""><a id=""0101""", page)
         Assert.Matches("<a id=""02""[^>]*>Service</a><ul[^>]*><li class=""leaf""><a id=""0201""", page)
+        Assert.Contains(">Sales&nbspNorth</a>", page)
     End Sub
 End Class

@@ -47,9 +47,9 @@ Public Class SaveTests
         Return WebUtility.UrlEncode(String.Format("[{{""t"":0,""r"":2,""c"":2,""v"":""{0}""}},{{""t"":0,""r"":3,""c"":2,""v"":""{1}""}},{{""t"":0,""r"":4,""c"":2,""v"":""{2}""}},{{""t"":0,""r"":5,""c"":2,""v"":""{3}""}}]", item, price, qty, price * qty))
     End Function
 
-    ' One value of the server database.
+    ' One value of the server database (Nothing for a change).
     Private Function Scalar(ByVal sql As String, ByVal ParamArray values() As Object) As Object
-        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(s.Site, "App_Data", "es.db") & ";Read Only=True")
+        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(s.Site, "App_Data", "es.db"))
             cn.Open()
             Dim cmd = cn.CreateCommand()
             cmd.CommandText = sql
@@ -82,9 +82,23 @@ Public Class SaveTests
         Assert.Contains(">Seminar<", s.Fetch("Appfunc/dataQuery.aspx", jar))
     End Sub
 
+    ' A template that asks for the save dialog shows it before a new case is saved.
+    <Fact>
+    Public Sub SaveDialogWhenTemplateAsks()
+        Dim saveUrl As String = Nothing
+        Open("Appfunc/main.aspx?repref=1&isReadOnly=0", saveUrl)
+        Scalar("update es_tmp_prop set pop_win_on_save = 1 where rt_id = 1")
+        Try
+            Assert.Contains("window.parent.preSaveDialogIsShow();", s.Fetch(saveUrl, jar))
+        Finally
+            Scalar("update es_tmp_prop set pop_win_on_save = 0 where rt_id = 1")
+        End Try
+    End Sub
+
     ' A work item saved for later keeps its changed values and stays to do; saved for good it is
     ' done and hands the case to the user chosen for the next task (none chosen: refused), whom
-    ' SelGrid offers; that user sends it back to admin.
+    ' SelGrid offers (the task's departments, the one handing it on left out, its assigned user
+    ' alone); that user sends it back to admin.
     <Fact>
     Public Sub TempSaveSaveAndSendBack()
         Dim saveUrl As String = Nothing
@@ -98,6 +112,8 @@ Public Class SaveTests
         Assert.Contains("window.parent.preSaveDialogIsShow();", dialog)
         Assert.Contains("<td>Pay</td>", dialog)
         Assert.Contains(">User Two<", s.Fetch("Appfunc/SelGrid.aspx?p=Role&u=2", jar))
+        Assert.Contains("&quot;1&quot;,&quot;2&quot;,&quot;1&quot;,&quot;1&quot;", dialog)
+        Assert.DoesNotContain(">User One<", s.Fetch("Appfunc/SelGrid.aspx?p=Dept&u=1", jar))
         Assert.Contains("Choose+the+users+of+the+task+Pay", s.Fetch(saveUrl, jar, Hidden(dialog) & "&__EVENTTARGET=btnSave&__EVENTARGUMENT="))
         Dim user = WebUtility.UrlEncode(Regex.Match(dialog, "name=""([^""]*txtUser)""").Groups(1).Value)
         Assert.Contains("parent.handleSaveResponse(", s.Fetch(saveUrl, jar, Hidden(dialog) & "&" & user & "=3&__EVENTTARGET=btnSave&__EVENTARGUMENT="))
