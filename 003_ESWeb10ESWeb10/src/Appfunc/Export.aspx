@@ -18,6 +18,7 @@
 <asp:CheckBox ID="chkProtect" runat="server" Text="" />
 <input type="hidden" id="hidRtId" runat="server" />
 <input type="button" id="tdOk" runat="server" value="OK" onclick="ES.book.exportFile()" />
+<input type="button" value="Close" onclick="doCancel()" />
 <table><tr><td id="message" runat="server"></td></tr></table>
 </form>
 </body>

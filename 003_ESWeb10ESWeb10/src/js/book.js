@@ -93,11 +93,11 @@ ES.book.notifier = { hide: function () { var n = ES.byId('esNotifier'); if (n) n
 function getNotifier() { return ES.book.notifier; }
 // The save dialog is up: it is shown over the form.
 function preSaveDialogIsShow() { var f = ES.byId('esDialog'); if (f) f.style.display = ''; }
-// After saving: show msg, then go to newUrl (when given) or back to url.
+// After saving: show msg, then go to newUrl (when given) or back to url, both relative to the form.
 function handleSaveResponse(url, msg, updId, newUrl) {
     ES.closeDialog();
     if (msg) { var d = document.createElement('div'); d.innerHTML = msg; alert(d.textContent || d.innerText); }
-    window.location.href = newUrl || url;
+    window.location.href = new URL(newUrl || url, window.location.href).href;
 }
 // The save ends the form: back to the page that opened it.
 function handleSaveOut() { ES.closeDialog(); history.back(); }
@@ -160,11 +160,13 @@ ES.book.flush = function (cb) {
 };
 // Shows the book again from the server's copy (Main1's postback), as after it grew.
 ES.book.reload = function () { ES.book.flush(function () { __doPostBack('', ''); }); };
-// Keeps the change of a cell for the next request; a full buffer is sent at once.
-ES.book.dirty = function (td) {
+// Keeps the change of a cell (its value, the text it shows) for the next request; a full buffer
+// is sent at once.
+ES.book.dirty = function (td, txt) {
     var p = ES.book.at(td), it = dirtyBuffer.items;
     for (var i = 0; i < it.length; i++) if (it[i].t == p.t && it[i].r == p.r && it[i].c == p.c) it.splice(i--, 1);
     p.v = td.getAttribute('v');
+    p.txt = txt;
     if (td.getAttribute('src')) p.src = td.getAttribute('src');
     it.push(p);
     if (it.length >= dirtyBuffer.bufferSize) ES.book.flush();
@@ -176,11 +178,13 @@ ES.book.showValue = function (td, v, txt, src) {
     if (txt == null) txt = v;
     if (bt != '6' && bt != '7') { (a || d || td).textContent = txt; return; }
     if (src) td.setAttribute('src', src);
+    var h = td.clientHeight - 8;
     td.innerHTML = '';
     if (v === '' || !td.getAttribute('src')) return;
     var el = document.createElement(bt == '6' ? 'img' : 'a');
-    if (bt == '6') { el.src = td.getAttribute('src'); el.className = 'esPic'; }
+    if (bt == '6') { el.src = td.getAttribute('src'); el.style.height = Math.max(h, 16) + 'px'; el.className = 'esPic'; }
     else { el.href = td.getAttribute('src'); el.target = '_blank'; el.textContent = txt; }
+    el.onmouseenter = function (e) { createMenu(e, bt == '6' ? 1 : 0); };
     td.appendChild(el);
 };
 ES.book.mark = function (td, err) { td.classList.toggle('esErr', !!err); td.title = err || ''; };
@@ -212,7 +216,7 @@ ES.book.apply = function (r) {
 ES.book.change = function (td, v, txt, src) {
     ES.book.showValue(td, v, txt, src);
     ES.book.mark(td, '');
-    ES.book.dirty(td);
+    ES.book.dirty(td, txt == null ? v : txt);
     var auto = (+td.getAttribute('auto') || 0) | (td.hasAttribute('dvt') ? 16 : 0);
     if (auto) ES.book.cal(td, auto, 'first');
 };
@@ -416,6 +420,7 @@ ES.book.save = function (submit) {
     var ab = ES.ActiveBook, go = function () {
         ES.book.call('verify', submit ? { verify: 'false' } : {}, function (r) {
             var err = document.querySelectorAll('td.esErr'), i;
+            if (ES.byId('esMsg')) document.body.removeChild(ES.byId('esMsg'));
             for (i = 0; i < err.length; i++) ES.book.mark(err[i], '');
             if (r.errSpec) {
                 for (i = 0; i < r.errSpec.length; i++) {
