@@ -1,9 +1,9 @@
 ' Stand-in for ESCore11's opening of a template and of a case on the server database
 ' (ESCommon.ServerDb): a new case or a saved one (es_case, es_work_item, es_case_lock, the data
 ' tables T<table id>) is copied into the session's local database under a new book key kk, in
-' local tables T<table id>(kk, rn, cn, mark, F<field id>…); the template's settings (es_tmp,
-' es_tmp_prop), its layout XML (es_tmp_css), the field XML of its tables, print settings
-' (es_tmp_print) and the user's rights (es_tmp_acl).
+' local tables T<table id>(kk, rn, cn, mark, F<field id>…, an empty value as ""); the template's
+' settings (es_tmp, es_tmp_prop), its layout XML (es_tmp_css), the field XML of its tables, print
+' settings (es_tmp_print) and the user's rights (es_tmp_acl).
 Imports ESCommon
 
 ' An XML text as the library hands it out: the caller reads .xml.
@@ -92,7 +92,7 @@ Partial Public Class ESM
             Do Until rs.EOF
                 Dim names As New List(Of String) From {"kk"}, vals As New List(Of Object) From {kk}
                 For i = 0 To rs.FieldCount - 1
-                    If rs.FieldName(i) <> "rc_id" Then names.Add(rs.FieldName(i)) : vals.Add(rs.Fields(i))
+                    If rs.FieldName(i) <> "rc_id" Then names.Add(rs.FieldName(i)) : vals.Add(rs.Fields(i, ""))
                 Next
                 mLocal.Execute("insert into T" & t & " (" & String.Join(",", names) & ") values (" & String.Join(",", names.Select(Function(n) "?")) & ")", vals.ToArray())
                 rs.moveNext()

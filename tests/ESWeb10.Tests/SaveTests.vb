@@ -65,12 +65,13 @@ Public Class SaveTests
         Return Regex.Unescape(Regex.Match(json, """" & name & """:""((?:[^""\\]|\\.)*)""").Groups(1).Value)
     End Function
 
-    ' A new case filled, checked and saved is a case of its own: it opens again with its values
-    ' and is listed with the template's cases.
+    ' A new case filled, checked and saved is a case of its own: it opens again with its values,
+    ' a Details row with empty cells too, and is listed with the template's cases.
     <Fact>
     Public Sub SaveNewCaseOpensAgain()
         Dim saveUrl As String = Nothing
         Dim k = Open("Appfunc/main.aspx?repref=1&isReadOnly=0", saveUrl)
+        s.Fetch("RequestUrl/common.aspx?k=" & k, jar, "opType=flush&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":8,""c"":2,""v"":""Taxi""}]"))
         Assert.Equal("{""isOk"":true}", s.Fetch("RequestUrl/verify.aspx?k=" & k, jar, "data=" & Cells("Seminar", 40, 3)))
         Assert.Contains("parent.handleSaveResponse(", s.Fetch(saveUrl, jar))
         Dim rcId = Scalar("select rc_id from T1 where F1 = ?", "Seminar")
@@ -78,6 +79,7 @@ Public Class SaveTests
         Assert.Contains(">Seminar</a></td>", page)
         Assert.Contains("fid=""2"" bt=""1"">40</td>", page)
         Assert.Contains(">120</td>", page)
+        Assert.Contains(">Taxi</a></td>", page)
         s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
         Assert.Contains(">Seminar<", s.Fetch("Appfunc/dataQuery.aspx", jar))
     End Sub
