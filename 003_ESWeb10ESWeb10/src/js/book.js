@@ -343,9 +343,12 @@ ES.book.upload = function (td) {
         op: td.getAttribute('bt') == '6' ? 'InsertImage' : 'InsertFile' };
     ES.openDialog('FileUpload.aspx?k=' + encodeURIComponent(ES.book.kk()), '50%', '25%');
 };
-// The upload is stored as chart/fileName: the cell holds its number and shows it.
+// The upload is stored as chart/fileName: the cell holds its number and shows it (a picture
+// where GetPicFile finds it).
 ES.fileUploaded = function (fileName, opType, display) {
-    ES.book.change(ES.book.picking, ES.book.uploadArgs.extra.split('|')[0], display, '../chart/' + fileName);
+    var td = ES.book.picking, no = ES.book.uploadArgs.extra.split('|')[0];
+    if (opType != 'InsertImage') { ES.book.change(td, no, display, '../chart/' + fileName); return; }
+    ES.post('../RequestUrl/GetPicFile.aspx', { flag: 1, picNo: no }, function (r) { if (ES.book.ok(r)) ES.book.change(td, no, display, r.src); });
 };
 // A small menu beside element el: items [text, function].
 ES.book.menu = function (el, items) {
