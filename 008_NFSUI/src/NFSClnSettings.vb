@@ -176,7 +176,7 @@ Public Class NFSClnSettings
                 r.SetAttribute("user", m_sUser)
                 se.AppendChild(r)
             Else
-                r.RemoveAll()
+                r.InnerXml = ""
             End If
 
             Dim elt As XmlElement

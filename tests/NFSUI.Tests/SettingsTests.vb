@@ -21,10 +21,12 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Public Sub ChoiceSavedOnAFirstRunIsReadBackPerUser()
+    Public Sub ChoiceSavedIsReadBackPerUserAfterEachSave()
         Assert.True(New NFSClnSettings("alice").SetPromptBeforeOpenRemoteFile(False))
         Assert.False(New NFSClnSettings("alice").GetPromptBeforeOpenRemoteFile())
         Assert.True(New NFSClnSettings("bob").GetPromptBeforeOpenRemoteFile())
+        Assert.True(New NFSClnSettings("alice").SetPromptBeforeOpenRemoteFile(False))
+        Assert.False(New NFSClnSettings("alice").GetPromptBeforeOpenRemoteFile())
     End Sub
 
     <Fact>
