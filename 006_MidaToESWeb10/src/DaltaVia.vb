@@ -21,6 +21,7 @@ Imports ESSa11
 Imports ESSa11.base64
 
 
+#If False Then ' repeats of 003's classes (BookData.vb, CESTypes.vb, ESObjects.vb): 003's copies are built
 ''' <summary>
 ''' Marked Serializable, so every field added here must be of a serializable type.
 ''' </summary>
@@ -350,6 +351,7 @@ e:
 End Class
 Public Class ESObjects
 End Class
+#End If
 
 <ComClass(DaltaVia.ClassId, DaltaVia.InterfaceId, DaltaVia.EventsId)> _
 Public Class DaltaVia

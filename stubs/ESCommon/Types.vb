@@ -15,10 +15,11 @@ Public Structure CESType_ErrInfo
     Public source As String
 End Structure
 
-' The state of a connection to the application server: the field the site alone reads (the
+' The state of a connection to the application server: the fields the site alone reads (the
 ' others are in SeldaNix.Types.vb).
 Partial Public Structure CESType_ConnState
     Public workDir As String
+    Public appId As Integer
 End Structure
 
 ' The signed-in user, the licence count (un, -1 unlimited) and the edition.
@@ -98,6 +99,7 @@ End Enum
 Public Enum CESEnum_AppNo
     App_Server = 0
     esAppEsWeb10 = 1
+    AppNo_Web = 1
 End Enum
 
 Public Enum CESEnum_LogType

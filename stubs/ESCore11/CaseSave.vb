@@ -6,7 +6,8 @@
 Imports ESCommon
 
 Partial Public Class ESM
-    ' Saves book kk as case rcId of template rtId, a new case (its id into newRcId) when isNew.
+    ' Saves book kk as case rcId of template rtId, a new case (its id into newRcId) when isNew,
+    ' for user userId (the session's user when 0).
     ' With work item wiId: saveTemp keeps it to do (temp_saved), else it is done and each next
     ' task of task wftId gets a work item to do for each user that nextWfts ("task-user,user|…")
     ' names for it; a next task without users refuses the save. Refused without the right to
@@ -14,8 +15,9 @@ Partial Public Class ESM
     ' other arguments change nothing here.
     Public Function CaseSave(ByVal kk As String, ByVal rtId As String, ByVal rcId As String, ByVal isNew As Boolean, ByVal wiId As String, ByVal wftId As Integer, ByVal wftName As String, ByVal saveTemp As Boolean, ByVal userId As Integer, ByRef nextWfts As Object, ByVal saveData As Object, ByRef newRcId As Object, ByVal keepLock As Boolean, ByRef savePrompt As Object, ByRef updId As Object, ByVal logPara As Object, ByVal quiet As Boolean, ByVal appPara As String, ByVal wiReadOnly As Boolean) As Boolean
         errNumber = 0 : errDescription = ""
+        If userId = 0 Then userId = mState.userId
         If wiReadOnly Then Return Refuse(-4, "The work item is done.")
-        If Not HasRight(rtId, If(isNew, "c", "u")) Then Return Refuse(-2, "No right to save cases of this template.")
+        If Not HasRight(rtId, If(isNew, "c", "u"), userId) Then Return Refuse(-2, "No right to save cases of this template.")
         Dim dba = Db(), nexts As New List(Of String())
         If wiId <> "" AndAlso Not saveTemp Then
             Dim chosen = Split(CStr(nextWfts), "|").Select(Function(x) Split(x, "-", 2)).Where(Function(x) x.Length = 2 AndAlso x(1) <> "").ToList()
@@ -30,7 +32,7 @@ Partial Public Class ESM
         dba.BeginTrans()
         Try
             If isNew Then
-                dba.ExecSql("insert into es_case (rt_id, fill_uid) values (?, ?)", ServerDb.P(rtId, mState.userId))
+                dba.ExecSql("insert into es_case (rt_id, fill_uid) values (?, ?)", ServerDb.P(rtId, userId))
                 rcId = CStr(dba.ExecQuery("select last_insert_rowid()").Fields(0))
             End If
             SaveRows(dba, kk, rtId, rcId)

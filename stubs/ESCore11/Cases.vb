@@ -52,10 +52,11 @@ Partial Public Class ESM
         Return Not rs.EOF AndAlso CInt(rs.Fields(0)) <> 0
     End Function
 
-    ' A new case of template rtId for the session's user: a new book key kk and the template's
-    ' local tables; the case gets its id when it is saved. Refused without the right to create.
+    ' A new case of template rtId for user userId (the session's user when 0): a new book key kk
+    ' and the template's local tables; the case gets its id when it is saved. Refused without the
+    ' right to create.
     Public Function caseNew(ByVal rtId As String, ByRef filter As Object, ByRef rcId As Object, ByRef wiId As Object, ByRef piId As Object, ByRef wftId As Object, ByRef wftName As Object, ByRef kk As Object, ByRef lockFlds As Object, ByRef hideFlds As Object, ByRef changedFlds As Object, ByVal fromLink As Boolean, ByVal linkPara As Object, ByVal userId As Integer, ByRef logoutAfterCommit As Object, ByVal initData As String) As Boolean
-        If Not HasRight(rtId, "c") Then Return Refuse(-2, "No right to create cases of this template.")
+        If Not HasRight(rtId, "c", userId) Then Return Refuse(-2, "No right to create cases of this template.")
         rcId = "" : wiId = "" : piId = "" : wftId = 0 : wftName = "" : lockFlds = "" : hideFlds = "" : changedFlds = ""
         kk = Guid.NewGuid().ToString("N")
         LocalTables(rtId, CStr(kk))
@@ -103,9 +104,11 @@ Partial Public Class ESM
         Return True
     End Function
 
-    ' Whether the session's user has the right ("c", "u", "d" or "r") on template rtId.
-    Private Function HasRight(ByVal rtId As String, ByVal right As String) As Boolean
-        Return Not Db().ExecQuery("with " & ESMenu.UserAcl & " select 1 from ua where rt_id = ? and " & right & " > 0", ServerDb.P(mState.userId, mState.userId, rtId)).EOF
+    ' Whether user userId (the session's user when 0) has the right ("c", "u", "d" or "r") on
+    ' template rtId.
+    Private Function HasRight(ByVal rtId As String, ByVal right As String, Optional ByVal userId As Integer = 0) As Boolean
+        If userId = 0 Then userId = mState.userId
+        Return Not Db().ExecQuery("with " & ESMenu.UserAcl & " select 1 from ua where rt_id = ? and " & right & " > 0", ServerDb.P(userId, userId, rtId)).EOF
     End Function
 
     Private Function Refuse(ByVal num As Integer, ByVal desc As String) As Boolean

@@ -29,4 +29,30 @@ Public Class BookTests
         Assert.Equal(New Object() {"y"}, CType(h("b"), ArrayList).ToArray())
         Assert.Empty(localDB.getOpsHash(conn, "k3"))
     End Sub
+
+    ' An outside program creates a case with DaltaVia: conn, then NewCase with initial values (two
+    ' for the Details field Description, one for Item) saves them in the case's rows on the server
+    ' database the setting DB names; malformed data answers -124, an unknown template the server's
+    ' error.
+    <Fact>
+    Public Sub DaltaViaNewCase()
+        Dim db = ESCommon.ServerDb.Resolve("")
+        If IO.File.Exists(db) Then IO.File.Delete(db)
+        Dim dv As New DaltaVia
+        Assert.True(dv.conn("127.0.0.1", 7777), dv.errDesc())
+        Assert.True(dv.NewCase("", "1", 1, "<d><t><g><v i=""6"" v=""Taxi""/><v i=""6"" v=""Hotel""/><v i=""1"" v=""Travel""/></g></t></d>"), dv.errDesc())
+        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & db & ";Read Only=True")
+            cn.Open()
+            Dim cmd = cn.CreateCommand()
+            cmd.CommandText = "select (select F1 from T1 where rc_id = c.rc_id) || ':' || (select group_concat(F6, ',') from (select F6 from T2 where rc_id = c.rc_id order by rn)) from es_case c order by rc_id desc limit 1"
+            Assert.Equal("Travel:Taxi,Hotel", cmd.ExecuteScalar())
+        End Using
+        Dim bad = Assert.ThrowsAny(Of Xml.XmlException)(Sub() Call New Xml.XmlDocument().LoadXml("<d><t>"))
+        Assert.False(dv.NewCase("", "1", 1, "<d><t>"))
+        Assert.Equal(-124, dv.errNumber())
+        Assert.Equal(bad.Message, dv.errDesc())
+        Assert.False(dv.NewCase("", "99", 1))
+        Assert.Equal(-124, dv.errNumber())
+        Assert.Equal("No right to create cases of this template.", dv.errDesc())
+    End Sub
 End Class
