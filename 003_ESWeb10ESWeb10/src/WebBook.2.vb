@@ -41,6 +41,8 @@ Partial Public Class WebBook
     ''' <summary>
     ''' Values passed over from a link (openLink's TransPara: field id to its list of values) go
     ''' into the new case: a one-row table takes the first value, a list table value n in row n.
+    ''' The fields go into sChangedFlds as "T&lt;table id&gt;:F&lt;id&gt;", parted by ";", as
+    ''' BaseBook.showDataOnFlds reads them.
     ''' </summary>
     Private Sub TransData(ByVal TransPara As Hashtable, ByRef sChangedFlds As String, ByVal kk As String)
         Dim k As Object, i As Integer, j As Integer, n As Integer, t As ESCore11.ESxlTable, tab As String, f As String
@@ -54,7 +56,7 @@ Partial Public Class WebBook
                 For j = 1 To t.Fields.Count
                     If "F" & t.Fields.Item(j).Id <> f Then Continue For
                     tab = "T" & t.Id
-                    f_appItemToList(f, sChangedFlds, ",")
+                    f_appItemToList(tab & ":" & f, sChangedFlds, ";")
                     For n = 1 To IIf(one, Math.Min(1, vs.Count), vs.Count)
                         ReDim pa(IIf(one, 2, 3))
                         DBPub.SetDbCol(pa(1), vs(n - 1), f)
