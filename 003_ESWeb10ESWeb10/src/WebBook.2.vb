@@ -5,7 +5,8 @@ Partial Public Class WebBook
     ''' <summary>
     ''' A new case keeps the NoClear fields of the previous case lastKK: a one-row table copies
     ''' their values into the new row, a list table copies its rows with those columns (then
-    ''' bNoClearDetail is set). The fields are added to sChangedFlds as "F" plus the id.
+    ''' bNoClearDetail is set). The fields are added to sChangedFlds as "T&lt;table id&gt;:F&lt;id&gt;,…",
+    ''' parted by ";", as BaseBook.showDataOnFlds reads them.
     ''' </summary>
     Private Sub noClear(ByVal lastKK As String, ByVal kk As String, ByRef bNoClearDetail As Boolean, ByRef sChangedFlds As String)
         Dim i As Integer, j As Integer, t As ESCore11.ESxlTable, flds As String, tab As String
@@ -20,7 +21,7 @@ Partial Public Class WebBook
                 If t.Fields.Item(j).NoClear Then f_appItemToList("F" & t.Fields.Item(j).Id, flds, ",")
             Next
             If flds = "" OrElse t.style = ESCore11.CESEnum_TabStyle.esTabStyle_MX Then Continue For
-            f_appItemToList(flds, sChangedFlds, ",")
+            f_appItemToList("T" & t.Id & ":" & flds, sChangedFlds, ";")
             tab = "T" & t.Id
             If t.style = ESCore11.CESEnum_TabStyle.esTabStyle_Structure Then
                 rs = m_oDba.SelectTable(tab, flds, pa, "")
