@@ -86,6 +86,6 @@ Partial Public Class BaseBook
         DBPub.SetDbCol(pa(2), v, "name")
         rs = m_oDba.SelectTable(tbl, "path", pa, "")
         If rs.EOF Then path = ExcelView.GetPicFileToLocal(v, thisConn) Else path = rs.Fields(0)
-        PubWeb.appendProp(oCell, "src", "../chart/" & Mid(path, InStrRev(path, "\") + 1))
+        PubWeb.appendProp(oCell, "src", "../chart/" & Mid(path, InStrRev(path.Replace("/", "\"), "\") + 1))
     End Sub
 End Class
