@@ -81,6 +81,7 @@ Partial Public Class Appfunc_Doing '继承类
         End If
 
         txtSortField.Value = e.SortExpression + sSortOrd
+        ViewState("sortdbGrid1") = txtSortField.Value
 
         setDbGrid()
     End Sub
@@ -195,7 +196,7 @@ Partial Public Class Appfunc_Doing '继承类
             recordCount = rsGrid.TotalCount '总页数
         End If
 
-        Call showGrid(dbGrid1, rsGrid)
+        Call showGrid(dbGrid1, rsGrid, recordCount)
 
         GoTo clear
 
@@ -215,10 +216,9 @@ clear:
 
     End Sub
 
-    Private Sub showGrid(ByVal g As DataGrid, ByRef rs As ESCommon.IRecordset)
+    Private Sub showGrid(ByVal g As DataGrid, ByRef rs As ESCommon.IRecordset, ByVal recordCount As Integer)
         '  目的：初始化dbgrid
         '  参数：othergrid:要处理的dbgrid
-        Dim recordCount As Integer
         Dim i, j As Integer
         Dim count As Integer        '计算总的宽度
         Dim colName As String       '字段名
@@ -239,8 +239,9 @@ clear:
 
         Try
 
-            ' GetHiddenCols fills thisColIndex and recordCount. thisColIndex is kept in view state
-            ' so that the withdraw command on a later postback can find the id columns.
+            ' GetHiddenCols fills thisColIndex, and recordCount (the list's total) only from a
+            ' _count column. thisColIndex is kept in view state so that the withdraw commands on a
+            ' later postback can find the id columns.
             hideColStr = GetHiddenCols(rs, thisColIndex, "", True, recordCount)
             ViewState("thisColIndex") = thisColIndex
             '冻结窗格时，记录冻结列数
@@ -582,6 +583,7 @@ clear:
         Dim numSuccess As Long = 0
         Dim numFail As Long = 0
         Dim rcID, wiID As String
+        thisColIndex = DirectCast(ViewState("thisColIndex"), colIndex)
 
         For k = 0 To count
             Dim selBox As HtmlInputCheckBox
@@ -596,10 +598,9 @@ clear:
 
             numSuccess = numSuccess + 1
 
-            ' This reads the ids from the fixed cells 2 and 3, not through thisColIndex.
-            rcID = dbGrid1.Items(k).Cells(2).Text
-            wiID = dbGrid1.Items(k).Cells(3).Text
-            If m_Esm.CheckIn(rcID, wiID, Nothing, True) Then
+            rcID = dbGrid1.Items(k).Cells(thisColIndex.rcId + dbGrid1.Columns.Count).Text
+            wiID = dbGrid1.Items(k).Cells(thisColIndex.wiId + dbGrid1.Columns.Count).Text
+            If Not m_Esm.CheckIn(rcID, wiID, Nothing, True) Then
                 numFail = numFail + 1
             End If
         Next
@@ -610,6 +611,8 @@ clear:
             Me.setDbGrid()
         ElseIf numFail > 0 Then
             errWindow.innerScript(Me, "alert('" & rmFunc(mRm.GetString("S24577"), numSuccess, numFail) & "');", "JavaScript", "showMsgClientScript", True, 0)
+            Me.setDbGrid()
+        Else
             Me.setDbGrid()
         End If
     End Sub

@@ -49,12 +49,16 @@ Partial Public Class ESMenu
     ' task, menuPath the number of items, path the template, menu the state (0 to do, 2 done).
     ' state -1 gives both, 0 the items to do, any other the done ones; tId > 0 keeps that task;
     ' filter "no" drops the done items, "<from>,<to>" (dates) keeps those done in that span
-    ' (either end may be empty). agentId, para, orderBy and mode change nothing here.
+    ' (either end may be empty; refused for a value that is no date). agentId, para, orderBy and
+    ' mode change nothing here.
     Public Function GetWiTree(ByVal userId As Integer, ByVal state As CESEnum_wiState, ByVal para As Object, ByVal agentId As Object, ByVal tId As Integer, ByVal filter As String, ByVal orderBy As String, Optional ByVal mode As Integer = 0) As Boolean
         errNumber = 0 : errDescription = ""
         Dim span = Split(If(filter, "") & ",", ",")
         For i = 0 To 1
-            If span(i) <> "" AndAlso filter <> "no" Then span(i) = CDate(span(i)).ToString("yyyy-MM-dd HH:mm:ss")
+            If span(i) <> "" AndAlso filter <> "no" Then
+                If Not IsDate(span(i)) Then Return Fail("The date " & span(i) & " is not valid.")
+                span(i) = CDate(span(i)).ToString("yyyy-MM-dd HH:mm:ss")
+            End If
         Next
         Dim rs = Db().ExecQuery("select w.rt_id, w.task_id, w.state, count(*), k.name, t.name, t.has_grp from es_work_item w join es_wf_task k on k.id = w.task_id join es_tmp t on t.id = w.rt_id " &
             "where w.user_id = ? and (? = 0 or w.task_id = ?) and (w.state = 0 and ? in (-1, 0) or w.state = 2 and ? <> 0 and ? <> 'no' and (? = '' or w.com_date >= ?) and (? = '' or w.com_date <= ?)) " &

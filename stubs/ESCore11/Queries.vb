@@ -40,7 +40,8 @@ Friend Module ListSql
 
     ' The conditions of filter XML as SQL terms over the data table tabId (alias d), adding their
     ' values to p. A cond names its field by f ("F<id>", "T<table>.F<id>" or "wi.comDate") or
-    ' rtfId, its operator by op1 or op and its values by v1 or v, and v2.
+    ' rtfId, its operator by op1 or op and its values by v1 or v, and v2; a FormatException for a
+    ' wi.comDate value that is no date.
     Function Where(ByVal xml As String, ByVal tabId As Integer, ByVal p As List(Of Object)) As String
         If String.IsNullOrEmpty(xml) Then Return ""
         Dim doc As New Xml.XmlDocument, sb As New Text.StringBuilder
@@ -53,6 +54,7 @@ Friend Module ListSql
             Dim col As String
             If f.ToLower() = "wi.comdate" Then
                 col = "w.com_date"
+                If Not IsDate(v) Then Throw New FormatException("The date " & CStr(v) & " is not valid.")
                 v = CDate(v).ToString("yyyy-MM-dd HH:mm:ss")
             ElseIf m.Success Then
                 col = If(m.Groups(1).Success AndAlso CInt(m.Groups(1).Value) <> tabId, "x.F", "d.F") & m.Groups(2).Value
@@ -129,7 +131,12 @@ Partial Public Class ESxlTable
             body &= " and c.rc_id = ?"
             p.Add(rcId)
         End If
-        body &= ListSql.Where(CStr(filter), Id, p) & ListSql.Where(fromTab, Id, p)
+        Try
+            body &= ListSql.Where(CStr(filter), Id, p) & ListSql.Where(fromTab, Id, p)
+        Catch ex As FormatException
+            Fail(ex.Message)
+            Return Nothing
+        End Try
         Return ListSql.Query(dba, cols, body, "c.rc_id, d.rn", orderByFld, orderBy, maxCount, page, p, recordCount)
     End Function
 End Class

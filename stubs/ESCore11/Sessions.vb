@@ -14,9 +14,10 @@ Partial Public Class ESM
     End Sub
 
     ' Checks the case rcId or the work item wiId in: this session's locks on it go (any
-    ' session's when force is True).
+    ' session's when force is True); refused when there is none.
     Public Function CheckIn(ByVal rcId As String, ByVal wiId As String, ByVal para As Object, ByVal force As Boolean) As Boolean
-        Db().ExecSql("delete from es_case_lock where (ses_id = ? or ?) and ((rc_id = ? and ? <> '') or (wi_id = ? and ? <> ''))", ServerDb.P(mState.sesId, CInt(force), rcId, rcId, wiId, wiId))
+        errNumber = 0 : errDescription = ""
+        If Db().ExecSql("delete from es_case_lock where (ses_id = ? or ?) and ((rc_id = ? and ? <> '') or (wi_id = ? and ? <> ''))", ServerDb.P(mState.sesId, CInt(force), rcId, rcId, wiId, wiId)) = 0 Then Return Refuse(-6, "The case or work item is not checked out.")
         Return True
     End Function
 End Class

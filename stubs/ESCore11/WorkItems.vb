@@ -6,9 +6,9 @@ Imports ESCommon
 Partial Public Class ESWorkItems
     ' The work items of userId: state 0 those to do, 1 those to do that a session of the user
     ' has open, any other those done, filter "<from>,<to>" (dates, either may be empty) keeping
-    ' the ones done in that span. The columns showFlds chooses, then the hidden ones (ListSql); a
-    ' page of pageSize (all for 0) sorted as ListSql.Query, else by id. para, replacerId, para2
-    ' and mode change nothing here.
+    ' the ones done in that span (refused for a value that is no date). The columns showFlds
+    ' chooses, then the hidden ones (ListSql); a page of pageSize (all for 0) sorted as
+    ' ListSql.Query, else by id. para, replacerId, para2 and mode change nothing here.
     Public Function GetList(ByVal userId As Integer, ByVal state As CESEnum_wiState, ByVal para As Object, ByVal pageSize As Integer, ByVal page As Integer, ByVal showFlds As String, ByVal orderByFld As String, ByVal orderBy As Integer, ByVal replacerId As Object, ByRef recordCount As Object, ByVal filter As String, ByVal para2 As String, ByVal mode As Integer) As IRecordset
         errNumber = 0 : errDescription = ""
         Dim p As New List(Of Object) From {userId, userId, userId}
@@ -21,6 +21,10 @@ Partial Public Class ESWorkItems
                 Dim span = Split(If(filter, "") & ",", ",")
                 For i = 0 To 1
                     If span(i) <> "" Then
+                        If Not IsDate(span(i)) Then
+                            Fail("The date " & span(i) & " is not valid.")
+                            Return Nothing
+                        End If
                         body &= If(i = 0, " and w.com_date >= ?", " and w.com_date <= ?")
                         p.Add(CDate(span(i)).ToString("yyyy-MM-dd HH:mm:ss"))
                     End If
@@ -33,22 +37,26 @@ End Class
 Partial Public Class ESM
     ' Checks the work items wiIds (a comma list; grpIds, their cases, change nothing here) to do
     ' of the session's user out for the session; wiIds keeps those it now holds, leaving out
-    ' those another session holds. para changes nothing here.
+    ' those another session holds; refused at one that is not the user's to do. para changes
+    ' nothing here.
     Public Function CheckOut(ByVal grpIds As Object, ByRef wiIds As Object, ByVal para As Object) As Boolean
         errNumber = 0 : errDescription = ""
         Dim dba = Db(), held As New List(Of String)
         For Each wi In Split(CStr(wiIds), ",").Where(Function(x) x <> "")
             dba.ExecSql("insert into es_case_lock (rc_id, wi_id, ses_id, user_id) select rc_id, id, ?, user_id from es_work_item w where id = ? and user_id = ? and state = 0 and not exists (select 1 from es_case_lock where wi_id = w.id)", ServerDb.P(mState.sesId, wi, mState.userId))
-            If Not dba.ExecQuery("select 1 from es_case_lock where wi_id = ? and ses_id = ?", ServerDb.P(wi, mState.sesId)).EOF Then held.Add(wi)
+            Dim lk = dba.ExecQuery("select l.ses_id from es_case_lock l join es_work_item w on w.id = l.wi_id where l.wi_id = ? and w.user_id = ? and w.state = 0", ServerDb.P(wi, mState.userId))
+            If lk.EOF Then Return Refuse(-3, "The work item does not exist or is not yours to do.")
+            If CStr(lk.Fields(0)) = mState.sesId Then held.Add(wi)
         Next
         wiIds = String.Join(",", held)
         Return True
     End Function
 
-    ' Sets work item wiId back to not handled: every session's hold on it goes.
+    ' Sets work item wiId back to not handled: every session's hold on it goes; refused when
+    ' none holds it.
     Public Function ReleaseWorkItem(ByVal wiId As String) As Boolean
         errNumber = 0 : errDescription = ""
-        Db().ExecSql("delete from es_case_lock where wi_id = ?", ServerDb.P(wiId))
+        If Db().ExecSql("delete from es_case_lock where wi_id = ?", ServerDb.P(wiId)) = 0 Then Return Refuse(-6, "The work item is not checked out.")
         Return True
     End Function
 

@@ -163,6 +163,96 @@ Public Class ListTests
         Assert.DoesNotContain(">Entry 6<", html)
     End Sub
 
+    ' Clicking Doing's CreDate header sorts the held work items by it, the earliest first.
+    <Fact>
+    Public Sub DoingSortsByClickedColumn()
+        Dim jar = NewUser(11, 1101, 1103, True)
+        Dim html = s.Fetch("Appfunc/doing.aspx", jar)
+        Assert.Matches(">Expense claim 1101<[\s\S]*>Expense claim 1103<", html)
+        Assert.Matches(">Expense claim 1103<[\s\S]*>Expense claim 1101<", Post("Appfunc/doing.aspx", jar, html, "CreDate", "dbGrid1"))
+    End Sub
+
+    ' Doing counts all 22 held work items, in two pages of 20; the second holds the last two.
+    <Fact>
+    Public Sub DoingPagesThroughAllItems()
+        Dim jar = NewUser(12, 1201, 1222, True)
+        Dim html = s.Fetch("Appfunc/doing.aspx", jar)
+        Assert.Contains("id=""lblRecordNum"">22<", html)
+        html = Post("Appfunc/doing.aspx", jar, html, "Next")
+        Assert.Contains(">Expense claim 1222<", html)
+        Assert.DoesNotContain(">Expense claim 1201<", html)
+    End Sub
+
+    ' Withdrawing the two checked rows of Doing leaves neither in the list.
+    <Fact>
+    Public Sub DoingWithdrawsCheckedRows()
+        Dim jar = NewUser(13, 1301, 1302, True)
+        Dim html = s.Fetch("Appfunc/doing.aspx", jar)
+        html = Post("Appfunc/doing.aspx", jar, html, "Withdraw", "btnRollBack", Checked(html))
+        Assert.DoesNotContain(">Expense claim 1301<", html)
+        Assert.DoesNotContain(">Expense claim 1302<", html)
+    End Sub
+
+    ' Withdrawing from Doing or setting back on the to-do list a work item that no session holds
+    ' any more, and Batch on one that is gone, answer the server's error.
+    <Fact>
+    Public Sub ItemsNoLongerHeldAnswerErrors()
+        Dim jar = NewUser(14, 1401, 1401, True)
+        Dim html = s.Fetch("Appfunc/doing.aspx", jar)
+        Exec("delete from es_case_lock where wi_id = 1401")
+        html = Post("Appfunc/doing.aspx", jar, html, "Withdraw", "dbGrid1")
+        Assert.Contains("showError.aspx?errMessage=", html)
+        Assert.DoesNotContain("The work item was withdrawn.", html)
+        Exec("insert into es_case_lock (rc_id, wi_id, ses_id, user_id) values (1401, 1401, 'other', 14)")
+        html = s.Fetch("Main/todolist.aspx?tid1=1&repref=1", jar)
+        Exec("delete from es_case_lock where wi_id = 1401")
+        Assert.Contains("showError.aspx?errMessage=", Post("Main/todolist.aspx", jar, html, "Set to not handled", "dbGrid1"))
+        html = s.Fetch("Main/todolist.aspx?tid1=1&repref=1", jar)
+        Exec("delete from es_work_item where id = 1401")
+        Assert.Contains("errMessage=The+work+item+does+not+exist", Post("Main/todolist.aspx", jar, html, "Batch", "", Checked(html)))
+    End Sub
+
+    ' Batch on two checked to-do items lists both; one opens in the form as Handle opens it.
+    <Fact>
+    Public Sub TodoBatchListsCheckedItems()
+        Dim jar = NewUser(15, 1501, 1502, False)
+        Dim html = s.Fetch("Main/todolist.aspx?tid1=1&repref=1", jar)
+        Dim url = "Main/" & Regex.Unescape(Regex.Match(Post("Main/todolist.aspx", jar, html, "Batch", "", Checked(html)), "BatchDowiClick\('([^']*)'\)").Groups(1).Value)
+        html = s.Fetch(url, jar)
+        Assert.Contains(">Work item 1501<", html)
+        Assert.Contains("Appfunc/main.aspx?repref=1&rcId=1502&wiId=1502&", Post(url, jar, html, "Work item 1502"))
+    End Sub
+
+    ' A done-list condition date that is no date is answered with the server's error by the
+    ' done lists of all tasks and of task 1.
+    <Fact>
+    Public Sub DoneListRefusesBadDate()
+        Dim jar = s.SignIn("user2")
+        Dim html = s.Fetch("Appfunc/DoWiCond.aspx", jar)
+        html = s.Fetch("Appfunc/DoWiCond.aspx", jar, Hidden(html) & "&cond=rboCond&txtStartDate=xyz&txtEndDate=&btnQry=Query")
+        Assert.Contains("errMessage=The+date+xyz+is+not+valid.", html)
+        Assert.Contains("errMessage=The+date+xyz+is+not+valid.", s.Fetch("Appfunc/haveDone.aspx?tid=1&repref=1", jar))
+    End Sub
+
+    ' Signs in a new user u<id> of Staff (the same password) with a work item to do of task 1 on
+    ' a new case (Item Taxi) for each id from first to last, each created an hour before the one
+    ' before it; held by another session when held. A first sign-in makes the database.
+    Private Function NewUser(ByVal id As Integer, ByVal first As Integer, ByVal last As Integer, ByVal held As Boolean) As CookieContainer
+        s.SignIn()
+        Dim hash = String.Concat(System.Security.Cryptography.SHA256.Create().ComputeHash(Text.Encoding.UTF8.GetBytes("u" & id)).Select(Function(b) b.ToString("x2")))
+        Dim n = String.Format("with recursive n(i) as (select {0} union all select i + 1 from n where i < {1}) ", first, last)
+        Exec(String.Format("insert into es_user (id, login, name, pwd, dept_id) values ({0}, 'u{0}', 'U{0}', '{1}', 1); insert into es_user_role values ({0}, 2); ", id, hash) &
+            n & "insert into es_case (rc_id, rt_id, fill_uid) select i, 1, 3 from n; " & n & "insert into T1 (rc_id, F1) select i, 'Taxi' from n; " &
+            n & String.Format("insert into es_work_item (id, rc_id, rt_id, task_id, user_id, cre_time) select i, i, 1, 1, {0}, datetime('2026-01-01', '-' || i || ' hours') from n; ", id) &
+            If(held, String.Format("insert into es_case_lock (rc_id, wi_id, ses_id, user_id) select id, id, 'other', {0} from es_work_item where user_id = {0}", id), ""))
+        Return s.SignIn("u" & id)
+    End Function
+
+    ' The page's grid check boxes, checked, as form data.
+    Private Shared Function Checked(ByVal html As String) As String
+        Return String.Concat(Regex.Matches(html, "name=""(dbGrid1\$\w+\$chkSel)""").Cast(Of Match)().Select(Function(m) "&" & WebUtility.UrlEncode(m.Groups(1).Value) & "=on"))
+    End Function
+
     ' Runs sql on the site's server database.
     Private Sub Exec(ByVal sql As String)
         Dim cfg As New Xml.XmlDocument
@@ -181,8 +271,9 @@ Public Class ListTests
     End Function
 
     ' Posts the page back through its first link with the text given (of a control whose name
-    ' starts with prefix): the redirect it answers with ("Location: …"), else its body.
-    Private Function Post(ByVal url As String, ByVal jar As CookieContainer, ByVal html As String, ByVal link As String, Optional ByVal prefix As String = "") As String
+    ' starts with prefix), with the form data extra: the redirect it answers with
+    ' ("Location: …"), else its body.
+    Private Function Post(ByVal url As String, ByVal jar As CookieContainer, ByVal html As String, ByVal link As String, Optional ByVal prefix As String = "", Optional ByVal extra As String = "") As String
         Dim target = Regex.Match(html, "__doPostBack\((?:'|&#39;)(" & prefix & "[^'&]*)(?:'|&#39;)[^>]*>" & link & "<").Groups(1).Value
         Assert.NotEqual("", target)
         Dim rq = CType(WebRequest.Create(s.BaseUrl & url), HttpWebRequest)
@@ -191,7 +282,7 @@ Public Class ListTests
         rq.Method = "POST"
         rq.ContentType = "application/x-www-form-urlencoded"
         Using w As New StreamWriter(rq.GetRequestStream())
-            w.Write(Hidden(html) & "&__EVENTTARGET=" & WebUtility.UrlEncode(target) & "&__EVENTARGUMENT=")
+            w.Write(Hidden(html) & extra & "&__EVENTTARGET=" & WebUtility.UrlEncode(target) & "&__EVENTARGUMENT=")
         End Using
         Using rs = CType(rq.GetResponse(), HttpWebResponse), r As New StreamReader(rs.GetResponseStream())
             If rs.Headers("Location") IsNot Nothing Then Return "Location: " & rs.Headers("Location")

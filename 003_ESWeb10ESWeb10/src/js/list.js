@@ -41,3 +41,15 @@ function setRow(n, selColor, outColor) {
     }
     ES.selRow = n;
 }
+// The Progress page: a row for each work item of the case of the work item wiId (query).
+function showSchedule() {
+    var m = /[?&]wiId=([^&]*)/i.exec(location.search), states = { '0': 'To do', '2': 'Done' };
+    ES.get('../RequestUrl/ProcStateTree1.aspx?wiId=' + (m ? m[1] : ''), function (r) {
+        var wis = r.schedule ? r.schedule[1] : [];
+        for (var i = 0; i < wis.length; i++) {
+            var a = wis[i].wi[0], row = ES.byId('schedule').insertRow(-1);
+            var v = [a.task, a.user, states[a.state] || a.state, a.creTime, a.comDate];
+            for (var j = 0; j < v.length; j++) row.insertCell(-1).appendChild(document.createTextNode(v[j]));
+        }
+    });
+}
