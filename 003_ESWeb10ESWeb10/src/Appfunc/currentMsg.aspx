@@ -8,7 +8,7 @@
 <script type="text/javascript" src="../js/es.js"></script>
 <script type="text/javascript" src="../js/list.js"></script>
 </head>
-<body>
+<body onload="pollMsg()">
 <form id="form1" runat="server">
 
 </form>

@@ -8,6 +8,7 @@
 <script type="text/javascript" src="../js/es.js"></script>
 </head>
 <body>
+<iframe src="../Appfunc/currentMsg.aspx" scrolling="no" style="position:absolute;left:35%;top:0;width:300px;height:64px;border:0"></iframe>
 <table style="width:100%"><tr>
 <td><span id="loginInfo"><%= m_sLoginInfoForShow %></span></td>
 <td style="text-align:right">

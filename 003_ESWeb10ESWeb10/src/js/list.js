@@ -41,6 +41,9 @@ function setRow(n, selColor, outColor) {
     }
     ES.selRow = n;
 }
+// Posts the message page back a little over a minute after it loads: the server looks for new
+// messages once more than 60 whole seconds have passed since it last looked.
+function pollMsg() { setTimeout(function () { document.forms[0].submit(); }, 62000); }
 // The Progress page: a row for each work item of the case of the work item wiId (query).
 function showSchedule() {
     var m = /[?&]wiId=([^&]*)/i.exec(location.search), states = { '0': 'To do', '2': 'Done' };
