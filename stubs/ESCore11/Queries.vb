@@ -170,17 +170,19 @@ Partial Public Class ESQry
         Return Count
     End Function
 
-    ' Loads view id: its name, export flag, table (ds) and, the first time, its fields; False
-    ' when there is no such view or it is not for userId (ESMenu.ViewOf). objType and withFlds
-    ' change nothing here.
+    ' Loads view id: its id, name, export flag, table (ds) and, the first time, its fields; False
+    ' when there is no such view or it is not for userId (ESMenu.ViewOf; userId 0: any view).
+    ' objType and withFlds change nothing here.
     Public Function GetOne(ByVal objType As Integer, ByVal id As Object, ByVal userId As Integer, ByVal withFlds As Boolean) As Boolean
         errNumber = 0 : errDescription = ""
-        Dim rs = Db().ExecQuery("with " & ESMenu.UserAcl & " select q.name, q.export, q.tab_id, tb.name" & ESMenu.ViewOf & " and q.id = ?", ServerDb.P(userId, userId, userId, id))
+        Dim rs = If(userId = 0, Db().ExecQuery("select q.name, q.export, q.tab_id, tb.name from es_qry q join es_tmp_table tb on tb.id = q.tab_id where q.id = ?", ServerDb.P(id)),
+            Db().ExecQuery("with " & ESMenu.UserAcl & " select q.name, q.export, q.tab_id, tb.name" & ESMenu.ViewOf & " and q.id = ?", ServerDb.P(userId, userId, userId, id)))
         If rs.EOF Then
             errNumber = -3
             errDescription = "There is no such view, or no right to read it."
             Return False
         End If
+        Me.Id = CInt(id)
         mName = CStr(rs.Fields(0))
         bExport = CInt(rs.Fields(1)) <> 0
         ds.dtId = CInt(rs.Fields(2))

@@ -438,6 +438,7 @@ End Class
 ' Lists: WorkItems.vb, Queries.vb, Notices.vb.
 Partial Public Class ESQry
     Inherits ESList(Of ESQryFld)
+    Public Id As Integer
     Public bExport As Boolean
     Public ds As CESType_StdDs
     Protected mName As String

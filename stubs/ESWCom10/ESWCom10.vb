@@ -16,12 +16,27 @@ Partial Public Class DataGridStyle
     Public Property TitFontsize As Integer
     Public Property TitHeight As Integer
     Public Property TitBold As Integer
+    ' The style page's name for TitBold (and TFstrikeout for TitStrikeout): one value.
     Public Property TFbold As Integer
+        Get
+            Return TitBold
+        End Get
+        Set(ByVal value As Integer)
+            TitBold = value
+        End Set
+    End Property
     Public Property TitItalic As Integer
     Public Property TitOverline As Integer
     Public Property TitUnderline As Integer
     Public Property TitStrikeout As Integer
     Public Property TFstrikeout As Integer
+        Get
+            Return TitStrikeout
+        End Get
+        Set(ByVal value As Integer)
+            TitStrikeout = value
+        End Set
+    End Property
     Public Property TitClrj As Integer
     Public Property CInBackcolor As String = ""
     Public Property CInFontcolor As String = ""

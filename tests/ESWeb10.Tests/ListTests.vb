@@ -70,12 +70,15 @@ Public Class ListTests
         Assert.DoesNotContain(">Hotel<", html)
     End Sub
 
-    ' A condition on Item from the condition page narrows the case list to Travel.
-    <Fact>
-    Public Sub ConditionNarrowsCases()
-        Dim jar = s.SignIn("admin")
-        s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
-        Dim html = s.Fetch("Appfunc/dataCond.aspx?aepUrl=../Appfunc/dataQuery.aspx", jar)
+    ' A condition on Item from the condition page narrows the case list, and the rows of the view
+    ' "Expense items", to Travel.
+    <Theory>
+    <InlineData("admin", "rcFrame.aspx?repref=1&flag=TRW", "dataCond.aspx?aepUrl=../Appfunc/dataQuery.aspx")>
+    <InlineData("user2", "view.aspx?repref=1&name=Expense%20items", "dataCond.aspx?isView=1&aepUrl=../Appfunc/view.aspx")>
+    Public Sub ConditionNarrowsCases(ByVal user As String, ByVal list As String, ByVal cond As String)
+        Dim jar = s.SignIn(user)
+        s.Fetch("Appfunc/" & list, jar)
+        Dim html = s.Fetch("Appfunc/" & cond, jar)
         Assert.Contains(">Item<", html)
         html = s.Fetch("Appfunc/dataCond.aspx", jar, Hidden(html) & "&__EVENTTARGET=btnQry&chkAlias_1=on&cboop1_1=like&txtv1_1=Trav&txtv2_1=")
         Assert.Contains(">Travel<", html)
@@ -232,6 +235,17 @@ Public Class ListTests
         html = s.Fetch("Appfunc/DoWiCond.aspx", jar, Hidden(html) & "&cond=rboCond&txtStartDate=xyz&txtEndDate=&btnQry=Query")
         Assert.Contains("errMessage=The+date+xyz+is+not+valid.", html)
         Assert.Contains("errMessage=The+date+xyz+is+not+valid.", s.Fetch("Appfunc/haveDone.aspx?tid=1&repref=1", jar))
+    End Sub
+
+    ' Header bold saved on the style page holds in user1's next session.
+    <Fact>
+    Public Sub HeaderBoldKeptInNextSession()
+        Dim jar = s.SignIn("user1")
+        Dim html = s.Fetch("Appfunc/styledesign.aspx", jar)
+        s.Fetch("Appfunc/styledesign.aspx", jar, Hidden(html) & "&rdo_bold=rdo_boldYes&cbo_fontsize=12&txt_height=24&cbo_hfontsize=12&txt_Hheight=24&txt_rowmax=20&btn_save=Save")
+        jar = s.SignIn("user1")
+        s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
+        Assert.Matches("class=""delUnderline""[^>]*font-weight:bold", s.Fetch("Appfunc/dataQuery.aspx", jar))
     End Sub
 
     ' Signs in a new user u<id> of Staff (the same password) with a work item to do of task 1 on

@@ -10,7 +10,7 @@
 </head>
 <body>
 <form id="Form1" runat="server">
-<input type="button" id="btnQry" runat="server" value="Query" />
+<input type="button" id="btnQry" runat="server" value="Query" CausesValidation="false" />
 <asp:Table ID="tCond" runat="server" />
 <asp:ValidationSummary ID="ValidationSummary1" runat="server" />
 </form>

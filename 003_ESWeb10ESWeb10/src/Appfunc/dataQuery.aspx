@@ -11,7 +11,7 @@
 <body>
 <form id="Form1" runat="server">
 <asp:LinkButton ID="btnGotoCond" runat="server">Conditions</asp:LinkButton>
-<div id="export" runat="server"></div>
+<div id="export" runat="server"><a href="#" onclick="ES.openDialog('Export.aspx', '40%', '40%'); return false;">Export</a></div>
 <asp:Label ID="lbl0" runat="server"></asp:Label>
 <asp:DataGrid ID="dbGrid0" runat="server" AutoGenerateColumns="true" AllowSorting="true" OnSortCommand="dataGridSort">
 <Columns>

@@ -11,7 +11,7 @@
 <body>
 <form id="Form1" runat="server">
 <asp:LinkButton ID="btnGotoCond" runat="server">Conditions</asp:LinkButton>
-<div id="export" runat="server"></div>
+<div id="export" runat="server"><a href="#" onclick="ES.openDialog('exportView.aspx', '40%', '40%'); return false;">Export</a></div>
 <asp:Label ID="lbl1" runat="server"></asp:Label>
 <asp:DataGrid ID="dbGrid1" runat="server" AutoGenerateColumns="true" AllowSorting="true" OnSortCommand="dataGridSort"></asp:DataGrid>
 Records: <asp:Label ID="lblRecordNum" runat="server" />

@@ -56,3 +56,9 @@ function showSchedule() {
         }
     });
 }
+// The view export dialog's OK: the view's rows (this page or all) as a text file, which opens.
+ES.exportView = function () {
+    ES.get('../RequestUrl/getExportViewUrl.aspx?exportAll=' + ES.byId('rdoAll').checked + '&sPath=' + encodeURIComponent(ES.byId('txtPath').value), function (r) {
+        if (r.isOk) window.open(r.sRturl); else ES.byId('message').innerHTML = r.errMsg || '';
+    });
+};
