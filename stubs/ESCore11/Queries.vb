@@ -40,7 +40,8 @@ Friend Module ListSql
 
     ' The conditions of filter XML as SQL terms over the data table tabId (alias d), adding their
     ' values to p. A cond names its field by f ("F<id>", "T<table>.F<id>" or "wi.comDate") or
-    ' rtfId, its operator by op1 or op and its values by v1 or v, and v2.
+    ' rtfId, its operator by op1 or op and its values by v1 or v, and v2; a FormatException for a
+    ' wi.comDate value that is no date.
     Function Where(ByVal xml As String, ByVal tabId As Integer, ByVal p As List(Of Object)) As String
         If String.IsNullOrEmpty(xml) Then Return ""
         Dim doc As New Xml.XmlDocument, sb As New Text.StringBuilder
@@ -53,6 +54,7 @@ Friend Module ListSql
             Dim col As String
             If f.ToLower() = "wi.comdate" Then
                 col = "w.com_date"
+                If Not IsDate(v) Then Throw New FormatException("The date " & CStr(v) & " is not valid.")
                 v = CDate(v).ToString("yyyy-MM-dd HH:mm:ss")
             ElseIf m.Success Then
                 col = If(m.Groups(1).Success AndAlso CInt(m.Groups(1).Value) <> tabId, "x.F", "d.F") & m.Groups(2).Value
@@ -129,7 +131,12 @@ Partial Public Class ESxlTable
             body &= " and c.rc_id = ?"
             p.Add(rcId)
         End If
-        body &= ListSql.Where(CStr(filter), Id, p) & ListSql.Where(fromTab, Id, p)
+        Try
+            body &= ListSql.Where(CStr(filter), Id, p) & ListSql.Where(fromTab, Id, p)
+        Catch ex As FormatException
+            Fail(ex.Message)
+            Return Nothing
+        End Try
         Return ListSql.Query(dba, cols, body, "c.rc_id, d.rn", orderByFld, orderBy, maxCount, page, p, recordCount)
     End Function
 End Class
@@ -163,17 +170,19 @@ Partial Public Class ESQry
         Return Count
     End Function
 
-    ' Loads view id: its name, export flag, table (ds) and, the first time, its fields; False
-    ' when there is no such view or it is not for userId (ESMenu.ViewOf). objType and withFlds
-    ' change nothing here.
+    ' Loads view id: its id, name, export flag, table (ds) and, the first time, its fields; False
+    ' when there is no such view or it is not for userId (ESMenu.ViewOf; userId 0: any view).
+    ' objType and withFlds change nothing here.
     Public Function GetOne(ByVal objType As Integer, ByVal id As Object, ByVal userId As Integer, ByVal withFlds As Boolean) As Boolean
         errNumber = 0 : errDescription = ""
-        Dim rs = Db().ExecQuery("with " & ESMenu.UserAcl & " select q.name, q.export, q.tab_id, tb.name" & ESMenu.ViewOf & " and q.id = ?", ServerDb.P(userId, userId, userId, id))
+        Dim rs = If(userId = 0, Db().ExecQuery("select q.name, q.export, q.tab_id, tb.name from es_qry q join es_tmp_table tb on tb.id = q.tab_id where q.id = ?", ServerDb.P(id)),
+            Db().ExecQuery("with " & ESMenu.UserAcl & " select q.name, q.export, q.tab_id, tb.name" & ESMenu.ViewOf & " and q.id = ?", ServerDb.P(userId, userId, userId, id)))
         If rs.EOF Then
             errNumber = -3
             errDescription = "There is no such view, or no right to read it."
             Return False
         End If
+        Me.Id = CInt(id)
         mName = CStr(rs.Fields(0))
         bExport = CInt(rs.Fields(1)) <> 0
         ds.dtId = CInt(rs.Fields(2))

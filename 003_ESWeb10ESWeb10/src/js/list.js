@@ -41,3 +41,24 @@ function setRow(n, selColor, outColor) {
     }
     ES.selRow = n;
 }
+// Posts the message page back a little over a minute after it loads: the server looks for new
+// messages once more than 60 whole seconds have passed since it last looked.
+function pollMsg() { setTimeout(function () { document.forms[0].submit(); }, 62000); }
+// The Progress page: a row for each work item of the case of the work item wiId (query).
+function showSchedule() {
+    var m = /[?&]wiId=([^&]*)/i.exec(location.search), states = { '0': 'To do', '2': 'Done' };
+    ES.get('../RequestUrl/ProcStateTree1.aspx?wiId=' + (m ? m[1] : ''), function (r) {
+        var wis = r.schedule ? r.schedule[1] : [];
+        for (var i = 0; i < wis.length; i++) {
+            var a = wis[i].wi[0], row = ES.byId('schedule').insertRow(-1);
+            var v = [a.task, a.user, states[a.state] || a.state, a.creTime, a.comDate];
+            for (var j = 0; j < v.length; j++) row.insertCell(-1).appendChild(document.createTextNode(v[j]));
+        }
+    });
+}
+// The view export dialog's OK: the view's rows (this page or all) as a text file, which opens.
+ES.exportView = function () {
+    ES.get('../RequestUrl/getExportViewUrl.aspx?exportAll=' + ES.byId('rdoAll').checked + '&sPath=' + encodeURIComponent(ES.byId('txtPath').value), function (r) {
+        if (r.isOk) window.open(r.sRturl); else ES.byId('message').innerHTML = r.errMsg || '';
+    });
+};
