@@ -7,6 +7,8 @@ function clkMenu(n) {
     else if (n == 2) target.location.href = 'dataCond.aspx?aepUrl=dataQuery.aspx';
     else if (n == 4) target.location.href = 'dataQuery.aspx';
 }
+// DoWiCond: the dates can be typed only when the date condition is chosen.
+function enableDates(on) { ['txtStartDate', 'txtEndDate', 'imgStart', 'imgEnd'].forEach(function (id) { ES.byId(id).disabled = !on; }); }
 // Opens the batch processing page the to-do list built.
 function BatchDowiClick(url) { window.location.href = url; }
 // Shows the new-message notice: a title and the message text (already HTML).
