@@ -189,6 +189,8 @@ Partial Public Class Appfunc_Doing '继承类
             GoTo NoRecords
         End If
         If rsGrid.EOF Then
+            ' A page emptied by withdrawing is pulled back to the last page that still exists.
+            If ViewState("CurrentPageIndex") > 0 AndAlso recordCount > 0 Then ViewState("CurrentPageIndex") = Math.Ceiling(recordCount / pageSize) - 1 : setDbGrid() : Exit Sub
             GoTo NoRecords
         End If
         ' recordCount falls back to the recordset total only when GetList leaves it at 0.

@@ -185,7 +185,8 @@ Public Class ListTests
         Assert.Matches(">Expense claim 1103<[\s\S]*>Expense claim 1101<", Post("Appfunc/doing.aspx", jar, html, "CreDate", "dbGrid1"))
     End Sub
 
-    ' Doing counts all 22 held work items, in two pages of 20; the second holds the last two.
+    ' Doing counts all 22 held work items, in two pages of 20; the second holds the last two, and
+    ' withdrawing them brings the first page back.
     <Fact>
     Public Sub DoingPagesThroughAllItems()
         Dim jar = NewUser(12, 1201, 1222, True)
@@ -194,6 +195,9 @@ Public Class ListTests
         html = Post("Appfunc/doing.aspx", jar, html, "Next")
         Assert.Contains(">Expense claim 1222<", html)
         Assert.DoesNotContain(">Expense claim 1201<", html)
+        html = Post("Appfunc/doing.aspx", jar, html, "Withdraw", "btnRollBack", Checked(html))
+        Assert.Contains("id=""lblRecordNum"">20<", html)
+        Assert.Contains(">Expense claim 1201<", html)
     End Sub
 
     ' Withdrawing the two checked rows of Doing leaves neither in the list.
