@@ -48,7 +48,7 @@
 <input type="button" id="btnDelItem" runat="server" value="Remove" />
 <input type="button" id="btnAcl" runat="server" value="Rights" />
 <input type="button" id="btnSave" runat="server" value="Save" onclick="saveAcl()" />
-<input type="button" id="btnCancel" runat="server" value="Cancel" />
+<input type="button" id="btnCancel" runat="server" value="Cancel" onclick="doCancel()" />
 <asp:LinkButton ID="linkSave" runat="server">linkSave</asp:LinkButton>
 <input type="hidden" id="hidRoleIds" runat="server" />
 <input type="hidden" id="hidRoleNames" runat="server" />
