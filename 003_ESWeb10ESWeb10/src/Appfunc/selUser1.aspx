@@ -13,9 +13,11 @@
 <form id="Form1" runat="server">
 <asp:Label ID="Label1" runat="server"></asp:Label>
 <asp:DropDownList ID="cboDR" runat="server" AutoPostBack="true" />
-<iewc:TreeView ID="tvTreeView" runat="server" />
-<asp:DropDownList ID="cboDept" runat="server" AutoPostBack="true" />
-<div id="igrid" runat="server"></div>
+<div onclick="if (event.target.type == 'checkbox') showSelUsers()"><iewc:TreeView ID="tvTreeView" runat="server" /></div>
+<asp:DropDownList ID="cboDept" runat="server" onchange="showSelUsers()" />
+<div id="igrid" runat="server"><iframe id="frmUsers" frameborder="0" style="width:200px;height:220px"></iframe></div>
+<input type="button" value="&gt;" onclick="addSelUsers()" />
+<input type="button" value="&lt;" onclick="removeSelUsers()" />
 <asp:ListBox ID="lstSelUsers" runat="server" SelectionMode="Multiple" Rows="12" />
 <input type="hidden" id="hidselUser" runat="server" />
 <input type="hidden" id="hidselIds" runat="server" />

@@ -12,6 +12,23 @@ function showUsersToList(names, ids) {
     for (var i = 0; i < n.length; i++) l.options.add(new Option(n[i], v[i] || ''));
     ES.byId('hidselUser').value = names; ES.byId('hidselIds').value = ids;
 }
+// selUser1: the users of the checked departments or roles (roles within the department of cboDept)
+// are listed by SelGrid in frame frmUsers.
+function showSelUsers() {
+    var b = ES.byId('tvTreeView').getElementsByTagName('input'), ids = [], q = new URLSearchParams(location.search);
+    for (var i = 0; i < b.length; i++) if (b[i].checked) ids.push(b[i].parentNode.getElementsByTagName('a')[0].id.substring(2));
+    ES.byId('frmUsers').src = 'SelGrid.aspx?u=' + ids.join(',') + '&p=' + ES.byId('cboDR').value + '&m=' + ES.byId('cboDept').value +
+        '&s=' + encodeURIComponent(q.get('ExceptCom') || '') + '&r=' + encodeURIComponent(q.get('rtId') || '');
+}
+// selUser1: the users chosen in SelGrid's list join the chosen users (once each); the chosen users
+// selected are taken out.
+function addSelUsers() {
+    var f = ES.byId('frmUsers').contentWindow.document.getElementById('lstUsers'), t = ES.byId('lstSelUsers');
+    for (var i = 0; f && i < f.options.length; i++)
+        if (f.options[i].selected && !Array.prototype.some.call(t.options, function (o) { return o.value == f.options[i].value; }))
+            t.options.add(new Option(f.options[i].text, f.options[i].value));
+}
+function removeSelUsers() { var t = ES.byId('lstSelUsers'); for (var i = t.options.length - 1; i >= 0; i--) if (t.options[i].selected) t.remove(i); }
 // A picker's OK: hands the chosen ids and names (comma lists) to the window that opened it, and closes.
 ES.returnPicked = function (ids, names) {
     var o = window.opener || window.parent;
