@@ -18,66 +18,66 @@
 <table id="tb_left" runat="server"><tr><td></td></tr></table>
 <div id="Tabs0" runat="server"></div>
 <table><tr><td id="aa" runat="server"></td></tr></table>
-<asp:TextBox ID="txt_titbgcolor" runat="server" />
+<br />Header: background <asp:TextBox ID="txt_titbgcolor" runat="server" />
 <asp:TextBox ID="txt_bgcolor" runat="server" />
-<asp:TextBox ID="txt_titfontcolor" runat="server" />
+text colour <asp:TextBox ID="txt_titfontcolor" runat="server" />
 <asp:TextBox ID="txt_fontcolor" runat="server" />
-<asp:DropDownList ID="cbo_fontname" runat="server" />
+font <asp:DropDownList ID="cbo_fontname" runat="server" />
 <asp:DropDownList ID="cbo_fontsize" runat="server"><asp:ListItem>9</asp:ListItem><asp:ListItem>10</asp:ListItem><asp:ListItem>11</asp:ListItem><asp:ListItem>12</asp:ListItem><asp:ListItem>14</asp:ListItem><asp:ListItem>16</asp:ListItem><asp:ListItem>18</asp:ListItem><asp:ListItem>20</asp:ListItem></asp:DropDownList>
-<input type="radio" id="rdo_boldYes" name="rdo_bold" runat="server" />
-<input type="radio" id="rdo_boldNo" name="rdo_bold" runat="server" />
-<input type="radio" id="rdo_ItalicYes" name="rdo_Italic" runat="server" />
-<input type="radio" id="rdo_ItalicNo" name="rdo_Italic" runat="server" />
-<input type="radio" id="rdo_OverlineYes" name="rdo_Overline" runat="server" />
-<input type="radio" id="rdo_OverlineNo" name="rdo_Overline" runat="server" />
-<input type="radio" id="rdo_UnderlineYes" name="rdo_Underline" runat="server" />
-<input type="radio" id="rdo_UnderlineNo" name="rdo_Underline" runat="server" />
-<input type="radio" id="rdo_StrikeoutYes" name="rdo_Strikeout" runat="server" />
-<input type="radio" id="rdo_StrikeoutNo" name="rdo_Strikeout" runat="server" />
-<asp:TextBox ID="txt_height" runat="server" />
-<input type="radio" id="rdo_Center" name="align" runat="server" />
-<input type="radio" id="rdo_Left" name="align" runat="server" />
+<br />bold <input type="radio" id="rdo_boldYes" name="rdo_bold" runat="server" />yes
+<input type="radio" id="rdo_boldNo" name="rdo_bold" runat="server" />no
+italic <input type="radio" id="rdo_ItalicYes" name="rdo_Italic" runat="server" />yes
+<input type="radio" id="rdo_ItalicNo" name="rdo_Italic" runat="server" />no
+overline <input type="radio" id="rdo_OverlineYes" name="rdo_Overline" runat="server" />yes
+<input type="radio" id="rdo_OverlineNo" name="rdo_Overline" runat="server" />no
+underline <input type="radio" id="rdo_UnderlineYes" name="rdo_Underline" runat="server" />yes
+<input type="radio" id="rdo_UnderlineNo" name="rdo_Underline" runat="server" />no
+strikeout <input type="radio" id="rdo_StrikeoutYes" name="rdo_Strikeout" runat="server" />yes
+<input type="radio" id="rdo_StrikeoutNo" name="rdo_Strikeout" runat="server" />no
+height <asp:TextBox ID="txt_height" runat="server" />
+<input type="radio" id="rdo_Center" name="align" runat="server" />centred
+<input type="radio" id="rdo_Left" name="align" runat="server" />left
 <div id="Tabs1" runat="server"></div>
-<asp:TextBox ID="txt_colbgcolor" runat="server" />
+<br />Rows: background <asp:TextBox ID="txt_colbgcolor" runat="server" />
 <asp:TextBox ID="txt_hbgcolor" runat="server" />
-<asp:TextBox ID="txt_colfontcolor" runat="server" />
+text colour <asp:TextBox ID="txt_colfontcolor" runat="server" />
 <asp:TextBox ID="txt_hfontcolor" runat="server" />
-<asp:DropDownList ID="cbo_hfontname" runat="server" />
+font <asp:DropDownList ID="cbo_hfontname" runat="server" />
 <asp:DropDownList ID="cbo_hfontsize" runat="server"><asp:ListItem>9</asp:ListItem><asp:ListItem>10</asp:ListItem><asp:ListItem>11</asp:ListItem><asp:ListItem>12</asp:ListItem><asp:ListItem>14</asp:ListItem><asp:ListItem>16</asp:ListItem><asp:ListItem>18</asp:ListItem><asp:ListItem>20</asp:ListItem></asp:DropDownList>
-<input type="radio" id="rdo_HBoldYes" name="rdo_HBold" runat="server" />
-<input type="radio" id="rdo_HBoldNo" name="rdo_HBold" runat="server" />
-<input type="radio" id="rdo_HItalicYes" name="rdo_HItalic" runat="server" />
-<input type="radio" id="rdo_HItalicNo" name="rdo_HItalic" runat="server" />
-<input type="radio" id="rdo_HOverlineYes" name="rdo_HOverline" runat="server" />
-<input type="radio" id="rdo_HOverlineNo" name="rdo_HOverline" runat="server" />
-<input type="radio" id="rdo_HUnderlineYes" name="rdo_HUnderline" runat="server" />
-<input type="radio" id="rdo_HUnderlineNo" name="rdo_HUnderline" runat="server" />
-<input type="radio" id="rdo_HStrikeoutYes" name="rdo_HStrikeout" runat="server" />
-<input type="radio" id="rdo_HStrikeoutNo" name="rdo_HStrikeout" runat="server" />
-<asp:TextBox ID="txt_Hheight" runat="server" />
-<input type="radio" id="rdo_HCenter" name="halign" runat="server" />
-<input type="radio" id="rdo_HLeft" name="halign" runat="server" />
-<input type="radio" id="rdo_yes" name="rdo_" runat="server" />
-<input type="radio" id="rdo_no" name="rdo_" runat="server" />
-<asp:Panel ID="pnl_turn" runat="server"></asp:Panel>
+<br />bold <input type="radio" id="rdo_HBoldYes" name="rdo_HBold" runat="server" />yes
+<input type="radio" id="rdo_HBoldNo" name="rdo_HBold" runat="server" />no
+italic <input type="radio" id="rdo_HItalicYes" name="rdo_HItalic" runat="server" />yes
+<input type="radio" id="rdo_HItalicNo" name="rdo_HItalic" runat="server" />no
+overline <input type="radio" id="rdo_HOverlineYes" name="rdo_HOverline" runat="server" />yes
+<input type="radio" id="rdo_HOverlineNo" name="rdo_HOverline" runat="server" />no
+underline <input type="radio" id="rdo_HUnderlineYes" name="rdo_HUnderline" runat="server" />yes
+<input type="radio" id="rdo_HUnderlineNo" name="rdo_HUnderline" runat="server" />no
+strikeout <input type="radio" id="rdo_HStrikeoutYes" name="rdo_HStrikeout" runat="server" />yes
+<input type="radio" id="rdo_HStrikeoutNo" name="rdo_HStrikeout" runat="server" />no
+height <asp:TextBox ID="txt_Hheight" runat="server" />
+<input type="radio" id="rdo_HCenter" name="halign" runat="server" />centred
+<input type="radio" id="rdo_HLeft" name="halign" runat="server" />left
+<br /><input type="radio" id="rdo_yes" name="rdo_" runat="server" />alternating row colours
+<input type="radio" id="rdo_no" name="rdo_" runat="server" />selected and hovered row colours
+<asp:Panel ID="pnl_turn" runat="server">Even rows</asp:Panel>
 <asp:Panel ID="pnl_turn3" runat="server"></asp:Panel>
 <asp:TextBox ID="txt_jx1" runat="server" />
 <asp:TextBox ID="txt_jxtb1" runat="server" />
-<asp:Panel ID="pnl_turn2" runat="server"></asp:Panel>
+<asp:Panel ID="pnl_turn2" runat="server">Odd rows</asp:Panel>
 <asp:Panel ID="pnl_turn4" runat="server"></asp:Panel>
 <asp:TextBox ID="txt_jx2" runat="server" />
 <asp:TextBox ID="txt_jxtb2" runat="server" />
-<asp:Panel ID="pnl_sel" runat="server"></asp:Panel>
+<asp:Panel ID="pnl_sel" runat="server">Selected row</asp:Panel>
 <asp:Panel ID="pnl_sel3" runat="server"></asp:Panel>
 <asp:TextBox ID="txt_sel1" runat="server" />
 <asp:TextBox ID="Textbox2" runat="server" />
-<asp:Panel ID="pnl_sel2" runat="server"></asp:Panel>
+<asp:Panel ID="pnl_sel2" runat="server">Row under the mouse</asp:Panel>
 <asp:Panel ID="pnl_sel4" runat="server"></asp:Panel>
 <asp:TextBox ID="txt_sel2" runat="server" />
 <asp:TextBox ID="Textbox3" runat="server" />
-<input type="radio" id="rdo_tbzh" name="tb" runat="server" />
-<input type="radio" id="rdo_tbgd" name="tb" runat="server" />
-<asp:TextBox ID="txt_rowmax" runat="server" />
+<br />Width: <input type="radio" id="rdo_tbzh" name="tb" runat="server" />whole page
+<input type="radio" id="rdo_tbgd" name="tb" runat="server" />fitted to the text
+rows per page <asp:TextBox ID="txt_rowmax" runat="server" />
 <div id="Tabs2" runat="server"></div>
 <table><tr><td id="td_huifu" runat="server"></td></tr></table>
 <asp:Button ID="btn_huifu" runat="server" Text="Restore" />

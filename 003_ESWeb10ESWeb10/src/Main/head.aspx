@@ -19,6 +19,7 @@
 <a href="../Appfunc/log.aspx?type=1" target="main">Log</a> |
 </div>
 <div id="pnlOwn" runat="server" style="display:inline">
+<a href="../Appfunc/styledesign.aspx" target="main">Grid style</a> |
 <a href="../Appfunc/noticeList.aspx" target="main">Notices</a> |
 <a href="#" onclick="return ES.signOut('../')">Sign out</a>
 </div>
