@@ -10,14 +10,14 @@
 </head>
 <body>
 <form id="Form1" runat="server">
-<asp:TextBox ID="txtRtClass" runat="server" />
-<asp:TextBox ID="txtUrlName" runat="server" />
-<asp:TextBox ID="txtUrlPath" runat="server" />
+Class <asp:TextBox ID="txtRtClass" runat="server" />
+Name <asp:TextBox ID="txtUrlName" runat="server" />
+Address <asp:TextBox ID="txtUrlPath" runat="server" />
 <asp:DataGrid ID="grd" runat="server" AutoGenerateColumns="true" EnableViewState="false" />
-<asp:TextBox ID="txtUrlDes" runat="server" />
-<asp:DropDownList ID="cboIsView" runat="server" />
-<asp:DropDownList ID="cboIsOpen" runat="server" />
-<div id="divRoles" runat="server"></div>
+<br />Description <asp:TextBox ID="txtUrlDes" runat="server" />
+shown <asp:DropDownList ID="cboIsView" runat="server" />
+in a new window <asp:DropDownList ID="cboIsOpen" runat="server" />
+<br />Roles <div id="divRoles" runat="server" style="display:inline"></div>
 <input type="button" value="Roles..." onclick="selectRoles()" />
 <asp:Button ID="btnSave" runat="server" Text="Save" />
 <input type="button" id="cmdClear" runat="server" value="Clear" />
