@@ -65,11 +65,12 @@ ES.flipCell = function (row, col) {
 };
 function setChk(row) { ES.flipCell(row, 2); }
 function setchkDgnChk(row, col) { ES.flipCell(row, col); }
-// sysTmpAuth: marks row n of the rights table as the current one.
+// sysTmpAuth: marks row n of the rights table as the current one (and shows its rights when they are open).
 function setCurruntRow(n) {
-    var t = ES.byId('tbAcl'); if (!t) return;
+    var t = ES.byId('tbAcl'), d = ES.byId('divRights'); if (!t) return;
     for (var r = 1; r < t.rows.length; r++) t.rows[r].style.backgroundColor = r == n ? '#cde' : '';
     ES.curRow = n;
+    if (d && !d.style.display) ES.aclFromRow();
 }
 // sysTmpAuth: posts the rows of the rights table through linkSave, one a line of "|"-joined cells (a check box as true or false).
 function saveAcl() {
@@ -90,6 +91,115 @@ function openDept(n, isOuter) {
     };
     ES.openDialog('sysSelectDepts.aspx?isAllowOuter=' + (isOuter ? 1 : 0), '50%', '70%');
 }
+// sysTmpAuth: adds the roles (type 0) or users (1) picked in ShowSelectRoles or selUser1 that have no row yet.
+ES.aclAdd = function (type) {
+    var t = ES.byId('tbAcl'), have = [];
+    for (var r = 1; r < t.rows.length; r++) if (t.rows[r].cells[25].textContent == type) have.push(t.rows[r].cells[20].textContent);
+    ES.setPicked = function (ids, names) {
+        ids = ids ? ids.split(',') : []; names = names.split(',');
+        for (var i = 0; i < ids.length; i++) if (have.indexOf(ids[i]) < 0) ES.aclRow(type, ids[i], names[i]);
+    };
+    ES.openDialog(type ? '../Appfunc/selUser1.aspx' : '../Appfunc/ShowSelectRoles.aspx');
+};
+// sysTmpAuth: a row with no rights for role or user id, its cells as AddRowToTable writes them (hidden as the
+// header's): kind, name, deptScope, deptIds, departments (a role's with its picker), fill, new … import,
+// readScope, partInProc, fillBySub, fillBySuper, fldsEditable, fldsHidden, authId, roleId or userId, selfupd,
+// byFlds, expSpec, expDesc, authType.
+ES.aclRow = function (type, id, name) {
+    var t = ES.byId('tbAcl'), tr = t.insertRow(-1), h = t.rows[0].cells;
+    var v = [type ? 'User' : 'Role', name, 0, '', '(all departments)', 'False', '', '', '', '', '', '', '', 0, 0, 0, 0, '', '', '', id, 0, '', '', '', type];
+    for (var i = 0; i < v.length; i++) {
+        var c = tr.insertCell(-1); c.style.display = h[i].style.display;
+        if (i >= 6 && i <= 12) c.innerHTML = "<input type='checkbox' id='chk'>"; else c.textContent = v[i];
+    }
+    if (!type) tr.cells[4].innerHTML += "<input type='button' id='btn' value='...'>";
+    ES.aclRenumber();
+    setCurruntRow(tr.rowIndex);
+};
+// sysTmpAuth: the clicks of the rows and of their department pickers follow the rows' places.
+ES.aclRenumber = function () {
+    var t = ES.byId('tbAcl'), o = +ES.byId('hidIsOuter').value;
+    for (var r = 1; r < t.rows.length; r++) {
+        t.rows[r].onclick = function () { setCurruntRow(this.rowIndex); };
+        var b = t.rows[r].cells[4].getElementsByTagName('input')[0];
+        if (b) b.onclick = function () { openDept(this.parentNode.parentNode.rowIndex, o); };
+    }
+};
+// sysTmpAuth: removes the current row.
+ES.aclRemove = function () {
+    var t = ES.byId('tbAcl'), n = ES.curRow;
+    if (!t || !n || !t.rows[n]) { alert('Choose a row first.'); return; }
+    t.deleteRow(n);
+    ES.aclRenumber();
+    if (t.rows.length > 1) setCurruntRow(Math.min(n, t.rows.length - 1));
+    else { ES.curRow = 0; ES.byId('divRights').style.display = 'none'; }
+};
+// sysTmpAuth "Rights": opens the detailed rights of the current row in the tabs; each change goes into the row.
+// Read scope: readScope, chkSelf partInProc, chkBySub fillBySub, the checked department fields (chkFld1-4 and
+// selFld1-4) byFlds, and with chkFld5 the special rights typed in txtDesc expSpec (expDesc their text); hidden
+// fields (selhideScope, tvTreeView): fldsHidden; editable fields (selScope, tv2; all when empty): fldsEditable,
+// chkOnlySelf selfupd. Field lists are comma lists of field ids.
+ES.aclShow = function () {
+    var t = ES.byId('tbAcl');
+    if (!t || !ES.curRow || !t.rows[ES.curRow]) { alert('Choose a row first.'); return; }
+    ES.byId('divRights').style.display = '';
+    ES.aclFromRow();
+};
+// The tabs of the detailed rights: shows tab n.
+ES.aclTab = function (n) {
+    for (var i = 1; i <= 3; i++) { ES.byId('tab' + i).style.display = i == n ? '' : 'none'; ES.byId('tdTab' + i).style.fontWeight = i == n ? 'bold' : ''; }
+};
+// The field ids (nodes F<id>) checked in tree, once those of the comma list ids (when given) are checked.
+ES.aclTree = function (tree, ids) {
+    var a = ES.byId(tree).getElementsByTagName('a'), u = ES.byId(tree).getElementsByTagName('ul'), on = [];
+    for (var i = 0; i < u.length; i++) u[i].style.display = '';
+    for (i = 0; i < a.length; i++) {
+        var b = a[i].parentNode.getElementsByTagName('input')[0], f = a[i].id.charAt(0) == 'F';
+        if (ids != null) b.checked = f && (',' + ids + ',').indexOf(',' + a[i].id.substring(1) + ',') >= 0;
+        if (f && b.checked) on.push(a[i].id.substring(1));
+    }
+    return on.join(',');
+};
+// The trees show only with the chosen fields.
+ES.aclScopes = function () {
+    ES.byId('divSelFld').style.display = ES.byId('selhideScope').value == 'sel' ? '' : 'none';
+    ES.byId('divFld').style.display = ES.byId('selScope').value == 'sel' ? '' : 'none';
+};
+ES.aclFromRow = function () {
+    var c = ES.byId('tbAcl').rows[ES.curRow].cells, v = function (i) { return c[i].textContent; }, f = v(22).split(',');
+    ES.byId('selReadScope').value = v(13);
+    ES.byId('chkSelf').checked = +v(14) != 0;
+    ES.byId('chkBySub').checked = +v(15) != 0;
+    for (var i = 1; i <= 4; i++) {
+        var s = ES.byId('selFld' + i); s.selectedIndex = 0;
+        if (f[i - 1]) s.value = f[i - 1];
+        ES.byId('chkFld' + i).checked = !!f[i - 1];
+    }
+    ES.byId('chkFld5').checked = v(23) != '';
+    ES.byId('txtDesc').value = v(24);
+    ES.byId('selhideScope').value = v(18) ? 'sel' : 'none';
+    ES.aclTree('tvTreeView', v(18));
+    ES.byId('selScope').value = v(17) ? 'sel' : 'all';
+    ES.aclTree('tv2', v(17));
+    ES.byId('chkOnlySelf').checked = +v(21) != 0;
+    ES.aclScopes();
+};
+// A change in the tabs (a table's box in a tree sets its fields' boxes) goes into the current row.
+ES.aclToRow = function (e) {
+    var c = ES.byId('tbAcl').rows[ES.curRow].cells, f = [], b = e.target.parentNode.getElementsByTagName('input');
+    if (e.target.parentNode.tagName == 'LI') for (var i = 1; i < b.length; i++) b[i].checked = e.target.checked;
+    for (i = 1; i <= 4; i++) if (ES.byId('chkFld' + i).checked && ES.byId('selFld' + i).value) f.push(ES.byId('selFld' + i).value);
+    c[13].textContent = ES.byId('selReadScope').value;
+    c[14].textContent = ES.byId('chkSelf').checked ? 1 : 0;
+    c[15].textContent = ES.byId('chkBySub').checked ? 1 : 0;
+    c[17].textContent = ES.byId('selScope').value == 'sel' ? ES.aclTree('tv2') : '';
+    c[18].textContent = ES.byId('selhideScope').value == 'sel' ? ES.aclTree('tvTreeView') : '';
+    c[21].textContent = ES.byId('chkOnlySelf').checked ? 1 : 0;
+    c[22].textContent = f.join(',');
+    c[23].textContent = ES.byId('chkFld5').checked ? ES.byId('txtDesc').value : '';
+    c[24].textContent = ES.byId('txtDesc').value;
+    ES.aclScopes();
+};
 // DefinedUrl: a link needs a name and a path before it is saved.
 function checkUrlData() {
     var n = ES.byId('txtUrlName'), p = ES.byId('txtUrlPath');

@@ -14,16 +14,21 @@
 <asp:CheckBox ID="chkAll" runat="server" Text="All" />
 <select id="selFld" runat="server"></select>
 <div id="divAcl" runat="server"></div>
-<table><tr><td id="tdTab1" runat="server"></td></tr></table>
-<span id="lblTab1" runat="server"></span>
-<table><tr><td id="tdTab2" runat="server"></td></tr></table>
-<span id="lblTab2" runat="server"></span>
-<table><tr><td id="tdTab3" runat="server"></td></tr></table>
-<span id="lblTab3" runat="server"></span>
-<div id="tab1" runat="server"></div>
+<input type="button" id="btnAddRole" runat="server" value="Add role" onclick="ES.aclAdd(0)" />
+<input type="button" id="btnAddUser" runat="server" value="Add user" onclick="ES.aclAdd(1)" />
+<input type="button" id="btnDelItem" runat="server" value="Remove" onclick="ES.aclRemove()" />
+<input type="button" id="btnAcl" runat="server" value="Rights" onclick="ES.aclShow()" />
+<input type="button" id="btnSave" runat="server" value="Save" onclick="saveAcl()" />
+<input type="button" id="btnCancel" runat="server" value="Cancel" onclick="doCancel()" />
+<div id="divRights" style="display:none" onchange="ES.aclToRow(event)">
+<table><tr><td id="tdTab1" runat="server" style="font-weight:bold" onclick="ES.aclTab(1)"><span id="lblTab1" runat="server">Read scope</span></td>
+<td id="tdTab2" runat="server" onclick="ES.aclTab(2)"><span id="lblTab2" runat="server">Hidden fields</span></td>
+<td id="tdTab3" runat="server" onclick="ES.aclTab(3)"><span id="lblTab3" runat="server">Editable fields</span></td></tr></table>
+<div id="tab1" runat="server">
 <select id="selReadScope" runat="server"></select>
-<asp:CheckBox ID="chkSelf" runat="server" Text="" />
-<asp:CheckBox ID="chkBySub" runat="server" Text="" />
+<asp:CheckBox ID="chkSelf" runat="server" Text="Records of processes taken part in" />
+<asp:CheckBox ID="chkBySub" runat="server" Text="Records filled by subordinates" />
+<br />By fields:
 <asp:CheckBox ID="chkFld1" runat="server" Text="" />
 <select id="selFld1" runat="server"></select>
 <asp:CheckBox ID="chkFld2" runat="server" Text="" />
@@ -32,23 +37,19 @@
 <select id="selFld3" runat="server"></select>
 <asp:CheckBox ID="chkFld4" runat="server" Text="" />
 <select id="selFld4" runat="server"></select>
-<asp:CheckBox ID="chkFld5" runat="server" Text="" />
+<br /><asp:CheckBox ID="chkFld5" runat="server" Text="Special rights" />
 <input type="text" id="txtDesc" runat="server" />
-<div id="tab2" runat="server"></div>
+</div>
+<div id="tab2" runat="server">
 <select id="selhideScope" runat="server"></select>
-<div id="divSelFld" runat="server"></div>
-<iewc:TreeView ID="tvTreeView" runat="server" />
-<div id="tab3" runat="server"></div>
+<div id="divSelFld" runat="server"><iewc:TreeView ID="tvTreeView" runat="server" /></div>
+</div>
+<div id="tab3" runat="server">
 <select id="selScope" runat="server"></select>
-<asp:CheckBox ID="chkOnlySelf" runat="server" Text="" />
-<div id="divFld" runat="server"></div>
-<iewc:TreeView ID="tv2" runat="server" />
-<input type="button" id="btnAddRole" runat="server" value="Add role" />
-<input type="button" id="btnAddUser" runat="server" value="Add user" />
-<input type="button" id="btnDelItem" runat="server" value="Remove" />
-<input type="button" id="btnAcl" runat="server" value="Rights" />
-<input type="button" id="btnSave" runat="server" value="Save" onclick="saveAcl()" />
-<input type="button" id="btnCancel" runat="server" value="Cancel" onclick="doCancel()" />
+<asp:CheckBox ID="chkOnlySelf" runat="server" Text="Update own records only" />
+<div id="divFld" runat="server"><iewc:TreeView ID="tv2" runat="server" /></div>
+</div>
+</div>
 <asp:LinkButton ID="linkSave" runat="server">linkSave</asp:LinkButton>
 <input type="hidden" id="hidRoleIds" runat="server" />
 <input type="hidden" id="hidRoleNames" runat="server" />
