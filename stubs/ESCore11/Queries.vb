@@ -87,13 +87,19 @@ Friend Module ListSql
             If String.Equals(c.Key, orderByFld, StringComparison.OrdinalIgnoreCase) Then order = c.Value & If(orderBy = 2, " desc", "")
         Next
         sel.Add(SysCols)
+        Return dba.ExecQuery(w & String.Join(", ", sel) & Paged(body, order, pageSize, page, p), ServerDb.P(p.ToArray()))
+    End Function
+
+    ' body sorted by order, cut to page (from 1) of pageSize rows when pageSize is above 0; the
+    ' limit and offset go into p.
+    Function Paged(ByVal body As String, ByVal order As String, ByVal pageSize As Integer, ByVal page As Integer, ByVal p As List(Of Object)) As String
         body &= " order by " & order
         If pageSize > 0 Then
             body &= " limit ? offset ?"
             p.Add(pageSize)
             p.Add((Math.Max(page, 1) - 1) * pageSize)
         End If
-        Return dba.ExecQuery(w & String.Join(", ", sel) & body, ServerDb.P(p.ToArray()))
+        Return body
     End Function
 End Module
 
@@ -212,13 +218,7 @@ Partial Public Class ESQry
         Dim body = " from T" & ds.dtId & " d join es_case c on c.rc_id = d.rc_id join ua on ua.rt_id = c.rt_id and ua.r > 0 where 1 = 1" & ListSql.Where(filter, ds.dtId, p) & ListSql.Where(grpFilter, ds.dtId, p)
         Dim w = "with " & ESMenu.UserAcl & " select "
         recordCount = CInt(Db().ExecQuery(w & "count(*) from (select " & If(distinct, "distinct ", "") & String.Join(", ", sel) & body & ")", ServerDb.P(p.ToArray())).Fields(0))
-        body &= " order by " & order
-        If pageSize > 0 Then
-            body &= " limit ? offset ?"
-            p.Add(pageSize)
-            p.Add((Math.Max(page, 1) - 1) * pageSize)
-        End If
-        Return Db().ExecQuery(w & If(distinct, "distinct ", "") & String.Join(", ", sel) & body, ServerDb.P(p.ToArray()))
+        Return Db().ExecQuery(w & If(distinct, "distinct ", "") & String.Join(", ", sel) & ListSql.Paged(body, order, pageSize, page, p), ServerDb.P(p.ToArray()))
     End Function
 End Class
 
