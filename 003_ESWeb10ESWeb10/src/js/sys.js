@@ -12,11 +12,16 @@ function showUsersToList(names, ids) {
     for (var i = 0; i < n.length; i++) l.options.add(new Option(n[i], v[i] || ''));
     ES.byId('hidselUser').value = names; ES.byId('hidselIds').value = ids;
 }
+// The links of the checked nodes of the tree tvTreeView.
+ES.checkedNodes = function () {
+    var b = ES.byId('tvTreeView').getElementsByTagName('input'), a = [];
+    for (var i = 0; i < b.length; i++) if (b[i].checked) a.push(b[i].parentNode.getElementsByTagName('a')[0]);
+    return a;
+};
 // selUser1: the users of the checked departments or roles (roles within the department of cboDept)
 // are listed by SelGrid in frame frmUsers.
 function showSelUsers() {
-    var b = ES.byId('tvTreeView').getElementsByTagName('input'), ids = [], q = new URLSearchParams(location.search);
-    for (var i = 0; i < b.length; i++) if (b[i].checked) ids.push(b[i].parentNode.getElementsByTagName('a')[0].id.substring(2));
+    var ids = ES.checkedNodes().map(function (a) { return a.id.substring(2); }), q = new URLSearchParams(location.search);
     ES.byId('frmUsers').src = 'SelGrid.aspx?u=' + ids.join(',') + '&p=' + ES.byId('cboDR').value + '&m=' + ES.byId('cboDept').value +
         '&s=' + encodeURIComponent(q.get('ExceptCom') || '') + '&r=' + encodeURIComponent(q.get('rtId') || '');
 }
@@ -44,8 +49,7 @@ ES.returnList = function (id) {
 };
 // sysSelectDepts' OK: the checked departments are the choice (only one with hidnoMulti 1).
 ES.returnDepts = function () {
-    var b = ES.byId('tvTreeView').getElementsByTagName('input'), ids = [], names = [];
-    for (var i = 0; i < b.length; i++) if (b[i].checked) { var a = b[i].parentNode.getElementsByTagName('a')[0]; ids.push(a.id.substring(1)); names.push(a.textContent); }
+    var a = ES.checkedNodes(), ids = a.map(function (x) { return x.id.substring(1); }), names = a.map(function (x) { return x.textContent; });
     if (ES.byId('hidnoMulti').value == '1' && ids.length > 1) { alert('Choose one department.'); return false; }
     return ES.returnPicked(ids, names);
 };
