@@ -60,6 +60,7 @@ Partial Public Class ESM
         rcId = "" : wiId = "" : piId = "" : wftId = 0 : wftName = "" : lockFlds = "" : hideFlds = "" : changedFlds = ""
         kk = Guid.NewGuid().ToString("N")
         LocalTables(rtId, CStr(kk))
+        DropDowns(rtId, CStr(kk))
         Return True
     End Function
 
@@ -100,6 +101,7 @@ Partial Public Class ESM
             Loop
         Next
         LocalTables(rtId, CStr(kk))
+        DropDowns(rtId, CStr(kk))
         docCreated = True : wiTempSaved = False : isFirst = 0
         Return True
     End Function
@@ -121,7 +123,7 @@ Partial Public Class ESM
     ' each one-record table (style 1) its record of book kk when it has none; returns the ids.
     Friend Function LocalTables(ByVal rtId As String, ByVal kk As String) As List(Of Integer)
         Dim dba = Db(), ids As New List(Of Integer)
-        Dim rs = dba.ExecQuery("select t.id, group_concat('F' || f.id || case f.base_type when 1 then ' real' else ' text' end, ', '), t.style from es_tmp_table t join es_tmp_field f on f.tab_id = t.id where t.rt_id = ? group by t.id order by t.id", ServerDb.P(rtId))
+        Dim rs = dba.ExecQuery("select t.id, group_concat('F' || f.id || case f.base_type when 1 then ' double' else ' text' end, ', '), t.style from es_tmp_table t join es_tmp_field f on f.tab_id = t.id where t.rt_id = ? group by t.id order by t.id", ServerDb.P(rtId))
         Do Until rs.EOF
             Dim t = "T" & rs.Fields(0)
             ids.Add(CInt(rs.Fields(0)))
@@ -131,6 +133,28 @@ Partial Public Class ESM
         Loop
         Return ids
     End Function
+
+    ' Gives book kk a drop-down list (case_dd) for each field of template rtId whose standard is
+    ' a drop-down (std_type 3): named as the standard, waiting to be bound to the whole field
+    ' (case_dd_rf, rn and cn 0), editable when the standard allows input (mia), and holding
+    ' (case_dd_v) the return-text column of the rows of the standard list std_id.
+    Private Sub DropDowns(ByVal rtId As String, ByVal kk As String)
+        Dim rs = Db().ExecQuery("select f.tab_id, f.id, s.std_id, s.std_name, s.mia from es_tmp_field f join es_tmp_table t on t.id = f.tab_id join es_tmp_field_std s on s.fld_id = f.id where t.rt_id = ? and s.std_type = 3 order by f.id", ServerDb.P(rtId))
+        Do Until rs.EOF
+            Dim name = CStr(rs.Fields(3)), l As New ESStdList
+            mLocal.Execute("insert into case_dd (kk, cboName, waiting, canEdit) values (?, ?, 1, ?)", New Object() {kk, name, rs.Fields(4)})
+            mLocal.Execute("insert into case_dd_rf (kk, rttId, rtfId, rn, cn, cboName) values (?, ?, ?, 0, 0, ?)", New Object() {kk, rs.Fields(0), rs.Fields(1), name})
+            l.conn(mState)
+            If l.GetOne(1, rs.Fields(2)) Then
+                Dim col = l.Cast(Of CESType_ListFld).First(Function(f) f.isReturnText).dispName, v = l.Execute("", 0, 1, "", "", rtId, kk, mLocal, "", 0, Nothing, "")
+                Do Until v.EOF
+                    mLocal.Execute("insert into case_dd_v (kk, cboName, v) values (?, ?, ?)", New Object() {kk, name, v.Fields(col)})
+                    v.moveNext()
+                Loop
+            End If
+            rs.moveNext()
+        Loop
+    End Sub
 End Class
 
 Partial Public Class ESTmp

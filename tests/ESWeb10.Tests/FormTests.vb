@@ -4,7 +4,8 @@ Imports Xunit
 
 ' Filling a form through the XSP stand-in in a session signed in by the test page: the seeded
 ' template "Expense claim" (Item B2 required, Price B3, Quantity B4, Total B5 = B3*B4, the
-' repeating Details table in rows 8-9) and its saved case 1 (Travel, 12.5, 4, 50).
+' drop-down Paid by D2, the repeating Details table in rows 8-9) and its saved case 1 (Travel,
+' 12.5, 4, 50).
 Public Class FormTests
     Implements IClassFixture(Of SiteFixture)
     Private ReadOnly s As SiteFixture
@@ -308,9 +309,9 @@ Public Class FormTests
         Dim k As String = Nothing
         Const url = "Appfunc/main.aspx?repref=1&isReadOnly=0"
         Dim page = s.Fetch(url, jar, PostBack(NewCase(k), "__EVENTTARGET=btnInsertRow&hidCurR=8&hidCurC=2&hidNumIns=1&txtCurSheet=0"))
-        Assert.Matches("<td x=""10"" y=""1"" v="""" s=""0"" fid=""5""", page)
+        Assert.Matches("<td (?=[^>]*x=""10"")(?=[^>]*y=""1"")(?=[^>]*s=""4"")(?=[^>]*fid=""5"")", page)
         page = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=btnDelRow&hidCurR=9&hidCurC=2&hidNumDel=1&txtCurSheet=0"))
-        Assert.Contains("<td x=""9"" y=""1"" v="""" s=""0"" fid=""5""", page)
+        Assert.Matches("<td (?=[^>]*x=""9"")(?=[^>]*y=""1"")(?=[^>]*s=""4"")(?=[^>]*fid=""5"")", page)
         Assert.Contains("<td x=""10"" y=""1""></td>", page)
     End Sub
 
@@ -321,7 +322,7 @@ Public Class FormTests
         Dim k As String = Nothing
         Const url = "Appfunc/main.aspx?repref=1&isReadOnly=0"
         Dim page = s.Fetch(url, jar, PostBack(NewCase(k), "__EVENTTARGET=btnInsertRow&hidCurR=8&hidCurC=2&hidNumIns=2&txtCurSheet=0"))
-        Assert.Contains("<td x=""11"" y=""1"" v="""" s=""0"" fid=""5""", page)
+        Assert.Matches("<td (?=[^>]*x=""11"")(?=[^>]*y=""1"")(?=[^>]*s=""4"")(?=[^>]*fid=""5"")", page)
         page = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=btnDelRow&hidCurR=9&hidCurC=2&hidNumDel=2&txtCurSheet=0"))
         Assert.Contains("<td x=""10"" y=""1""></td>", page)
     End Sub
@@ -375,5 +376,32 @@ Public Class FormTests
         Assert.Matches("<a id=""01""[^>]*>Sales</a><ul[^>]*><li class=""leaf""><a id=""0101""", page)
         Assert.Matches("<a id=""02""[^>]*>Service</a><ul[^>]*><li class=""leaf""><a id=""0201""", page)
         Assert.Contains(">Sales&nbspNorth</a>", page)
+    End Sub
+
+    ' Price 18.40 times Quantity 5, saved, is 18.4 and Total 92 in the server table.
+    <Fact>
+    Public Sub SaveKeepsNumbersAsTyped()
+        Dim k As String = Nothing
+        Dim saveUrl = Regex.Unescape(Regex.Match(NewCase(k), "ES\.ActiveBook\.saveUrl = ""\.\./([^""]*)""").Groups(1).Value)
+        s.Fetch("RequestUrl/requestCal.aspx?k=" & k, jar, "t=0&r=4&c=2&auto=1&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":2,""c"":2,""v"":""Precise""},{""t"":0,""r"":3,""c"":2,""v"":""18.40""},{""t"":0,""r"":4,""c"":2,""v"":""5""}]"))
+        s.Fetch("RequestUrl/verify.aspx?k=" & k, jar, "data=")
+        s.Fetch(saveUrl, jar)
+        Assert.Equal("18.4 92.0", s.Exec("select F2 || ' ' || F4 from T1 where F1 = 'Precise'"))
+    End Sub
+
+    ' A new case's drop-down lists come with the page: Paid by offers the list Payers.
+    <Fact>
+    Public Sub NewCaseHandsDropDownChoices()
+        Dim k As String = Nothing
+        Assert.Contains("ops=eval(""({\""Payers\"":[\""Employee\"",\""Company card\"",\""Client\""]})"");", NewCase(k))
+    End Sub
+
+    ' The Date cell asks for its standard per cell (s 4): for Travel, a type of the group Trips,
+    ' the cost-center tree that Scratch shows.
+    <Fact>
+    Public Sub DateCellTakesItsStandardPerCell()
+        Dim k As String = Nothing
+        Assert.Matches("<td (?=[^>]*x=""8"")(?=[^>]*y=""1"")(?=[^>]*s=""4"")", NewCase(k))
+        Assert.Equal("{""s"":2,""isOk"":true,""mia"":0,""sn"":""Cost centers,5""}", s.Fetch("RequestUrl/getStdInfo.aspx?k=" & k, jar, "fid=5&t=0&r=8&c=1&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":2,""c"":2,""v"":""Travel""}]")))
     End Sub
 End Class

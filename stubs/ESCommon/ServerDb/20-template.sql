@@ -24,7 +24,7 @@ CREATE TABLE es_work_item (id INTEGER PRIMARY KEY, rc_id INTEGER NOT NULL, rt_id
 CREATE TABLE es_case_lock (rc_id INTEGER NOT NULL DEFAULT 0, wi_id INTEGER NOT NULL DEFAULT 0, ses_id TEXT NOT NULL, user_id INTEGER NOT NULL, lock_time TEXT NOT NULL DEFAULT (datetime('now', 'localtime')));
 CREATE TABLE es_auto_id_order (std_id INTEGER NOT NULL, value TEXT NOT NULL, rc_id INTEGER NOT NULL DEFAULT 0, wi_id INTEGER NOT NULL DEFAULT 0, ses_id TEXT NOT NULL);
 -- The data of table 1: one row per case and row number, one column per field.
-CREATE TABLE T1 (rc_id INTEGER NOT NULL, rn INTEGER NOT NULL DEFAULT 1, F1 TEXT, F2 REAL, F3 REAL, F4 REAL, PRIMARY KEY (rc_id, rn));
+CREATE TABLE T1 (rc_id INTEGER NOT NULL, rn INTEGER NOT NULL DEFAULT 1, F1 TEXT, F2 DOUBLE, F3 DOUBLE, F4 DOUBLE, PRIMARY KEY (rc_id, rn));
 
 INSERT INTO es_tmp_class (id, name) VALUES (1, 'Forms');
 INSERT INTO es_tmp (id, name, no, class_id, has_grp, cre_uid, upd_uid) VALUES (1, 'Expense claim', 'EC01', 1, 1, 1, 1);

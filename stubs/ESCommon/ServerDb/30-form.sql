@@ -11,7 +11,7 @@ CREATE TABLE es_tmp_prop (rt_id INTEGER PRIMARY KEY, make_web INTEGER NOT NULL D
   pop_win_on_save INTEGER NOT NULL DEFAULT 0);
 CREATE TABLE es_tmp_css (rt_id INTEGER PRIMARY KEY, xml TEXT NOT NULL);
 CREATE TABLE es_tmp_print (rt_id INTEGER PRIMARY KEY, xml TEXT NOT NULL);
--- A field's standard values: std_type 3 a drop-down, 4 a tree, 5 a list; std_id names es_std_list or es_std_tree;
+-- A field's standard values: std_type 3 a drop-down, 4 a tree, 5 a list, 6 one picked per cell; std_id names es_std_list or es_std_tree;
 -- multi_sel 1 lets several rows of a list be picked.
 CREATE TABLE es_tmp_field_std (fld_id INTEGER PRIMARY KEY, std_type INTEGER NOT NULL, std_id INTEGER NOT NULL, std_name TEXT NOT NULL DEFAULT '', mia INTEGER NOT NULL DEFAULT 0, multi_sel INTEGER NOT NULL DEFAULT 0);
 -- A rule of a template: op the comma list of when it runs (7 chosen by the user), app_menu 1 to
@@ -25,9 +25,9 @@ CREATE TABLE es_rule (id INTEGER PRIMARY KEY, rt_id INTEGER NOT NULL, name TEXT 
 
 INSERT INTO es_tmp_prop (rt_id) VALUES (1);
 INSERT INTO es_tmp_css (rt_id, xml) VALUES (1, '<WebContent>
-<bk><sh i="1" n="Sheet1" r1="1" c1="1" rn="9" cn="3"><att><standard header="1" gridline="1" width="60" height="18"/><rows/><cols/></att></sh></bk>
-<cs><cssh i="1"><c r1="1" c1="1" r2="1" c2="2"><val v="Expense claim"/></c><c r1="2" c1="1"><val v="Item"/></c><c r1="3" c1="1"><val v="Price"/></c><c r1="4" c1="1"><val v="Quantity"/></c><c r1="5" c1="1"><val v="Total"/></c><c r1="6" c1="1"><val v="Receipt"/></c><c r1="7" c1="1"><val v="Date"/></c><c r1="7" c1="2"><val v="Description"/></c><c r1="7" c1="3"><val v="Amount"/></c></cssh></cs>
-<fs/><charts><chart sheet="0" width="240" height="160" left="200" top="20"><chartType>0</chartType><datasource><series><caption>Amount</caption><catagory><item type="0" sheet="1" r1="8" c1="2" r2="9" c2="2"/></catagory><values><item type="0" sheet="1" r1="8" c1="3" r2="9" c2="3"/></values></series></datasource><chartOption><title caption="Details"/><legend ifHas="0"/></chartOption></chart></charts><css><fonts/><borders/></css><sts/><ifsts/><fcsall><fcs><rng sh="1" r1="5" c1="2" r2="5" c2="2" xl=""/><fc type="1" op="5" xl="xlOver"><fm i="1" txt1="100"/></fc></fcs></fcsall><dvsall><dvs><rng sh="1" r1="4" c1="2" r2="4" c2="2"/><dv t="1" op="7" as="1" it="" im="" et="Quantity" em="A whole number of at least 1." ib="True" si="False" se="True" ime="0"><fm i="1" txt1="1"/></dv></dvs></dvsall><options/>
+<bk><sh i="1" n="Sheet1" r1="1" c1="1" rn="9" cn="4"><att><standard header="1" gridline="1" width="60" height="18"/><rows/><cols/></att></sh></bk>
+<cs><cssh i="1"><c r1="1" c1="1" r2="1" c2="2"><val v="Expense claim"/></c><c r1="2" c1="1"><val v="Item"/></c><c r1="2" c1="3"><val v="Paid by"/></c><c r1="3" c1="1"><val v="Price"/></c><c r1="4" c1="1"><val v="Quantity"/></c><c r1="5" c1="1"><val v="Total"/></c><c r1="6" c1="1"><val v="Receipt"/></c><c r1="7" c1="1"><val v="Date"/></c><c r1="7" c1="2"><val v="Description"/></c><c r1="7" c1="3"><val v="Amount"/></c></cssh></cs>
+<fs/><charts><chart sheet="0" width="240" height="160" left="280" top="20"><chartType>0</chartType><datasource><series><caption>Amount</caption><catagory><item type="0" sheet="1" r1="8" c1="2" r2="9" c2="2"/></catagory><values><item type="0" sheet="1" r1="8" c1="3" r2="9" c2="3"/></values></series></datasource><chartOption><title caption="Details"/><legend ifHas="0"/></chartOption></chart></charts><css><fonts><font id="1" color="#9C0006" style="bold"/></fonts><borders/><xl id="xlOver" color="#FFC7CE" fontid="1"/></css><sts/><ifsts/><fcsall><fcs><rng sh="1" r1="5" c1="2" r2="5" c2="2" xl=""/><fc type="1" op="5" xl="xlOver"><fm i="1" txt1="100"/></fc></fcs></fcsall><dvsall><dvs><rng sh="1" r1="4" c1="2" r2="4" c2="2"/><dv t="1" op="7" as="1" it="" im="" et="Quantity" em="A whole number of at least 1." ib="True" si="False" se="True" ime="0"><fm i="1" txt1="1"/></dv></dvs></dvsall><options/>
 </WebContent>');
 UPDATE es_tmp_field SET not_null = 1 WHERE id = 1;
 -- Receipt, a picture (base type 6) of table 1.
@@ -35,7 +35,7 @@ INSERT INTO es_tmp_field (id, tab_id, name, base_type, r, c) VALUES (8, 1, 'Rece
 ALTER TABLE T1 ADD COLUMN F8 TEXT;
 INSERT INTO es_tmp_table (id, rt_id, sheet_id, name, style) VALUES (2, 1, 1, 'Details', 2);
 INSERT INTO es_tmp_field (id, tab_id, name, base_type, r, c, r2) VALUES (5, 2, 'Date', 2, 8, 1, 9), (6, 2, 'Description', 2, 8, 2, 9), (7, 2, 'Amount', 1, 8, 3, 9);
-CREATE TABLE T2 (rc_id INTEGER NOT NULL, rn INTEGER NOT NULL DEFAULT 1, F5 TEXT, F6 TEXT, F7 REAL, PRIMARY KEY (rc_id, rn));
+CREATE TABLE T2 (rc_id INTEGER NOT NULL, rn INTEGER NOT NULL DEFAULT 1, F5 TEXT, F6 TEXT, F7 DOUBLE, PRIMARY KEY (rc_id, rn));
 INSERT INTO T2 (rc_id, rn, F5, F6, F7) VALUES (1, 1, '2026-01-05', 'Train', 30), (1, 2, '2026-01-06', 'Taxi', 20), (1, 3, '2026-01-07', 'Bus', 2.5);
 -- Standard lists: the rows of server table src, shown by the columns es_std_list_fld names;
 -- grouped by its is_grp columns (has_grp) or, grp_type 2, by the standard tree tree_id of a
@@ -47,7 +47,7 @@ CREATE TABLE es_std_list_fld (list_id INTEGER NOT NULL, pos INTEGER NOT NULL, fl
 -- Standard trees: the (code, name) rows of src; a code's parent is the code cut by the last of
 -- the code lengths it spans ("2,2": 01 heads 0101).
 CREATE TABLE es_std_tree (id INTEGER PRIMARY KEY, name TEXT NOT NULL UNIQUE, src TEXT NOT NULL, code_len TEXT NOT NULL, leaf_only INTEGER NOT NULL DEFAULT 0, multi_select INTEGER NOT NULL DEFAULT 0);
-CREATE TABLE std_expense_type (code TEXT PRIMARY KEY, name TEXT NOT NULL, grp TEXT NOT NULL, rate REAL NOT NULL DEFAULT 0);
+CREATE TABLE std_expense_type (code TEXT PRIMARY KEY, name TEXT NOT NULL, grp TEXT NOT NULL, rate DOUBLE NOT NULL DEFAULT 0);
 CREATE TABLE std_cost_center (code TEXT PRIMARY KEY, name TEXT NOT NULL);
 
 INSERT INTO es_std_list (id, name, src, has_grp) VALUES (1, 'Expense types', 'std_expense_type', 1);
@@ -87,9 +87,19 @@ INSERT INTO es_tmp_field_link (fld_id, link_type, link_rt_id, link_para) VALUES 
 -- field's standards in es_tmp_field_stdlist (std_type on ESCore11's scale: 4 a tree, 5 a list).
 CREATE TABLE es_tmp_field_dyn (fld_id INTEGER PRIMARY KEY, cond TEXT NOT NULL);
 CREATE TABLE es_tmp_field_stdlist (fld_id INTEGER NOT NULL, no INTEGER NOT NULL, std_type INTEGER NOT NULL, std_name TEXT NOT NULL, mia INTEGER NOT NULL DEFAULT 0, PRIMARY KEY (fld_id, no));
--- Date picks the cost centers when Item is "Trips", else the expense types.
-INSERT INTO es_tmp_field_dyn (fld_id, cond) VALUES (5, '<cond tabs="1" params="F1">select case when ? = ''Trips'' then 1 else 2 end</cond>');
+-- Date (std_type 6) picks the cost centers when Item is "Trips" or one of its types, else the
+-- expense types.
+INSERT INTO es_tmp_field_std (fld_id, std_type, std_id) VALUES (5, 6, 0);
+INSERT INTO es_tmp_field_dyn (fld_id, cond) VALUES (5, '<cond tabs="1" params="F1">select case when exists (select 1 from std_expense_type where grp = ''Trips'' and ? in (grp, name)) then 1 else 2 end</cond>');
 INSERT INTO es_tmp_field_stdlist (fld_id, no, std_type, std_name) VALUES (5, 1, 4, 'Cost centers'), (5, 2, 5, 'Expense types');
 -- Rule 2 asks the user for a group and fills the Details rows with its expense types.
 INSERT INTO es_rule (id, rt_id, name, dest_tab, input_vars, data_flds, src_sql, params) VALUES
   (2, 1, 'Rates of a group', 'T2', 'grp[2]', 'F6,F7', 'select name, rate from std_expense_type where grp = ? order by code', '$grp');
+-- Paid by (D2), a drop-down (std_type 3) of the return-text column of the list "Payers".
+INSERT INTO es_tmp_field (id, tab_id, name, base_type, r, c) VALUES (9, 1, 'Paid by', 2, 2, 4);
+ALTER TABLE T1 ADD COLUMN F9 TEXT;
+CREATE TABLE std_payer (name TEXT NOT NULL);
+INSERT INTO std_payer (name) VALUES ('Employee'), ('Company card'), ('Client');
+INSERT INTO es_std_list (id, name, src) VALUES (3, 'Payers', 'std_payer');
+INSERT INTO es_std_list_fld (list_id, pos, fld_id, name, disp_name, is_return_text) VALUES (3, 1, 1, 'name', 'Name', 1);
+INSERT INTO es_tmp_field_std (fld_id, std_type, std_id, std_name) VALUES (9, 3, 3, 'Payers');
