@@ -31,13 +31,14 @@ Partial Public Class ESStdList
     ' names, kept by the group filter (<conds><cond f v/></conds>, column = value) and the data
     ' filter (<filter><cond rtfId op1 v1 v2/></filter>: =, <>, >, >=, <, <=, between, like,
     ' is null, is not null), ordered by the display name orderByFld (orderBy 2 descending).
-    ' start gets the number of rows that pass the filters.
+    ' start gets the number of rows that pass the filters; a page past them gives the last page.
     Public Function Execute(ByVal expSpec As String, ByVal pageSize As Integer, ByVal page As Integer, ByVal grpFilter As String, ByVal filter As String, ByVal rtId As String, ByVal kk As String, ByVal localConn As zenvoRia.cConnection, ByVal orderByFld As String, ByVal orderBy As Integer, ByRef start As Object, ByVal para As String) As IRecordset
         errNumber = 0 : errDescription = ""
         Dim p As New List(Of Object), where = Filters(grpFilter, filter, p)
         Dim dba = Db()
         start = CInt(dba.ExecQuery("select count(*) from " & mSrc & where, ServerDb.P(p.ToArray())).Fields(0))
         Dim order = Me.Cast(Of CESType_ListFld).Where(Function(f) f.dispName = orderByFld).Select(Function(f) " order by """ & f.RealName & """" & If(orderBy = 2, " desc", "")).FirstOrDefault()
+        If pageSize > 0 Then page = Math.Min(page, (CInt(start) + pageSize - 1) \ pageSize)
         p.Add(If(pageSize > 0, pageSize, -1)) : p.Add(If(pageSize > 0, (Math.Max(page, 1) - 1) * pageSize, 0))
         Return dba.ExecQuery("select " & String.Join(", ", Me.Cast(Of CESType_ListFld).Select(Function(f) """" & f.RealName & """ as """ & f.dispName & """")) & " from " & mSrc & where & order & " limit ? offset ?", ServerDb.P(p.ToArray()))
     End Function

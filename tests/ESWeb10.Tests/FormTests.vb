@@ -137,7 +137,8 @@ Public Class FormTests
     End Sub
 
     ' The Staff list, grouped by the cost-center tree, shows it; a page size below 16 counts as
-    ' 16, so page 2 holds the last four of twenty people; the node Help desk keeps its five.
+    ' 16, so page 2 holds the last four of twenty people; the node Help desk, chosen there, shows
+    ' its five.
     <Fact>
     Public Sub PopupListPagesAndGroupsByTree()
         Dim k As String = Nothing
@@ -149,7 +150,7 @@ Public Class FormTests
         Assert.Contains("<td>S17</td><td>Person 17</td><td>0101</td>", r)
         Assert.DoesNotContain("<td>S16</td>", r)
         Assert.Contains("Page <span id=""lblCurPage"">2</span>", r)
-        r = s.Fetch(url, jar, PostBack(page, "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_1_0"))
+        r = s.Fetch(url, jar, PostBack(r, "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_1_0&txtPageSize=16"))
         Assert.Contains("Records: <span id=""lblRecordNum"">5</span>", r)
         Assert.Contains("<td>S20</td><td>Person 20</td><td>0201</td>", r)
     End Sub
