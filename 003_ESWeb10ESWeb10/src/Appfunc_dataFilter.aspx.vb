@@ -256,7 +256,8 @@ Partial Public Class Appfunc_dataFilter
         Dim strfilter As String
         strfilter = MarkFilter()
         Session("filter") = strfilter
-        errWindow.innerScript(Me, "window.close();", "JavaScript", "showMsgClientScript", True, 1)
+        ' The window that opened this one lists by the filter (ES.filterSet).
+        errWindow.innerScript(Me, "if (window.opener && opener.ES && opener.ES.filterSet) opener.ES.filterSet(); window.close();", "JavaScript", "showMsgClientScript", True, 1)
     End Sub
 
 

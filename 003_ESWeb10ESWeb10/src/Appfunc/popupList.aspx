@@ -17,7 +17,7 @@
 <asp:Panel ID="Panel1" runat="server"></asp:Panel>
 <input type="button" id="btnOk" runat="server" value="OK" />
 <input type="button" id="btnCancel" runat="server" onclick="doCancel()" value="Cancel" />
-<asp:Button ID="btnSearch" runat="server" Text="Search" />
+<asp:Button ID="btnSearch" runat="server" Text="Search" OnClientClick="return ES.popup.search();" />
 <asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate>
 Records: <asp:Label ID="lblRecordNum" runat="server" />
 <asp:LinkButton ID="btnFirst" runat="server" OnCommand="PageChange" CommandArgument="first">First</asp:LinkButton>

@@ -72,6 +72,14 @@ ES.popup.listOk = function (g, tabStyle) {
     if (o && o.ES && o.ES.listPicked) o.ES.listPicked(fills, miTabNum ? rows.length : 1, miTabNum ? Math.max(0, rows.length - miTabNum) : 0, fillFlds);
     doCancel();
 };
+// The pick list's Search opens the condition window (dataFilter.aspx) of the list shown; its OK
+// (ES.filterSet) posts Search, which lists the rows that meet the conditions.
+ES.popup.search = function () {
+    if (ES.popup.filtered) return true;
+    window.open('dataFilter.aspx?tbName=' + encodeURIComponent(m_sTName), 'dataFilter', 'width=600,height=400,resizable=yes');
+    return false;
+};
+ES.filterSet = function () { ES.popup.filtered = true; ES.byId('btnSearch').click(); };
 // Loads the picture of the clicked list cell (attribute picNo) and shows it in place of its link.
 function GetImageAndShow(e) {
     var a = e.target || e.srcElement, td = a.parentNode;
