@@ -39,9 +39,10 @@ function doLogin() {
 <tr><td>User name</td><td><input type="text" id="uLogin" name="uLogin" /></td></tr>
 <tr><td>Password</td><td><input type="password" id="uPwd" name="uPwd" /></td></tr>
 <tr><td>Code</td><td><input type="text" id="txtCode" size="6" /> <img id="imgCode" alt="" onclick="refreshCode()" /></td></tr>
-<tr><td></td><td><input type="submit" id="btnLogin" value="Sign in" /></td></tr>
+<tr><td></td><td><input type="submit" id="btnLogin" value="Sign in" /> <input type="submit" id="btnReg" form="regForm" value="Register" /></td></tr>
 <tr><td></td><td id="msg" class="err"></td></tr>
 </table>
 </form>
+<form id="regForm" method="post" action="Main/userreq.aspx"><input type="hidden" name="txtServerName" value="" /></form>
 </body>
 </html>

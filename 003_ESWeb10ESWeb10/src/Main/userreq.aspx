@@ -14,40 +14,40 @@
 <asp:Label ID="lblInfo" runat="server"></asp:Label>
 <asp:RadioButton ID="rdoOuter" runat="server" GroupName="kind" Text="" AutoPostBack="true" />
 <asp:RadioButton ID="rdoInner" runat="server" GroupName="kind" Text="" AutoPostBack="true" />
-<asp:TextBox ID="txtName" runat="server" />
+<br />Name <asp:TextBox ID="txtName" runat="server" />
 <asp:RequiredFieldValidator ID="rquName" runat="server" ControlToValidate="txtName" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
-<asp:TextBox ID="txtfuncNameOld" runat="server" />
-<asp:TextBox ID="txtLogin" runat="server" />
+<asp:TextBox ID="txtfuncNameOld" runat="server" Visible="false" />
+Login name <asp:TextBox ID="txtLogin" runat="server" />
 <asp:RequiredFieldValidator ID="rquLogin" runat="server" ControlToValidate="txtLogin" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
-<asp:TextBox ID="txtPwd" runat="server" TextMode="Password" />
+Password <asp:TextBox ID="txtPwd" runat="server" TextMode="Password" />
 <table><tr id="tCom" runat="server"><td>
-<asp:TextBox ID="txtCompany" runat="server" />
+Company <asp:TextBox ID="txtCompany" runat="server" />
 <asp:RequiredFieldValidator ID="rquCom" runat="server" ControlToValidate="txtCompany" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
 </td></tr></table>
 <table><tr id="tAddr" runat="server"><td>
-<asp:TextBox ID="txtAddress" runat="server" />
+Address <asp:TextBox ID="txtAddress" runat="server" />
 <asp:RequiredFieldValidator ID="rquAddr" runat="server" ControlToValidate="txtAddress" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
 </td></tr></table>
 <table><tr id="tZipCode" runat="server"><td>
-<asp:TextBox ID="txtZipcode" runat="server" />
+Zip code <asp:TextBox ID="txtZipcode" runat="server" />
 </td></tr></table>
 <table><tr id="tTele" runat="server"><td>
-<asp:TextBox ID="txtTelePhone" runat="server" />
+Telephone <asp:TextBox ID="txtTelePhone" runat="server" />
 <asp:RequiredFieldValidator ID="rquTele" runat="server" ControlToValidate="txtTelePhone" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
 </td></tr></table>
 <table><tr id="tDept" runat="server"><td>
-<asp:TextBox ID="txtDept" runat="server" />
-<input type="button" id="btnSelDept" runat="server" value="..." />
+Department <asp:TextBox ID="txtDept" runat="server" />
+<input type="button" id="btnSelDept" runat="server" value="..." onclick="selectDept()" />
 <asp:RequiredFieldValidator ID="rquDept" runat="server" ControlToValidate="txtDept" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
 </td></tr></table>
-<asp:TextBox ID="txtMobile" runat="server" />
-<asp:TextBox ID="txtEmail" runat="server" />
+Mobile phone <asp:TextBox ID="txtMobile" runat="server" />
+E-mail <asp:TextBox ID="txtEmail" runat="server" />
 <asp:RequiredFieldValidator ID="rquEmail" runat="server" ControlToValidate="txtEmail" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
 <asp:RegularExpressionValidator ID="rguEmail" runat="server" ControlToValidate="txtEmail" ValidationExpression="^[^@\s]+@[^@\s]+$" ErrorMessage="Invalid e-mail address" Display="Dynamic">*</asp:RegularExpressionValidator>
-<asp:TextBox ID="txtattribute" runat="server" />
+<asp:TextBox ID="txtattribute" runat="server" Visible="false" />
 <asp:Button ID="btnSubmit" runat="server" Text="Submit" />
-<asp:Button ID="btnReset" runat="server" Text="Reset" />
-<asp:Button ID="btnBack" runat="server" Text="Back" />
+<asp:Button ID="btnReset" runat="server" Text="Reset" CausesValidation="false" />
+<asp:Button ID="btnBack" runat="server" Text="Back" CausesValidation="false" />
 <asp:ValidationSummary ID="sumInfo" runat="server" />
 <input type="hidden" id="hidDeptId" runat="server" />
 </form>

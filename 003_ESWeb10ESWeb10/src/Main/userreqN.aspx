@@ -11,21 +11,21 @@
 <form id="Form1" runat="server">
 <asp:Panel ID="panInfo" runat="server"></asp:Panel>
 <asp:Label ID="lblInfo" runat="server"></asp:Label>
-<asp:TextBox ID="txtFName" runat="server" />
-<asp:TextBox ID="txtLName" runat="server" />
-<asp:TextBox ID="txtName" runat="server" />
+First name <asp:TextBox ID="txtFName" runat="server" />
+Last name <asp:TextBox ID="txtLName" runat="server" />
+Name <asp:TextBox ID="txtName" runat="server" />
 <asp:RequiredFieldValidator ID="rquName" runat="server" ControlToValidate="txtName" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
-<asp:TextBox ID="txtfuncNameOld" runat="server" />
-<asp:TextBox ID="txtLogin" runat="server" />
+<asp:TextBox ID="txtfuncNameOld" runat="server" Visible="false" />
+Login name <asp:TextBox ID="txtLogin" runat="server" />
 <asp:RequiredFieldValidator ID="rquLogin" runat="server" ControlToValidate="txtLogin" ErrorMessage="Required" Display="Dynamic">*</asp:RequiredFieldValidator>
-<asp:TextBox ID="txtPwd" runat="server" TextMode="Password" />
-<asp:TextBox ID="txtPwdAgain" runat="server" TextMode="Password" />
-<asp:TextBox ID="txtMobile" runat="server" />
-<asp:TextBox ID="txtEmail" runat="server" />
-<asp:TextBox ID="txtattribute" runat="server" />
+Password <asp:TextBox ID="txtPwd" runat="server" TextMode="Password" />
+<asp:TextBox ID="txtPwdAgain" runat="server" TextMode="Password" Visible="false" />
+Mobile phone <asp:TextBox ID="txtMobile" runat="server" />
+E-mail <asp:TextBox ID="txtEmail" runat="server" />
+<asp:TextBox ID="txtattribute" runat="server" Visible="false" />
 <asp:Button ID="btnSubmit" runat="server" Text="Submit" />
-<asp:Button ID="btnReset" runat="server" Text="Reset" />
-<asp:Button ID="btnBack" runat="server" Text="Back" />
+<asp:Button ID="btnReset" runat="server" Text="Reset" CausesValidation="false" />
+<asp:Button ID="btnBack" runat="server" Text="Back" CausesValidation="false" />
 <asp:ValidationSummary ID="sumInfo" runat="server" />
 <input type="hidden" id="hidDeptId" runat="server" />
 </form>

@@ -237,6 +237,11 @@ function selectRoles() {
     };
     ES.openDialog('../Appfunc/ShowSelectRoles.aspx?Ids=' + encodeURIComponent(ES.byId('hidRoleIds').value), '50%', '70%');
 }
+// userreq: picks the user's department (one) in sysSelectDepts: its name in txtDept, its id in hidDeptId.
+function selectDept() {
+    ES.setPicked = function (ids, names) { ES.byId('txtDept').value = names; ES.byId('hidDeptId').value = ids; };
+    ES.openDialog('../sys/sysSelectDepts.aspx?noMulti=1', '50%', '70%');
+}
 // sysTmpSet: opens page (sysTmpAuth or sysTmpDesigner) for the template chosen in the list frame.
 ES.tmpDialog = function (page) {
     var f = window.frames['frmGrd'], d = f && f.document, g = d && d.getElementById('grd');
