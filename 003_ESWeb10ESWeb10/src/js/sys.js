@@ -237,6 +237,16 @@ function selectRoles() {
     };
     ES.openDialog('../Appfunc/ShowSelectRoles.aspx?Ids=' + encodeURIComponent(ES.byId('hidRoleIds').value), '50%', '70%');
 }
+// DefinedUrl: a class typed in txtRtClass is the link's class as SetSave reads it (hidRtClass), with no picked
+// class id (hidTmpClassId empty: 0).
+function setUrlClass(t) { ES.byId('hidRtClass').value = t.value; ES.byId('hidTmpClassId').value = ''; }
+// DefinedUrl's Clear: empties the link's fields, its parameter and its roles.
+function clearUrlData() {
+    ['txtRtClass', 'txtUrlName', 'txtUrlPath', 'txtUrlDes', 'hidRtClass', 'hidTmpClassId'].forEach(function (id) { ES.byId(id).value = ''; });
+    var p = ES.byId('grd').getElementsByTagName('input');
+    for (var i = 0; i < p.length; i++) if (p[i].type == 'checkbox') p[i].checked = false; else p[i].value = '';
+    ShowLinkAcl('', '', '', '');
+}
 // userreq: picks the user's department (one) in sysSelectDepts: its name in txtDept, its id in hidDeptId.
 function selectDept() {
     ES.setPicked = function (ids, names) { ES.byId('txtDept').value = names; ES.byId('hidDeptId').value = ids; };

@@ -10,7 +10,7 @@
 </head>
 <body>
 <form id="Form1" runat="server">
-Class <asp:TextBox ID="txtRtClass" runat="server" />
+Class <asp:TextBox ID="txtRtClass" runat="server" onchange="setUrlClass(this)" />
 Name <asp:TextBox ID="txtUrlName" runat="server" />
 Address <asp:TextBox ID="txtUrlPath" runat="server" />
 <asp:DataGrid ID="grd" runat="server" AutoGenerateColumns="true" EnableViewState="false" />
@@ -20,7 +20,7 @@ in a new window <asp:DropDownList ID="cboIsOpen" runat="server" />
 <br />Roles <div id="divRoles" runat="server" style="display:inline"></div>
 <input type="button" value="Roles..." onclick="selectRoles()" />
 <asp:Button ID="btnSave" runat="server" Text="Save" />
-<input type="button" id="cmdClear" runat="server" value="Clear" />
+<input type="button" id="cmdClear" runat="server" value="Clear" onclick="clearUrlData()" />
 <input type="hidden" id="hidRtClass" runat="server" />
 <input type="hidden" id="hidsType" runat="server" />
 <input type="hidden" id="hidLinkid" runat="server" />
