@@ -1,9 +1,22 @@
 // Administration pages, user and role pickers.
 // Callbacks of the dialogs a host page opened with ES.openDialog: close the dialog, reloading after a save.
+// The department dialogs' host (sysUsersSet) builds its tree on a fresh request only, so it is requested anew
+// after sysDept's save; it shows no administrators, so sysDeptAdmin's OK needs no reload.
 function closeAcl() { ES.closeDialog(true); }
-function AfterDeptAdmin() { ES.closeDialog(true); }
+function AfterDeptAdmin() { ES.closeDialog(); }
 function AfterRoleUser(ids) { ES.closeDialog(!!ids); }
-function ReturnDeptsSet(saved) { ES.closeDialog(saved); }
+function ReturnDeptsSet(saved) { ES.closeDialog(); if (saved) location.replace(location.href); }
+// sysUsersSet: opens for the department selected in the tree sysDept for a new department under it (what
+// 'new') or to rename it ('rename'), or sysDeptAdmin for its administrators ('admin').
+ES.deptDialog = function (what) {
+    var ul = ES.byId('tvTreeView').getElementsByTagName('ul')[0], li = null, idx = ES.byId('tvTreeView_sel').value;
+    if (idx) idx.split('.').forEach(function (i) { li = ul && ul.children[+i]; ul = li && li.getElementsByTagName('ul')[0]; });
+    var a = li && li.getElementsByTagName('a')[0];
+    if (!a) { alert('Choose a department first.'); return; }
+    var id = a.id.substring(1), name = encodeURIComponent(a.textContent);
+    if (what == 'admin') ES.openDialog('sysDeptAdmin.aspx?deptId=' + id + '&deptName=' + name, '60%', '70%');
+    else ES.openDialog('sysDept.aspx?' + (what == 'new' ? 'superDeptId=' + id + '&superDeptName=' : 'dept=') + name, '50%', '40%');
+};
 // selUser1: lists the users already chosen (comma-separated names and ids).
 function showUsersToList(names, ids) {
     var l = ES.byId('lstSelUsers'); if (!l) return;

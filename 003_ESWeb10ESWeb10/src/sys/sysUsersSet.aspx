@@ -11,6 +11,9 @@
 </head>
 <body>
 <form id="Form1" runat="server">
+<input type="button" value="New department" onclick="ES.deptDialog('new')" />
+<input type="button" value="Rename" onclick="ES.deptDialog('rename')" />
+<input type="button" value="Administrators" onclick="ES.deptDialog('admin')" />
 <iewc:TreeView ID="tvTreeView" runat="server" AutoPostBack="true" />
 <iframe id="frmGrd" name="frmGrd" runat="server" frameborder="0" style="width:100%;height:100%"></iframe>
 </form>
