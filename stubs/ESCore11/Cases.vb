@@ -57,7 +57,8 @@ Partial Public Class ESM
     ' right to create.
     Public Function caseNew(ByVal rtId As String, ByRef filter As Object, ByRef rcId As Object, ByRef wiId As Object, ByRef piId As Object, ByRef wftId As Object, ByRef wftName As Object, ByRef kk As Object, ByRef lockFlds As Object, ByRef hideFlds As Object, ByRef changedFlds As Object, ByVal fromLink As Boolean, ByVal linkPara As Object, ByVal userId As Integer, ByRef logoutAfterCommit As Object, ByVal initData As String) As Boolean
         If Not HasRight(rtId, "c", userId) Then Return Refuse(-2, "No right to create cases of this template.")
-        rcId = "" : wiId = "" : piId = "" : wftId = 0 : wftName = "" : lockFlds = "" : hideFlds = "" : changedFlds = ""
+        rcId = "" : wiId = "" : piId = "" : wftId = 0 : wftName = "" : changedFlds = ""
+        FieldAcl(rtId, userId, lockFlds, hideFlds)
         kk = Guid.NewGuid().ToString("N")
         LocalTables(rtId, CStr(kk))
         Return True
@@ -69,7 +70,7 @@ Partial Public Class ESM
     ' right to read the template's cases unless a notice or a link opens the case.
     Public Function CaseOpen(ByVal rcId As String, ByRef wiId As Object, ByRef isReadOnly As Object, ByRef filter As Object, ByRef rtId As Object, ByRef filter2 As Object, ByRef docCreated As Object, ByRef kk As Object, ByRef wftId As Object, ByRef wftName As Object, ByRef piId As Object, ByRef lockFlds As Object, ByRef hideFlds As Object, ByRef changedFlds As Object, ByRef wiTempSaved As Object, ByRef isFirst As Object, ByRef logoutAfterCommit As Object, ByRef saveRetData As Object, ByRef wiReadOnly As Object, ByVal isNoticeOrLink As Boolean, ByVal noLock As Boolean) As Boolean
         Dim dba = Db()
-        wftId = 0 : wftName = "" : piId = "" : lockFlds = "" : hideFlds = "" : changedFlds = ""
+        wftId = 0 : wftName = "" : piId = "" : changedFlds = ""
         If CStr(wiId) <> "" Then
             Dim w = dba.ExecQuery("select w.rc_id, w.task_id, k.name, w.state from es_work_item w join es_wf_task k on k.id = w.task_id where w.id = ?", ServerDb.P(wiId))
             If w.EOF Then Return Refuse(-3, "The work item does not exist.")
@@ -80,6 +81,7 @@ Partial Public Class ESM
         If c.EOF Then Return Refuse(-3, "The case does not exist.")
         rtId = CStr(c.Fields(0))
         If Not isNoticeOrLink AndAlso Not HasRight(rtId, "r") Then Return Refuse(-2, "No right to read cases of this template.")
+        FieldAcl(rtId, 0, lockFlds, hideFlds)
         If Not CBool(isReadOnly) AndAlso Not noLock Then
             If Not dba.ExecQuery("select 1 from es_case_lock where rc_id = ? and ses_id <> ?", ServerDb.P(rcId, mState.sesId)).EOF Then
                 isReadOnly = True
@@ -103,6 +105,19 @@ Partial Public Class ESM
         docCreated = True : wiTempSaved = False : isFirst = 0
         Return True
     End Function
+
+    ' The fields of template rtId that user userId (the session's user when 0) may not see,
+    ' hideFlds (";"-separated ids), and may not change, lockFlds (comma list of ids): those that
+    ' a rights row of his or of his roles hides, and those that such a row leaves out of its
+    ' editable fields (an empty list leaves out none).
+    Private Sub FieldAcl(ByVal rtId As String, ByVal userId As Integer, ByRef lockFlds As Object, ByRef hideFlds As Object)
+        If userId = 0 Then userId = mState.userId
+        Dim rs = Db().ExecQuery("with a as (select ',' || flds_editable || ',' as e, ',' || flds_hidden || ',' as h from es_tmp_acl where rt_id = ? and ((auth_type = 0 and role_id in (select role_id from es_user_role where user_id = ?)) or (auth_type = 1 and user_id = ?))) " &
+            "select coalesce(group_concat(case when exists (select 1 from a where instr(a.e, ',' || f.id || ',') = 0 and a.e <> ',,') then f.id end, ','), ''), " &
+            "coalesce(group_concat(case when exists (select 1 from a where instr(a.h, ',' || f.id || ',') > 0) then f.id end, ';'), '') " &
+            "from es_tmp_field f join es_tmp_table t on t.id = f.tab_id where t.rt_id = ?", ServerDb.P(rtId, userId, userId, rtId))
+        lockFlds = CStr(rs.Fields(0)) : hideFlds = CStr(rs.Fields(1))
+    End Sub
 
     ' Whether user userId (the session's user when 0) has the right ("c", "u", "d" or "r") on
     ' template rtId.

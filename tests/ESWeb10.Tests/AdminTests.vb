@@ -53,6 +53,21 @@ Public Class AdminTests
         Assert.Matches("User +User One +1 +1 +Head Office +False ", t)
     End Sub
 
+    ' In User One's case a field hidden in his rights row is not shown, and one left out of its
+    ' editable fields is read-only.
+    <Fact>
+    Public Sub FieldRightsTakeEffect()
+        Dim jar = s.SignIn("user1")
+        s.Exec("insert into es_tmp_acl (rt_id, auth_type, user_id, flds_editable, flds_hidden) values (1, 1, 2, '1,2', '2')")
+        Try
+            Dim page = s.Fetch("Appfunc/main.aspx?rcId=1&isReadOnly=0", jar)
+            Assert.DoesNotContain("12.5", page)
+            Assert.Matches("<td (?=[^>]*s=""-1"")(?=[^>]*fid=""3"")", page)
+        Finally
+            s.Exec("delete from es_tmp_acl where rt_id = 1 and auth_type = 1 and user_id = 2")
+        End Try
+    End Sub
+
     ' Designers are saved only with one who has read, write and map; then all four are checked.
     <Fact>
     Public Sub DesignersSetAndReadBack()
