@@ -56,8 +56,8 @@ Public Class ListTests
         Assert.DoesNotContain("2025-06-01", html)
     End Sub
 
-    ' The template's case list holds the seeded cases; Hotel, the one without a work item, is
-    ' deleted.
+    ' The template's case list holds the seeded cases; Hotel, the one without a work item, offers
+    ' Update, which opens it editable, and is deleted.
     <Fact>
     Public Sub DataQueryDeletesCase()
         Dim jar = s.SignIn("admin")
@@ -65,6 +65,7 @@ Public Class ListTests
         Dim html = s.Fetch("Appfunc/dataQuery.aspx", jar)
         Assert.Contains(">Travel<", html)
         Assert.Contains(">Hotel<", html)
+        Assert.Contains("id=""update-1"" href=""main.aspx?repref=1&amp;rcId=2&amp;flag=TRW&amp;aepUrl=rcFrame.aspx&amp;isReadOnly=0""", html)
         html = Post("Appfunc/dataQuery.aspx", jar, html, "Delete")
         Assert.Contains(">Travel<", html)
         Assert.DoesNotContain(">Hotel<", html)
