@@ -10,11 +10,12 @@
 </head>
 <body>
 <form id="Form1" runat="server">
-<input type="text" id="txtNo" runat="server" />
-<input type="text" id="txtName" runat="server" />
-<input type="text" id="txtSuperDept" runat="server" />
+Number <input type="text" id="txtNo" runat="server" />
+<br />Name <input type="text" id="txtName" runat="server" />
+<br />Parent <input type="text" id="txtSuperDept" runat="server" />
 <input type="button" id="btnSelectDept" runat="server" value="..." />
-<asp:CheckBox ID="chkOrg" runat="server" Text="" />
+<br /><asp:CheckBox ID="chkOrg" runat="server" Text="Organisation" />
+<br />
 <asp:Button ID="btnOk" runat="server" Text="OK" />
 <asp:Button ID="btnCancel" runat="server" Text="Cancel" />
 <input type="hidden" id="hidSuperId" runat="server" />

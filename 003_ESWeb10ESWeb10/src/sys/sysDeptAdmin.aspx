@@ -9,14 +9,14 @@
 </head>
 <body>
 <form id="Form1" runat="server">
-<input type="text" id="txtName" runat="server" />
+Department <input type="text" id="txtName" runat="server" />
 <div id="divRoles" runat="server"></div>
 <asp:DataGrid ID="grd" runat="server" AutoGenerateColumns="false">
 <Columns>
 <asp:TemplateColumn><ItemTemplate> <asp:CheckBox ID="chkUser" runat="server" /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn><ItemTemplate> <asp:Label ID="lblId" runat="server" Text='<%# Eval("id") %>' /></ItemTemplate></asp:TemplateColumn>
-<asp:BoundColumn DataField="name" />
-<asp:BoundColumn DataField="dept" />
+<asp:BoundColumn DataField="name" HeaderText="Name" />
+<asp:BoundColumn DataField="dept" HeaderText="Department" />
 </Columns>
 </asp:DataGrid>
 <asp:Button ID="btnOk" runat="server" Text="OK" />
