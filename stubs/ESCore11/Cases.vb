@@ -108,14 +108,17 @@ Partial Public Class ESM
         Return True
     End Function
 
+    ' The rights rows a of template rtId (the first parameter) that apply to a user (the next two):
+    ' his own and his roles', with their editable (e) and hidden (h) field ids between commas.
+    Friend Const FieldAclRows As String = "a as (select ',' || flds_editable || ',' as e, ',' || flds_hidden || ',' as h from es_tmp_acl where rt_id = ? and ((auth_type = 0 and role_id in (select role_id from es_user_role where user_id = ?)) or (auth_type = 1 and user_id = ?)))"
+
     ' The fields of template rtId that user userId (the session's user when 0) may not see,
     ' hideFlds (";"-separated ids), and may not change, lockFlds (comma list of ids): those that
     ' a rights row of his or of his roles hides, and those that such a row leaves out of its
     ' editable fields (an empty list leaves out none).
     Private Sub FieldAcl(ByVal rtId As String, ByVal userId As Integer, ByRef lockFlds As Object, ByRef hideFlds As Object)
         If userId = 0 Then userId = mState.userId
-        Dim rs = Db().ExecQuery("with a as (select ',' || flds_editable || ',' as e, ',' || flds_hidden || ',' as h from es_tmp_acl where rt_id = ? and ((auth_type = 0 and role_id in (select role_id from es_user_role where user_id = ?)) or (auth_type = 1 and user_id = ?))) " &
-            "select coalesce(group_concat(case when exists (select 1 from a where instr(a.e, ',' || f.id || ',') = 0 and a.e <> ',,') then f.id end, ','), ''), " &
+        Dim rs = Db().ExecQuery("with " & FieldAclRows & " select coalesce(group_concat(case when exists (select 1 from a where instr(a.e, ',' || f.id || ',') = 0 and a.e <> ',,') then f.id end, ','), ''), " &
             "coalesce(group_concat(case when exists (select 1 from a where instr(a.h, ',' || f.id || ',') > 0) then f.id end, ';'), '') " &
             "from es_tmp_field f join es_tmp_table t on t.id = f.tab_id where t.rt_id = ?", ServerDb.P(rtId, userId, userId, rtId))
         lockFlds = CStr(rs.Fields(0)) : hideFlds = CStr(rs.Fields(1))

@@ -114,12 +114,15 @@ Partial Public Class ESxlTable
     ' the user may read, each with its work item to do if any; another state those with a work
     ' item of the user in that state (of task tId when above 0; the work item para when given).
     ' rcId keeps that case, filter and fromTab are condition XML (ListSql.Where). A page of
-    ' maxCount rows (all for 0), sorted as ListSql.Query, else by case and row. wiState1, flds and
-    ' para2 change nothing here.
-    Public Function GetData(ByVal userId As Integer, ByVal filter As Object, ByVal rcId As String, ByVal tId As Integer, ByVal maxCount As Integer, ByVal page As Integer, ByVal fromTab As String, ByVal showFlds As String, ByVal wiState As Object, ByVal wiState1 As Object, ByVal para As String, ByVal flds As String, ByVal orderByFld As String, ByVal orderBy As Integer, ByRef recordCount As Object, ByVal para2 As String) As IRecordset
+    ' maxCount rows (all for 0), sorted as ListSql.Query, else by case and row. flds gets the names
+    ' of the fields a rights row of the user hides (ESM.FieldAclRows), the columns the pages hide.
+    ' wiState1 and para2 change nothing here.
+    Public Function GetData(ByVal userId As Integer, ByVal filter As Object, ByVal rcId As String, ByVal tId As Integer, ByVal maxCount As Integer, ByVal page As Integer, ByVal fromTab As String, ByVal showFlds As String, ByVal wiState As Object, ByVal wiState1 As Object, ByVal para As String, ByRef flds As String, ByVal orderByFld As String, ByVal orderBy As Integer, ByRef recordCount As Object, ByVal para2 As String) As IRecordset
         errNumber = 0 : errDescription = ""
         Dim dba = Db(), cols As New List(Of KeyValuePair(Of String, String))
         Dim rs = dba.ExecQuery("select id, name from es_tmp_field where tab_id = ? order by id", ServerDb.P(Id))
+        Dim rt = dba.ExecQuery("select rt_id from es_tmp_table where id = ?", ServerDb.P(Id)).Fields(0)
+        flds = CStr(dba.ExecQuery("with " & ESM.FieldAclRows & " select coalesce(group_concat(f.name, ','), '') from es_tmp_field f where f.tab_id = ? and exists (select 1 from a where instr(a.h, ',' || f.id || ',') > 0)", ServerDb.P(rt, userId, userId, Id)).Fields(0))
         Do Until rs.EOF
             cols.Add(New KeyValuePair(Of String, String)(CStr(rs.Fields(1)), "d.F" & CInt(rs.Fields(0))))
             rs.moveNext()

@@ -53,8 +53,8 @@ Public Class AdminTests
         Assert.Matches("User +User One +1 +1 +Head Office +False ", t)
     End Sub
 
-    ' In User One's case a field hidden in his rights row is not shown, and one left out of its
-    ' editable fields is read-only.
+    ' In User One's case and case list a field hidden in his rights row is not shown, and one left
+    ' out of its editable fields is read-only.
     <Fact>
     Public Sub FieldRightsTakeEffect()
         Dim jar = s.SignIn("user1")
@@ -63,6 +63,8 @@ Public Class AdminTests
             Dim page = s.Fetch("Appfunc/main.aspx?rcId=1&isReadOnly=0", jar)
             Assert.DoesNotContain("12.5", page)
             Assert.Matches("<td (?=[^>]*s=""-1"")(?=[^>]*fid=""3"")", page)
+            s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRWC", jar)
+            Assert.DoesNotContain(">12.5<", s.Fetch("Appfunc/dataQuery.aspx", jar))
         Finally
             s.Exec("delete from es_tmp_acl where rt_id = 1 and auth_type = 1 and user_id = 2")
         End Try
