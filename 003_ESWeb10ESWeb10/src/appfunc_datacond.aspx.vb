@@ -398,6 +398,10 @@ Partial Public Class Appfunc_dataCond
     End Sub
 
     Private Sub btnQry_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnQry.ServerClick
+        ' The button posts back without the validators' client script, so their checks run here:
+        ' a failing one keeps the user on the conditions with its message.
+        Page.Validate()
+        If Not Page.IsValid Then Exit Sub
         Call newXML()
 
 

@@ -95,6 +95,18 @@ Public Class ListTests
         Assert.DoesNotContain(">Meals<", html)
     End Sub
 
+    ' "abc" as the lower bound of Total keeps the condition page, with the number check's
+    ' message, and runs no query.
+    <Fact>
+    Public Sub ConditionRefusesNotANumber()
+        Dim jar = s.SignIn("admin")
+        s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
+        Dim html = s.Fetch("Appfunc/dataCond.aspx?aepUrl=../Appfunc/dataQuery.aspx", jar)
+        html = s.Fetch("Appfunc/dataCond.aspx", jar, Hidden(html) & "&__EVENTTARGET=btnQry&chkAlias_2=on&cboop1_2=between&txtv1_2=abc&txtv2_2=100")
+        Assert.Contains("[Expense] - [Total] must be a number.", html)
+        Assert.DoesNotContain("lblRecordNum", html)
+    End Sub
+
     ' The view "Expense items" of the role Viewers lists Item and Total of the cases.
     <Fact>
     Public Sub ViewListsRows()
