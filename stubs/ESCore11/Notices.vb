@@ -47,12 +47,13 @@ Partial Public Class ESNoticeList
 End Class
 
 Partial Public Class ESM
-    ' The messages to userId sent since lastTime that no poll has shown yet: their number, and
-    ' in msg one line "<sender>: <text>" each. They count as shown from now on.
+    ' The messages to userId that no poll has shown yet, whenever sent (lastTime changes nothing
+    ' here): their number, and in msg one line "<sender>: <text>" each. They count as shown from
+    ' now on.
     Public Function GetCurrentMsgNum(ByVal userId As Integer, ByVal lastTime As Object, ByRef msg As Object) As Integer
         errNumber = 0 : errDescription = ""
         Dim dba = Db(), lines As New List(Of String)
-        Dim rs = dba.ExecQuery("select m.id, coalesce(u.name, ''), m.content from es_msg m left join es_user u on u.id = m.from_uid where m.user_id = ? and m.shown = 0 and m.send_time >= ? order by m.id", ServerDb.P(userId, CDate(lastTime).ToString("yyyy-MM-dd HH:mm:ss")))
+        Dim rs = dba.ExecQuery("select m.id, coalesce(u.name, ''), m.content from es_msg m left join es_user u on u.id = m.from_uid where m.user_id = ? and m.shown = 0 order by m.id", ServerDb.P(userId))
         Do Until rs.EOF
             dba.ExecSql("update es_msg set shown = 1 where id = ?", ServerDb.P(rs.Fields(0)))
             lines.Add(rs.Fields(1) & ": " & rs.Fields(2))

@@ -126,6 +126,17 @@ Public Class ListTests
         Assert.DoesNotContain("popmsg(", s.Fetch("Appfunc/currentMsg.aspx", b, Hidden(pb)))
     End Sub
 
+    ' A message sent to admin just before he opens the to-do list shows in his next poll.
+    <Fact>
+    Public Sub MessageBeforeTodoVisitShown()
+        Dim jar = s.SignIn("admin")
+        Dim p = s.Fetch("Appfunc/currentMsg.aspx", jar)
+        s.Exec("insert into es_msg (user_id, from_uid, content, send_time) values (1, 2, 'Before to-do', datetime('now', 'localtime', '-2 seconds'))")
+        s.Fetch("Main/todolist.aspx", jar)
+        Thread.Sleep(61000)
+        Assert.Contains("Before&nbsp;to-do", s.Fetch("Appfunc/currentMsg.aspx", jar, Hidden(p)))
+    End Sub
+
     ' Without sign-in, the notice list holds the valid notices and a notice shows its text.
     <Fact>
     Public Sub NoticesWithoutSignIn()
