@@ -193,16 +193,20 @@ Public Class WCWebChart
     Public ReadOnly Property Charts As New WCCharts
 
     ' Writes the charts, stacked, as a picture of Width by Height pixels; FilterName names the
-    ' format ("gif", "png", "jpg").
+    ' format ("gif", "png", "jpg"). Drawn in memory, then written at once with the file shared, so
+    ' another writer of the same name at the same moment does not fail.
     Public Function ExportPicture(ByVal FileName As String, Optional ByVal FilterName As String = "gif", Optional ByVal Width As Integer = 400, Optional ByVal Height As Integer = 300) As Boolean
-        Using bmp As New Bitmap(Width, Height), g = Graphics.FromImage(bmp), fs = IO.File.Create(FileName)
+        Using bmp As New Bitmap(Width, Height), g = Graphics.FromImage(bmp), ms As New IO.MemoryStream
             g.Clear(Color.White)
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             Dim h = Height \ Math.Max(1, Charts.Count)
             For i = 0 To Charts.Count - 1
                 Charts(i).Draw(g, New Rectangle(4, i * h + 4, Width - 8, h - 8))
             Next
-            bmp.Save(fs, If(LCase(FilterName) = "png", ImageFormat.Png, If(LCase(FilterName) Like "jp*g", ImageFormat.Jpeg, ImageFormat.Gif)))
+            bmp.Save(ms, If(LCase(FilterName) = "png", ImageFormat.Png, If(LCase(FilterName) Like "jp*g", ImageFormat.Jpeg, ImageFormat.Gif)))
+            Using fs As New IO.FileStream(FileName, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.ReadWrite)
+                ms.WriteTo(fs)
+            End Using
         End Using
         Return True
     End Function

@@ -137,6 +137,16 @@ Public Class ListTests
         Assert.Contains("Before&nbsp;to-do", s.Fetch("Appfunc/currentMsg.aspx", jar, Hidden(p)))
     End Sub
 
+    ' A chart picture is written while another writer has the same name open, as when two forms
+    ' opened at the same moment name their charts alike.
+    <Fact>
+    Public Sub ChartPictureBesideAnotherWriter()
+        Dim file = IO.Path.Combine(s.Site, "chart", "same.gif")
+        Using other As New FileStream(file, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
+            Assert.True(New OWC.ChartSpace().ExportPicture(file))
+        End Using
+    End Sub
+
     ' Without sign-in, the notice list holds the valid notices and a notice shows its text.
     <Fact>
     Public Sub NoticesWithoutSignIn()
