@@ -14,8 +14,8 @@
 <asp:RadioButton ID="rdoTxt" runat="server" GroupName="fmt" Text="Text" />
 <asp:RadioButton ID="rdoCurrentPage" runat="server" GroupName="range" Text="This page" />
 <asp:RadioButton ID="rdoAll" runat="server" GroupName="range" Text="All rows" />
-<input type="text" id="txtPath" runat="server" />
-<input type="text" id="txtFileName" runat="server" />
+<br /><label>Save to folder <input type="text" id="txtPath" runat="server" /></label>
+<br /><label>File name <input type="text" id="txtFileName" runat="server" /></label>
 <input type="button" id="tdOk" runat="server" value="OK" onclick="ES.exportView()" />
 <table><tr><td id="message" runat="server"></td></tr></table>
 </form>
