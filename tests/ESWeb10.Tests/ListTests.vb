@@ -96,6 +96,18 @@ Public Class ListTests
         Assert.DoesNotContain(">Meals<", html)
     End Sub
 
+    ' "abc" as the lower bound of Total keeps the condition page, with the number check's
+    ' message, and runs no query.
+    <Fact>
+    Public Sub ConditionRefusesNotANumber()
+        Dim jar = s.SignIn("admin")
+        s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)
+        Dim html = s.Fetch("Appfunc/dataCond.aspx?aepUrl=../Appfunc/dataQuery.aspx", jar)
+        html = s.Fetch("Appfunc/dataCond.aspx", jar, Hidden(html) & "&__EVENTTARGET=btnQry&chkAlias_2=on&cboop1_2=between&txtv1_2=abc&txtv2_2=100")
+        Assert.Contains("[Expense] - [Total] must be a number.", html)
+        Assert.DoesNotContain("lblRecordNum", html)
+    End Sub
+
     ' The view "Expense items" of the role Viewers lists Item and Total of the cases.
     <Fact>
     Public Sub ViewListsRows()
@@ -113,6 +125,27 @@ Public Class ListTests
         Thread.Sleep(61000)
         Assert.Contains("popmsg(""You have [1] new messages"",""User&nbsp;One:&nbsp;Please&nbsp;check"")", s.Fetch("Appfunc/currentMsg.aspx", a, Hidden(pa)))
         Assert.DoesNotContain("popmsg(", s.Fetch("Appfunc/currentMsg.aspx", b, Hidden(pb)))
+    End Sub
+
+    ' A message sent to admin just before he opens the to-do list shows in his next poll.
+    <Fact>
+    Public Sub MessageBeforeTodoVisitShown()
+        Dim jar = s.SignIn("admin")
+        Dim p = s.Fetch("Appfunc/currentMsg.aspx", jar)
+        s.Exec("insert into es_msg (user_id, from_uid, content, send_time) values (1, 2, 'Before to-do', datetime('now', 'localtime', '-2 seconds'))")
+        s.Fetch("Main/todolist.aspx", jar)
+        Thread.Sleep(61000)
+        Assert.Contains("Before&nbsp;to-do", s.Fetch("Appfunc/currentMsg.aspx", jar, Hidden(p)))
+    End Sub
+
+    ' A chart picture is written while another writer has the same name open, as when two forms
+    ' opened at the same moment name their charts alike.
+    <Fact>
+    Public Sub ChartPictureBesideAnotherWriter()
+        Dim file = IO.Path.Combine(s.Site, "chart", "same.gif")
+        Using other As New FileStream(file, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
+            Assert.True(New OWC.ChartSpace().ExportPicture(file))
+        End Using
     End Sub
 
     ' Without sign-in, the notice list holds the valid notices and a notice shows its text.
