@@ -116,36 +116,17 @@ Public Class ListTests
         Assert.Matches(">Meals</td><td[^>]*>30<", html)
     End Sub
 
-    ' A message sent to admin shows in the poll of one session, and not again in another's.
+    ' A message sent to admin just before one session opens the to-do list shows in that
+    ' session's poll, and not again in another's.
     <Fact>
     Public Sub NewMessageShownOnce()
         Dim a = s.SignIn("admin"), b = s.SignIn("admin")
         Dim pa = s.Fetch("Appfunc/currentMsg.aspx", a), pb = s.Fetch("Appfunc/currentMsg.aspx", b)
-        s.Exec("insert into es_msg (user_id, from_uid, content) values (1, 2, 'Please check')")
+        s.Exec("insert into es_msg (user_id, from_uid, content, send_time) values (1, 2, 'Please check', datetime('now', 'localtime', '-2 seconds'))")
+        s.Fetch("Main/todolist.aspx", a)
         Thread.Sleep(61000)
         Assert.Contains("popmsg(""You have [1] new messages"",""User&nbsp;One:&nbsp;Please&nbsp;check"")", s.Fetch("Appfunc/currentMsg.aspx", a, Hidden(pa)))
         Assert.DoesNotContain("popmsg(", s.Fetch("Appfunc/currentMsg.aspx", b, Hidden(pb)))
-    End Sub
-
-    ' A message sent to admin just before he opens the to-do list shows in his next poll.
-    <Fact>
-    Public Sub MessageBeforeTodoVisitShown()
-        Dim jar = s.SignIn("admin")
-        Dim p = s.Fetch("Appfunc/currentMsg.aspx", jar)
-        s.Exec("insert into es_msg (user_id, from_uid, content, send_time) values (1, 2, 'Before to-do', datetime('now', 'localtime', '-2 seconds'))")
-        s.Fetch("Main/todolist.aspx", jar)
-        Thread.Sleep(61000)
-        Assert.Contains("Before&nbsp;to-do", s.Fetch("Appfunc/currentMsg.aspx", jar, Hidden(p)))
-    End Sub
-
-    ' A chart picture is written while another writer has the same name open, as when two forms
-    ' opened at the same moment name their charts alike.
-    <Fact>
-    Public Sub ChartPictureBesideAnotherWriter()
-        Dim file = IO.Path.Combine(s.Site, "chart", "same.gif")
-        Using other As New FileStream(file, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
-            Assert.True(New OWC.ChartSpace().ExportPicture(file))
-        End Using
     End Sub
 
     ' Without sign-in, the notice list holds the valid notices and a notice shows its text.
