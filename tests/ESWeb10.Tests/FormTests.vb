@@ -379,17 +379,6 @@ Public Class FormTests
         Assert.Contains(">Sales&nbspNorth</a>", page)
     End Sub
 
-    ' Price 18.40 times Quantity 5, saved, is 18.4 and Total 92 in the server table.
-    <Fact>
-    Public Sub SaveKeepsNumbersAsTyped()
-        Dim k As String = Nothing
-        Dim saveUrl = Regex.Unescape(Regex.Match(NewCase(k), "ES\.ActiveBook\.saveUrl = ""\.\./([^""]*)""").Groups(1).Value)
-        s.Fetch("RequestUrl/requestCal.aspx?k=" & k, jar, "t=0&r=4&c=2&auto=1&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":2,""c"":2,""v"":""Precise""},{""t"":0,""r"":3,""c"":2,""v"":""18.40""},{""t"":0,""r"":4,""c"":2,""v"":""5""}]"))
-        s.Fetch("RequestUrl/verify.aspx?k=" & k, jar, "data=")
-        s.Fetch(saveUrl, jar)
-        Assert.Equal("18.4 92.0", s.Exec("select F2 || ' ' || F4 from T1 where F1 = 'Precise'"))
-    End Sub
-
     ' A new case's drop-down lists come with the page: Paid by offers the list Payers.
     <Fact>
     Public Sub NewCaseHandsDropDownChoices()

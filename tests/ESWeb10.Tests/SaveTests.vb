@@ -65,6 +65,17 @@ Public Class SaveTests
         Return Regex.Unescape(Regex.Match(json, """" & name & """:""((?:[^""\\]|\\.)*)""").Groups(1).Value)
     End Function
 
+    ' Price 18.40 times Quantity 5, saved, is 18.4 and Total 92 in the server table.
+    <Fact>
+    Public Sub SaveKeepsNumbersAsTyped()
+        Dim saveUrl As String = Nothing
+        Dim k = Open("Appfunc/main.aspx?repref=1&isReadOnly=0", saveUrl)
+        s.Fetch("RequestUrl/requestCal.aspx?k=" & k, jar, "t=0&r=4&c=2&auto=1&data=" & WebUtility.UrlEncode("[{""t"":0,""r"":2,""c"":2,""v"":""Precise""},{""t"":0,""r"":3,""c"":2,""v"":""18.40""},{""t"":0,""r"":4,""c"":2,""v"":""5""}]"))
+        s.Fetch("RequestUrl/verify.aspx?k=" & k, jar, "data=")
+        s.Fetch(saveUrl, jar)
+        Assert.Equal("18.4 92.0", s.Exec("select F2 || ' ' || F4 from T1 where F1 = 'Precise'"))
+    End Sub
+
     ' A new case filled, checked and saved is a case of its own: it opens again with its values,
     ' a Details row with empty cells too, and is listed with the template's cases.
     <Fact>
