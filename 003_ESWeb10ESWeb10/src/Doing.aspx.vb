@@ -63,9 +63,8 @@ Partial Public Class Appfunc_Doing '继承类
         ' txtSortField holds the field and direction, such as "title asc". Clicking the same field
         ' flips the direction, and a different field or an empty value starts at " asc".
         If Not (txtSortField.Value.ToLower().IndexOf(" desc") = -1 And txtSortField.Value.ToLower().IndexOf(" asc") = -1) Then
-            ' The field name is taken up to the first space, so a sort expression must not contain
-            ' a space.
-            sSortField = txtSortField.Value.Substring(0, txtSortField.Value.IndexOf(" "))
+            ' The field name is the text before the last space.
+            sSortField = txtSortField.Value.Substring(0, txtSortField.Value.LastIndexOf(" "))
 
             If sSortField = e.SortExpression Then
                 If txtSortField.Value.ToLower().IndexOf(" asc") = -1 Then

@@ -72,7 +72,7 @@ Partial Public Class Appfunc_dataQuery
         ' The sort state is stored under "sort" + grid ID: "sortdbGrid0" for the master grid and
         ' "sortdbGrid" + Tab.Id for detail grids. Page_Load and newDetailTable set both to ""
         ' before the first sort, so sortOpt is not Nothing. The stored form is "<field> asc" or
-        ' "<field> desc", and the field is read up to the first space.
+        ' "<field> desc", and the field is read up to the last space.
         Dim sortOpt As String = ViewState("sort" & sender.id)
         Dim preSort, newSort As String
         '判断上次是否已排序
@@ -80,7 +80,7 @@ Partial Public Class Appfunc_dataQuery
             ' Clicking the same field again toggles the order: "name desc" becomes "name asc" and
             ' "name asc" becomes "name desc". A different field, or no previous sort, starts
             ' ascending.
-            preSort = sortOpt.Substring(0, sortOpt.IndexOf(" "))
+            preSort = sortOpt.Substring(0, sortOpt.LastIndexOf(" "))
             '判断上次的排序字段与本次是否是一个字段
             If preSort = e.SortExpression Then
                 '判断上次的排序方式（asc,desc）

@@ -118,7 +118,7 @@ Partial Public Class Appfunc_haveDone
         If sOrderInfo.ToLower.IndexOf(" desc") = -1 And sOrderInfo.ToLower.IndexOf(" asc") = -1 Then
             c = " asc"
         Else
-            s = sOrderInfo.Substring(0, sOrderInfo.IndexOf(" "))
+            s = sOrderInfo.Substring(0, sOrderInfo.LastIndexOf(" "))
             If s = e.SortExpression Then
                 If sOrderInfo.ToLower.IndexOf(" asc") = -1 Then
                     c = " asc"

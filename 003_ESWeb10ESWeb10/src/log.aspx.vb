@@ -54,7 +54,7 @@ Partial Public Class Appfunc_log
         Dim fld As String
 
         If Not (txtSortField.Value.ToLower.IndexOf(" desc") = -1 And txtSortField.Value.ToLower.IndexOf(" asc") = -1) Then
-            fld = txtSortField.Value.Substring(0, txtSortField.Value.IndexOf(" "))
+            fld = txtSortField.Value.Substring(0, txtSortField.Value.LastIndexOf(" "))
             If fld = e.SortExpression Then
                 If txtSortField.Value.ToLower.IndexOf(" asc") = -1 Then
                     order = " asc"

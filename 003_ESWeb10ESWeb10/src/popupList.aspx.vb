@@ -63,7 +63,7 @@ Partial Class popupList
         If viewPropertyStr.ToLower.IndexOf(" desc") = -1 And viewPropertyStr.ToLower.IndexOf(" asc") = -1 Then
             asecOrDesc = " asc"
         Else
-            sortStrArr = viewPropertyStr.Substring(0, viewPropertyStr.IndexOf(" "))
+            sortStrArr = viewPropertyStr.Substring(0, viewPropertyStr.LastIndexOf(" "))
             If sortStrArr = e.SortExpression Then
                 If viewPropertyStr.ToLower.IndexOf(" asc") = -1 Then
                     asecOrDesc = " asc"

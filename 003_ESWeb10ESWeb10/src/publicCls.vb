@@ -269,7 +269,7 @@ Public Class publicCls
             Dim myText As String
             Dim sortName As String
             Dim sortCh As String
-            sortName = strSortField.Substring(0, strSortField.IndexOf(" "))
+            sortName = strSortField.Substring(0, strSortField.LastIndexOf(" "))
             If strSortField.ToLower.IndexOf(" desc") > -1 Then
                 sortCh = "(D)"
             ElseIf strSortField.ToLower.IndexOf(" asc") > -1 Then
@@ -465,7 +465,7 @@ Public Class publicCls
             iOrdBy = 0
         ElseIf sSort.ToLower.IndexOf(" desc") = -1 And sSort.ToLower.IndexOf(" asc") = -1 Then
         Else
-            sOrdByFLd = sSort.Substring(0, sSort.IndexOf(" "))
+            sOrdByFLd = sSort.Substring(0, sSort.LastIndexOf(" "))
             If sSort.ToLower.IndexOf(" desc") > -1 Then iOrdBy = 2 Else If sSort.ToLower.IndexOf(" asc") > -1 Then iOrdBy = 1
         End If
     End Function

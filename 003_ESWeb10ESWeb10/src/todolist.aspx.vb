@@ -127,8 +127,8 @@ Public Class Main_todolist
         If sSortNow.ToLower.IndexOf(" desc") = -1 And sSortNow.ToLower.IndexOf(" asc") = -1 Then
             sOrder = " asc"
         Else
-            ' The field name is the text before the first space.
-            sFN = sSortNow.Substring(0, sSortNow.IndexOf(" "))
+            ' The field name is the text before the last space.
+            sFN = sSortNow.Substring(0, sSortNow.LastIndexOf(" "))
             If sFN = e.SortExpression Then
                 If sSortNow.ToLower.IndexOf(" asc") = -1 Then
                     sOrder = " asc"

@@ -13,8 +13,9 @@ Friend Module ListSql
     Const SysCols As String = "cast(c.rc_id as text) as _rcId, cast(w.id as text) as _wiId, " & LockState & " as _lockState, case when exists (select 1 from es_case_lock x where x.wi_id = w.id) then 1 else 0 end as _state1, " &
         "case when w.id = (select min(x.id) from es_work_item x where x.rc_id = c.rc_id) and w.user_id = c.fill_uid then 2 else 0 end as _first, NULL as _dlDate, coalesce(ua.u, 0) as _upd, coalesce(ua.d, 0) as _del, c.fill_uid as _lstFiller"
 
-    ' The columns a list setting (XML, one c element per column name) chooses, with their SQL;
-    ' a column the server keeps no data for stays empty.
+    ' The columns a list setting (XML, one c element per column key, its caption in fldName)
+    ' chooses, each named by its caption, else by its key, with their SQL; a column the server
+    ' keeps no data for stays empty.
     Function ShowCols(ByVal showFlds As String) As List(Of KeyValuePair(Of String, String))
         Dim cols As New List(Of KeyValuePair(Of String, String))
         If String.IsNullOrEmpty(showFlds) Then Return cols
@@ -33,7 +34,7 @@ Friend Module ListSql
                 Case "datatable" : x = "(select name from es_tmp_table where rt_id = c.rt_id order by id limit 1)"
                 Case "lockstate" : x = LockState
             End Select
-            cols.Add(New KeyValuePair(Of String, String)(e.InnerText, x))
+            cols.Add(New KeyValuePair(Of String, String)(If(e.GetAttribute("fldName") <> "", e.GetAttribute("fldName"), e.InnerText), x))
         Next
         Return cols
     End Function

@@ -191,13 +191,16 @@ Public Class ListTests
         Assert.DoesNotContain(">Entry 6<", html)
     End Sub
 
-    ' Clicking Doing's CreDate header sorts the held work items by it, the earliest first.
+    ' Clicking Doing's "Created on" header sorts the held work items by it, the earliest first,
+    ' and clicking it again the latest first.
     <Fact>
     Public Sub DoingSortsByClickedColumn()
         Dim jar = NewUser(11, 1101, 1103, True)
         Dim html = s.Fetch("Appfunc/doing.aspx", jar)
         Assert.Matches(">Expense claim 1101<[\s\S]*>Expense claim 1103<", html)
-        Assert.Matches(">Expense claim 1103<[\s\S]*>Expense claim 1101<", Post("Appfunc/doing.aspx", jar, html, "CreDate", "dbGrid1"))
+        html = Post("Appfunc/doing.aspx", jar, html, "Created on", "dbGrid1")
+        Assert.Matches(">Expense claim 1103<[\s\S]*>Expense claim 1101<", html)
+        Assert.Matches(">Expense claim 1101<[\s\S]*>Expense claim 1103<", Post("Appfunc/doing.aspx", jar, html, "Created on", "dbGrid1", "&txtSortField=Created+on+asc"))
     End Sub
 
     ' Doing counts all 22 held work items, in two pages of 20; the second holds the last two, and

@@ -171,10 +171,12 @@ ES.book.dirty = function (td, txt) {
     it.push(p);
     if (it.length >= dirtyBuffer.bufferSize) ES.book.flush();
 };
-// Shows value v as txt in a cell (a picture or file of src in a picture or file cell).
+// Shows value v as txt in a cell (a picture or file of src in a picture or file cell); a cell the
+// page shows hidden (s -3 and below) keeps v and shows nothing.
 ES.book.showValue = function (td, v, txt, src) {
     var bt = td.getAttribute('bt'), a = td.getElementsByTagName('a')[0], d = td.getElementsByTagName('div')[0];
     td.setAttribute('v', v);
+    if (+td.getAttribute('s') <= -3) return;
     if (txt == null) txt = v;
     if (bt != '6' && bt != '7') { (a || d || td).textContent = txt; return; }
     if (src) td.setAttribute('src', src);
