@@ -320,7 +320,7 @@ namespace zenvoRia
         French_Belgium = 0x80c,
         French_Cameroon = 0x2c0c,
         French_Canada = 0xc0c,
-        French_Cote_d = 0x240d,
+        French_Cote_d = 0x300c,
         French_Democratic_Rep_of_Congo = 0x240c,
         French_France = 0x40c,
         French_Haiti = 0x3c0c,
