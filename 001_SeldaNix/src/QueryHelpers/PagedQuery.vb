@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports CoDBCommonLib
 Imports A1mmtswOoWDla
 Imports SeldaNix
-Namespace a
+Namespace QueryHelpers
 Friend Class PagedQuery
 
     Friend Shared Function AppendSortOrder(ByVal strOrderItemName As String, ByVal oRder As Windows.Forms.SortOrder) As String
