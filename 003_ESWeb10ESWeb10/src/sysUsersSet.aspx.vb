@@ -28,7 +28,7 @@ Public Class sysUsersSet
         If Val(tvTreeView.SelectedNodeIndex) >= 0 Then
             ' Node IDs are "T" plus the department id, so Mid(..., 2) strips the prefix: "T15"
             ' gives 15.
-            nodeId = Mid(CType(tvTreeView.GetNodeFromIndex(tvTreeView.SelectedNodeIndex), BaseChildNode).ID, 2)
+            nodeId = Mid(tvTreeView.GetNodeFromIndex(tvTreeView.SelectedNodeIndex).ID, 2)
             nodeName = tvTreeView.GetNodeFromIndex(tvTreeView.SelectedNodeIndex).Text
         End If
         frmGrd.Attributes.Add("src", "../sys/sysShowGrd.aspx?t=user" & _

@@ -17,7 +17,7 @@ Partial Public Class ESRuleAgent
         Dim sh = t.GetAttribute("sh"), a1 = insertFlag & "1", a2 = insertFlag & "2"
         Dim p = fromRc + If(CBool(lastRc), 1, 0), tEnd = CInt(t.GetAttribute(a2))
         For Each e As Xml.XmlElement In doc.SelectNodes("//*[@" & a1 & "]")
-            Dim owner = CType(e.SelectSingleNode("(ancestor-or-self::*/@sh | ancestor-or-self::*[@r1]/@sheet | ancestor::cssh/@i)[last()]"), Xml.XmlNode)
+            Dim owner = e.SelectSingleNode("(ancestor-or-self::*/@sh | ancestor-or-self::*[@r1]/@sheet | ancestor::cssh/@i)[last()]")
             Dim eSh = owner?.Value
             If eSh <> sh Then Continue For
             Dim v1 = CInt(e.GetAttribute(a1)), v2 = If(e.HasAttribute(a2), CInt(e.GetAttribute(a2)), v1)
