@@ -345,7 +345,7 @@ Partial Public Class BaseBook
         editstyle_ = CInt(oCell("s"))
         ' Lock, unlock and dropdown changes apply only to styles above -3. The branches are
         ' tried in order: dropdown creation, then lock, then dropdown clearing, then plain unlock.
-        notEditable = (editstyle_.ToString = "" OrElse editstyle_ <= -3) '不可编辑的话，不做锁定处理
+        notEditable = (editstyle_.ToString = "" OrElse editstyle_ <= editStyle.hiddenV) '不可编辑的话，不做锁定处理
 
         If Not notEditable Then
             lockTag = False

@@ -18,7 +18,7 @@ Public Class Main_todoBatch
         Dim wi As New ESCore11.ESWorkItem
         wi.connect(thisConn.m_state)
         If Not wi.GetOne(e.CommandArgument, Nothing) Then
-            errWindow.errDebug(Me, wi.errNumber - -2147221504, wi.errDescription, True)
+            errWindow.errDebug(Me, wi.errNumber - vbObjectError, wi.errDescription, True)
             Exit Sub
         End If
         Session("dowi") = True

@@ -163,7 +163,7 @@ Partial Public Class ESM
             mLocal.Execute("insert into case_dd (kk, cboName, waiting, canEdit) values (?, ?, 1, ?)", New Object() {kk, name, rs.Fields(4)})
             mLocal.Execute("insert into case_dd_rf (kk, rttId, rtfId, rn, cn, cboName) values (?, ?, ?, 0, 0, ?)", New Object() {kk, rs.Fields(0), rs.Fields(1), name})
             l.conn(mState)
-            If l.GetOne(1, rs.Fields(2)) Then
+            If l.GetOne(CESEnum_STDTree.cESId, rs.Fields(2)) Then
                 Dim col = l.Cast(Of CESType_ListFld).First(Function(f) f.isReturnText).dispName, v = l.Execute("", 0, 1, "", "", rtId, kk, mLocal, "", 0, Nothing, "")
                 Do Until v.EOF
                     mLocal.Execute("insert into case_dd_v (kk, cboName, v) values (?, ?, ?)", New Object() {kk, name, v.Fields(col)})

@@ -66,7 +66,7 @@ Partial Public Class ESQry
         Dim m = Text.RegularExpressions.Regex.Match(exportPara, "^viewId\|(.*?);iPageSize\|(.*?);CurrentPageIndex\|(.*?);sFilter\|(.*?);sGrpFilter\|(.*?);OrdByFld=?\|(.*?);OrdBy\|(.*)$", Text.RegularExpressions.RegexOptions.Singleline)
         If Not m.Success Then Throw New ArgumentException("The export settings are not a view's.", "exportPara")
         Dim g = Function(i As Integer) m.Groups(i).Value
-        If Not GetOne(1, g(1), mState.userId, True) Then Return False
+        If Not GetOne(ESQryObjType.esqtView, g(1), mState.userId, True) Then Return False
         If Not bExport Then
             errNumber = -2 : errDescription = "The view allows no export."
             Return False

@@ -131,7 +131,7 @@ Partial Public Class ESxlTable
         cols.AddRange(ListSql.ShowCols(showFlds))
         Dim p As New List(Of Object) From {userId, userId}
         Dim body = " from T" & Id & " d join es_case c on c.rc_id = d.rc_id join es_tmp t on t.id = c.rt_id left join es_user fu on fu.id = c.fill_uid left join ua on ua.rt_id = c.rt_id "
-        If CInt(wiState) = -1 Then
+        If CInt(wiState) = CESEnum_wiState.All Then
             body &= "left join es_work_item w on w.id = (select max(x.id) from es_work_item x where x.rc_id = c.rc_id and x.state = 0) left join es_wf_task k on k.id = w.task_id where ua.r > 0"
         Else
             body &= "join es_work_item w on w.rc_id = c.rc_id and w.user_id = ? and w.state = ? and (? <= 0 or w.task_id = ?) and (? = '' or w.id = ?) join es_wf_task k on k.id = w.task_id where 1 = 1"

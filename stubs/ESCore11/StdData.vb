@@ -12,7 +12,7 @@ Partial Public Class ESStdList
     Public Function GetOne(ByVal by As Integer, ByVal key As Object) As Boolean
         errNumber = 0 : errDescription = ""
         Dim dba = Db()
-        Dim rs = dba.ExecQuery("select id, name, src, has_grp, grp_type from es_std_list where " & If(by = 2, "name", "id") & " = ?", ServerDb.P(key))
+        Dim rs = dba.ExecQuery("select id, name, src, has_grp, grp_type from es_std_list where " & If(by = CESEnum_StdListField.cESEN, "name", "id") & " = ?", ServerDb.P(key))
         If rs.EOF Then
             errNumber = -3 : errDescription = "The standard list does not exist."
             Return False

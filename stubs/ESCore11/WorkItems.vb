@@ -13,9 +13,9 @@ Partial Public Class ESWorkItems
         errNumber = 0 : errDescription = ""
         Dim p As New List(Of Object) From {userId, userId, userId}
         Dim body = " from es_work_item w join es_case c on c.rc_id = w.rc_id join es_tmp t on t.id = w.rt_id join es_wf_task k on k.id = w.task_id left join es_user fu on fu.id = c.fill_uid left join ua on ua.rt_id = c.rt_id where w.user_id = ? and "
-        Select Case CInt(state)
-            Case 0 : body &= "w.state = 0"
-            Case 1 : body &= "w.state = 0 and exists (select 1 from es_case_lock x where x.wi_id = w.id and x.user_id = w.user_id)"
+        Select Case state
+            Case CESEnum_wiState.todo : body &= "w.state = 0"
+            Case CESEnum_wiState.CESEnum_wiState_ON_PROCESSING : body &= "w.state = 0 and exists (select 1 from es_case_lock x where x.wi_id = w.id and x.user_id = w.user_id)"
             Case Else
                 body &= "w.state = 2"
                 Dim span = Split(If(filter, "") & ",", ",")
