@@ -189,8 +189,8 @@ Public Class FormTests
         rq.CookieContainer = jar : rq.Method = "POST" : rq.ContentType = "multipart/form-data; boundary=b0"
         Dim body As New IO.MemoryStream, w = Sub(t As String) body.Write(Text.Encoding.UTF8.GetBytes(t), 0, Text.Encoding.UTF8.GetByteCount(t))
         For i = 0 To 3
-            Dim kv = New String() {"__VIEWSTATE", "OpType", "ExtraParas", "hidFldId"}(i), v = New String() {vs, "InsertImage", "p7|0-3-3", "7"}(i)
-            w("--b0" & vbCrLf & "Content-Disposition: form-data; name=""" & kv & """" & vbCrLf & vbCrLf & v & vbCrLf)
+            Dim name = New String() {"__VIEWSTATE", "OpType", "ExtraParas", "hidFldId"}(i), v = New String() {vs, "InsertImage", "p7|0-3-3", "7"}(i)
+            w("--b0" & vbCrLf & "Content-Disposition: form-data; name=""" & name & """" & vbCrLf & vbCrLf & v & vbCrLf)
         Next
         w("--b0" & vbCrLf & "Content-Disposition: form-data; name=""File1""; filename=""dot.gif""" & vbCrLf & "Content-Type: image/gif" & vbCrLf & vbCrLf)
         body.Write(gif, 0, gif.Length)

@@ -36,10 +36,10 @@ function calendarInit(txtId, iconId) {
 }
 // Highlights row n (1-based, 0 = header) of the page's grid and remembers it.
 function setRow(n, selColor, outColor) {
-    var rows = document.getElementsByTagName('table');
-    for (var i = 0; i < rows.length; i++) {
-        if (!/grd$/.test(rows[i].id)) continue;
-        for (var r = 1; r < rows[i].rows.length; r++) rows[i].rows[r].style.backgroundColor = r == n ? selColor : outColor;
+    var tables = document.getElementsByTagName('table');
+    for (var i = 0; i < tables.length; i++) {
+        if (!/grd$/.test(tables[i].id)) continue;
+        for (var r = 1; r < tables[i].rows.length; r++) tables[i].rows[r].style.backgroundColor = r == n ? selColor : outColor;
     }
     ES.selRow = n;
 }
