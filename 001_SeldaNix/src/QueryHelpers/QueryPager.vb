@@ -113,8 +113,8 @@ Namespace QueryHelpers
         '取本次查找到的记录总数
         intC = objRt.fieldsInt(0, 0)
 
-        ' When every row fits in one page, the query runs unpaged, with the tail appended as a
-        ' WHERE clause.
+        ' When every row fits in one page, the query runs unpaged, with the original FROM part
+        ' appended.
         If intC <= intPageSize Then
           '如果记录数不大于页面大小，则只有一页
           blnPageNumber = 1
@@ -122,8 +122,8 @@ Namespace QueryHelpers
           If strJoin <> "" Then
             strJoin = strJoin.Replace(" left join tbHandleHis as lh on mc.acid=lh.aclistid", " left join (select HandleListID,HisContent,HandleTime from tbHandleHis) as lh on hl.ID=lh.HandleListID ")
             strJoin = strJoin.Replace(" left join tbHandleHis as tlh on lh.HandleListID=tlh.HandleListID and ", " and (tlh.")
-            '拼接的时候加上where条件
-            strPriFd &= " WHERE " & strJoin
+            '拼接的时候加上原FROM部分
+            strPriFd &= strSql.Substring(strMe.Length)
           End If
         Else
           If blnNeedPriFd Then
