@@ -363,6 +363,8 @@ Public Class DmBaseLine
 
     Public Function Delete(ByVal baseLineId As Integer) As Boolean
         m_err.Reset()
+        Dim savedName As String = m_baseLineName
+        Dim savedRepositoryId As Integer = m_repositoryId
         Try
             Dim params As cESParams
             params = New cESParams
@@ -384,17 +386,23 @@ Public Class DmBaseLine
                     Return False
                 End If
                 m_baseLineName = rs.fieldsText(FldName.kBaseLineName)
+                m_repositoryId = rs.fieldsInt(FldName.kRepositoryId)
             End If
 
 
             ' Detail tables are cleared before the kDmBaseLine row they belong to. All five
             ' deletes share one parameter: the baseline id.
             m_oDba.DeleteTable(TblName.kDmBaseLineDocVerFile, params)
+            If m_err.CheckExecIsOk(m_oDba) = False Then Return False
             m_oDba.DeleteTable(TblName.kDmBaseLineDocVer, params)
+            If m_err.CheckExecIsOk(m_oDba) = False Then Return False
             m_oDba.DeleteTable(TblName.kDmBaseLineDoc, params)
+            If m_err.CheckExecIsOk(m_oDba) = False Then Return False
             m_oDba.DeleteTable(TblName.kDmBaseDataFile, params)
+            If m_err.CheckExecIsOk(m_oDba) = False Then Return False
             ' The baseline row itself goes last, once no detail row still points to it.
             m_oDba.DeleteTable(TblName.kDmBaseLine, params)
+            If m_err.CheckExecIsOk(m_oDba) = False Then Return False
 
             If m_oDba.CommitTrans() = False Then
                 m_err.CheckExecIsOk(m_oDba)
@@ -409,6 +417,9 @@ Public Class DmBaseLine
             Call m_err.SetError(comErr)
         Catch Exp As Exception
             Call m_err.SetError(20504, Exp.Message)
+        Finally
+            m_baseLineName = savedName
+            m_repositoryId = savedRepositoryId
         End Try
         Return False
     End Function
