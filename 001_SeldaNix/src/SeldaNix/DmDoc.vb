@@ -649,7 +649,7 @@ Public Class DmDoc
             ' and the creator to the connected user. The upload below names the stored file from
             ' that id and revision, so it must come after this call and before the row is
             ' inserted.
-            Me.AddInitDmdoc()
+            If Not Me.AddInitDmdoc() Then Return False
 
             '1. nfs上传文件
             If Not Me.UploadNewDocFile(m_RepositoryId, localPath, m_DocId _
@@ -1611,6 +1611,7 @@ Public Class DmDoc
 
         ' This runs on targetDba without committing; the caller's CommitTrans includes it.
         targetDba.ExecSql(sSql, parms, "", False, 1)
+        If Not m_err.CheckExecIsOk(targetDba) Then Return False
 
         Return True
     End Function
