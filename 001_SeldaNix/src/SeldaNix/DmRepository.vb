@@ -260,9 +260,10 @@ Public Class DmRepository
                 Save = False
                 Exit Function
             Else
-                ' WriteSaveLog picks the create or update message from m_bExistsDb. Save does not
-                ' change that flag, so the message matches the branch taken above.
+                ' WriteSaveLog picks the create or update message from m_bExistsDb. The flag is
+                ' set only after the log is written, so the message matches the branch taken above.
                 Call WriteSaveLog()
+                m_bExistsDb = True
                 Save = True
             End If
 		Catch ex As System.Runtime.InteropServices.COMException
@@ -490,7 +491,7 @@ Public Class DmRepository
             m_fileSize = PubFunc.GetFileSizeSpec(rs.fieldsInt(1), rs.fieldsInt(2), rs.fieldsInt(3))
             ' Combines the three size columns with factors of 1024. Example: 2, 3 and 4 give
             ' 2*1048576 + 3*1024 + 4 = 2100228.
-            totalSize = rs.fieldsInt(1) * 1024 * 1024 + rs.fieldsInt(2) * 1024 + rs.fieldsInt(3)
+            totalSize = CLng(rs.fieldsInt(1)) * 1024 * 1024 + CLng(rs.fieldsInt(2)) * 1024 + rs.fieldsInt(3)
             Return True
         Catch ex As System.Runtime.InteropServices.COMException
             m_err.SetError(ex)
@@ -522,7 +523,7 @@ Public Class DmRepository
             End If
             ' Uses the same combination as GetFilesInfo, so the two totals can be added. An empty
             ' result leaves totalSize as the caller passed it.
-            totalSize = rs.fieldsInt(0) * 1024 * 1024 + rs.fieldsInt(1) * 1024 + rs.fieldsInt(2)
+            totalSize = CLng(rs.fieldsInt(0)) * 1024 * 1024 + CLng(rs.fieldsInt(1)) * 1024 + rs.fieldsInt(2)
             Return True
         Catch ex As System.Runtime.InteropServices.COMException
             m_err.SetError(ex)
@@ -539,8 +540,11 @@ Public Class DmRepository
     Public Function BackUp(ByVal Server As String, ByVal Port As Short, ByVal Dir As String, Optional ByVal WithHis As Boolean = False) As Boolean
         Try
             Dim totalSize As Long = 0
-            ' Only the size out-parameter is used here. A failed or empty lookup leaves it at 0.
-            GetFilesInfo(totalSize)
+            ' Only the size out-parameter is used here. A failed lookup aborts; an empty one
+            ' leaves it at 0.
+            If Not GetFilesInfo(totalSize) Then
+                Return False
+            End If
             If WithHis Then
                 Dim tmp1 As Long = 0
                 ' When history is requested, a failed history lookup aborts before any remote
@@ -589,7 +593,9 @@ Public Class DmRepository
     Public Function CopyOnRemote(ByVal Server As String, ByVal Port As Short, ByVal Dir As String, Optional ByVal WithHis As Boolean = False) As Boolean
         Try
             Dim totalSize As Long = 0
-            GetFilesInfo(totalSize)
+            If Not GetFilesInfo(totalSize) Then
+                Return False
+            End If
             If WithHis Then
                 Dim tmp1 As Long = 0
                 If Not GetHistorySpace(tmp1) Then
@@ -626,7 +632,9 @@ Public Class DmRepository
     Public Function CopyLocal(ByVal Server As String, ByVal Port As Short, ByVal Dir As String, Optional ByVal WithHis As Boolean = False) As Boolean
         Try
             Dim totalSize As Long = 0
-            GetFilesInfo(totalSize)
+            If Not GetFilesInfo(totalSize) Then
+                Return False
+            End If
             If WithHis Then
                 Dim tmp1 As Long = 0
                 If Not GetHistorySpace(tmp1) Then
@@ -668,7 +676,9 @@ Public Class DmRepository
     Public Function UploadFromLocal(ByVal Server As String, ByVal Port As Short, ByVal Dir As String, Optional ByVal WithHis As Boolean = False) As Boolean
         Try
             Dim totalSize As Long = 0
-            GetFilesInfo(totalSize)
+            If Not GetFilesInfo(totalSize) Then
+                Return False
+            End If
             If WithHis Then
                 Dim tmp1 As Long = 0
                 If Not GetHistorySpace(tmp1) Then
