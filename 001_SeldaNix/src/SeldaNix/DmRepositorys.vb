@@ -75,16 +75,17 @@ Public Class DmRepositorys
       Call Me.Clear()
 
       objP = New cESParams
-      ' One parameter serves both @KEY1 placeholders.
+      ' One parameter serves every @KEY1 placeholder.
       objP.SetInt(0, "KEY1", userId, False, "")
 
 
       Dim sSql As String = ""
       sSql = "SELECT * FROM ("
       sSql &= "SELECT T1.*,1 AS OPCODE FROM tbRepository T1 INNER JOIN tbRepositoryPriv T2 ON T1.ID=T2.RepositoryID WHERE T2.UserID=@KEY1 "
-      ' Privilege rows are tagged 1 and MainUser rows 2; since the tag differs, UNION does not
-      ' merge a repository found both ways, so it can appear twice.
-      sSql &= "UNION SELECT *,2 AS OPCODE FROM tbRepository WHERE MainUser=@KEY1"
+      ' Privilege rows are tagged 1 and MainUser rows 2; a repository found both ways is taken
+      ' only once, from the privilege rows.
+      sSql &= "UNION SELECT *,2 AS OPCODE FROM tbRepository WHERE MainUser=@KEY1 "
+      sSql &= "AND NOT EXISTS (SELECT 1 FROM tbRepositoryPriv P WHERE P.RepositoryID=tbRepository.ID AND P.UserID=@KEY1)"
       ' Privileged repositories come first, each group ordered by Code.
       sSql &= ")T ORDER BY OPCODE,Code"
 
