@@ -28,6 +28,10 @@ Public Class Appfunc_InputVar
             If Not IsPostBack Then
                 Me.ViewState("thisBookKey") = Request.QueryString("k")
             End If
+            If mhBookDatas Is Nothing OrElse Me.ViewState("thisBookKey") Is Nothing Then
+                doCancel("")
+                Exit Sub
+            End If
             thisBookData = mhBookDatas(Me.ViewState("thisBookKey"))
             msInputVars = thisBookData.InputVars
             If Request.QueryString("sSelRules") <> "" Then
