@@ -58,10 +58,10 @@ Partial Class Appfunc_noticeList
             sID = newNotice.Id
             sRcId = newNotice.RcId
             sDB = newNotice.DB
-            sTitle = Microsoft.VisualBasic.Left(newNotice.Title, 50)
+            sTitle = Server.HtmlEncode(Microsoft.VisualBasic.Left(newNotice.Title, 50))
             sCreTime = newNotice.CreTime.Date
             If sTitle.Length = 0 Then sTitle = "&nbsp;"
-            sBuilder.Append(String.Format("<tr><td  height='10' class='topiccontent'><h4>({4})&nbsp;·<a href='../Appfunc/notice1.aspx?id={0}&rcid={1}&DB={2}' target=_blank>{3}</a></h4></td>", sID, sRcId, sDB, sTitle, sCreTime))
+            sBuilder.Append(String.Format("<tr><td  height='10' class='topiccontent'><h4>({4})&nbsp;·<a href='../Appfunc/notice1.aspx?id={0}&rcid={1}&DB={2}' target=_blank>{3}</a></h4></td>", Server.HtmlEncode(Server.UrlEncode(sID)), Server.HtmlEncode(Server.UrlEncode(sRcId)), Server.HtmlEncode(Server.UrlEncode(sDB)), sTitle, Server.HtmlEncode(sCreTime)))
         Next
         '' ''显示出panel
         Me.pnlNoticeList.Visible = False
