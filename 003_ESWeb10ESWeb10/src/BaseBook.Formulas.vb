@@ -193,7 +193,7 @@ con:
             '2、没有pc节点的行列公式需要列入
             xmlNodes = moFsRoot.SelectNodes("fm/rcs/rc[count(pc)=0]")
             For Each rng In xmlNodes
-                GetNeedCalOnRCNode(rng)
+                GetNeedCalOnRCNode(rng, False)
             Next
             '3、内容值不为空的单元格，计算依赖于它的公式
             xmlNodes = moCsRoot.SelectNodes("cssh/c[./val[@v!='' and @v!='0']]")
@@ -280,7 +280,8 @@ con:
         '重新计算当前行列号的单元格
         Dim xmlChilds As XmlNodeList
         Dim oChildNode As XmlElement
-        xmlChilds = Me.moFsRoot.SelectNodes("fm/rcs/rc[@sh='" & iSheetNo.ToString & "' and  @r1<=" & rng2.ToString & " and @r2>=" & rng1.ToString & "]")
+        Dim sAttr As String = IIf(flag = "r", "r", "c")
+        xmlChilds = Me.moFsRoot.SelectNodes("fm/rcs/rc[@sh='" & iSheetNo.ToString & "' and  @" & sAttr & "1<=" & rng2.ToString & " and @" & sAttr & "2>=" & rng1.ToString & "]")
         If xmlChilds.Count = 0 Then Exit Sub
         Dim iR1, iC1, iR, iC As Integer
         Dim i, j As Integer
