@@ -181,10 +181,12 @@ J1000:
             xlTab = m_oTabs.item(i)
             If xlTab.Style = CESEnum_TabStyle.BC_1Row Then
                 If Not xl_2_localDb_1(xlTab) Then
+                    m_oDba.RollbackTrans()
                     Exit Function
                 End If
             Else
                 If Not xl_2_localDb_nx(xlTab, "", False, Nothing, False) Then
+                    m_oDba.RollbackTrans()
                     Exit Function
                 End If
             End If
@@ -404,7 +406,7 @@ early:
             arrVals(2, iRec) = rs + i
             ' notSave starts True and is cleared by xl_getV as soon as any field of the record
             ' has a value.
-            If (Not notSave) OrElse (i = nLen AndAlso iRec = 1 AndAlso ruleExecCon) Then
+            If (Not notSave) OrElse (i = l AndAlso iRec = 1 AndAlso ruleExecCon) Then
                 ' 主键.
                 '-----------------------------------------
                 ' ::保存记录的时候，去掉空的行.
@@ -499,7 +501,7 @@ early:
                 arrVals(3, recNum) = c
                 arrVals(4, recNum) = v
                 xl_getV(v, bt, notSave, False)
-                If (Not notSave) OrElse (r = r1 AndAlso recNum = 1 AndAlso ruleExecCon) Then
+                If (Not notSave) OrElse (r = r1 AndAlso c = c2 AndAlso recNum = 1 AndAlso ruleExecCon) Then
                     arrVals(1, recNum) = thisBook.kk
                     recNum = recNum + 1
                 End If
@@ -564,7 +566,7 @@ early:
                 If t_b Then
                     bIsNull = False
                 Else
-                    v = vbEmpty
+                    v = Nothing
                     bIsNull = True
                 End If
             Else
