@@ -241,7 +241,7 @@ err_:
             ' rn is 1-based, so rn-1 is the offset from the field's first row or column. For
             ' example, a field at r1 = 5 with rn = 3 reports row 7.
             tmpTC = dbRows.Fields(0, 1) - 1
-            If t.Style = CESEnum_TabStyle.DHTML_ Then tmpCN = dbRows.Fields(0, 1) - 1
+            If t.Style = CESEnum_TabStyle.DHTML_ Then tmpCN = dbRows.Fields(1, 1) - 1
             If t.Style = CESEnum_TabStyle.moCol_ Then
                 tmpR = fld.rng.r1 + tmpTC
             ElseIf t.Style = CESEnum_TabStyle.moRow_ Then
