@@ -54,10 +54,10 @@ Partial Public Class BaseBook
         tabsNode = moTpRoot.SelectSingleNode("WebContent/pics")
         If Not tabsNode Is Nothing Then
             'get r2
-            tmpNode = tabsNode.SelectSingleNode(".//*[@sh='" & no & "' and @r2>0 and not(@r2 < preceding::pc[@sh='" & no & "' and @r2>0]/@r2) and not (@r2 <following::pc[@sh='" & no & "' and @r2>0]/@r2)]")
+            tmpNode = tabsNode.SelectSingleNode(".//*[@sh='" & no & "' and @r2>0 and not(@r2 < preceding::*[@sh='" & no & "' and @r2>0 and ancestor::pics]/@r2) and not (@r2 <following::*[@sh='" & no & "' and @r2>0 and ancestor::pics]/@r2)]")
             If Not tmpNode Is Nothing Then rn = Math.Max(rn, CLng(tmpNode.GetAttribute("r2")))
             'get c2
-            tmpNode = tabsNode.SelectSingleNode(".//*[@sh='" & no & "' and @c2>0 and not(@c2 < preceding::pc[@sh='" & no & "' and @c2>0]/@c2) and not (@c2 <following::pc[@sh='" & no & "' and @c2>0]/@c2)]")
+            tmpNode = tabsNode.SelectSingleNode(".//*[@sh='" & no & "' and @c2>0 and not(@c2 < preceding::*[@sh='" & no & "' and @c2>0 and ancestor::pics]/@c2) and not (@c2 <following::*[@sh='" & no & "' and @c2>0 and ancestor::pics]/@c2)]")
             If Not tmpNode Is Nothing Then cn = Math.Max(cn, CLng(tmpNode.GetAttribute("c2")))
         End If
     End Sub
