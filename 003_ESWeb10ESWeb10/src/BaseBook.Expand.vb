@@ -53,7 +53,8 @@ Partial Public Class BaseBook
 
                ' Records are rows in a horizontal table and columns otherwise. New records are
                ' inserted after row1Base.
-               row1Base = iIf(t.Style = CESEnum_TabStyle.TabStyle_HorzTable, t.rng.r1, t.rng.c1) + iBatch - 1						'获取该批次之后的增加的相对第一行
+               row1Base = iIf(t.Style = CESEnum_TabStyle.TabStyle_HorzTable, t.rng.r1, t.rng.c1) + iBatch - 1 + iRowSum						'获取该批次之后的增加的相对第一行
+               tNode = moTsNode.SelectSingleNode("t[@i='" & t.tabId & "']")
                ' insertBlankRow False keeps the copied values, and formulas are recalculated
                ' after each batch.
                expandForm(CType(iIf(t.Style = CESEnum_TabStyle.TabStyle_HorzTable, CObj("r"), CObj("c")), String), iEndRow, row1Base, tNode, False, False)		'扩展一个记录到批次记录数
