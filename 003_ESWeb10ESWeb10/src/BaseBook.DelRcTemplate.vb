@@ -52,13 +52,13 @@ Partial Public Class BaseBook
       TRng.SetAttribute(insertAt & "2", CStr(CDbl(TRng.GetAttribute(insertAt & "2")) - lDelNumOnTp))
     Next
 
-    tNodes = moTpRoot.SelectNodes("ts/t[@i!='" & i & "' and @sh=" & sh & " and (@" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>" & lBaseRc & ")]")
+    tNodes = moTpRoot.SelectNodes("ts/t[@i!='" & i & "' and @sh=" & sh & " and (@" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>=" & lBaseRc & ")]")
     For Each TRng In tNodes
       TRng.SetAttribute(insertAt & "2", CStr(CDbl(TRng.GetAttribute(insertAt & "2")) - lDelNumOnTp))
-      ' When fewer than 2 rows or columns would remain, the end is reset to start + 2. For
-      ' example, r1=5 and r2=6 with 3 deleted gives r2=3, which is reset to 7.
+      ' When fewer than 2 rows or columns would remain, the end is reset to start + 1. For
+      ' example, r1=5 and r2=6 with 3 deleted gives r2=3, which is reset to 6.
       If CDbl(TRng.GetAttribute(insertAt & "2")) - CDbl(TRng.GetAttribute(insertAt & "1")) + 1 < 2 Then
-        TRng.SetAttribute(insertAt & "2", CStr(CDbl(TRng.GetAttribute(insertAt & "1")) + 2))
+        TRng.SetAttribute(insertAt & "2", CStr(CDbl(TRng.GetAttribute(insertAt & "1")) + 1))
       End If
     Next
 
@@ -69,11 +69,11 @@ Partial Public Class BaseBook
       TRng.SetAttribute(insertAt & "2", CStr(CDbl(TRng.GetAttribute(insertAt & "2")) - lDelNumOnTp))
     Next
 
-    tNodes = moTpRoot.SelectNodes("ts/t/f[../@i!='" & i & "' and @sh=" & sh & " and (@" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>" & lBaseRc & ")]")
+    tNodes = moTpRoot.SelectNodes("ts/t/f[../@i!='" & i & "' and @sh=" & sh & " and (@" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>=" & lBaseRc & ")]")
     For Each TRng In tNodes
       TRng.SetAttribute(insertAt & "2", CStr(CDbl(TRng.GetAttribute(insertAt & "2")) - lDelNumOnTp))
       If CDbl(TRng.GetAttribute(insertAt & "2")) - CDbl(TRng.GetAttribute(insertAt & "1")) + 1 < 2 Then
-        TRng.SetAttribute(insertAt & "2", CStr(CDbl(TRng.GetAttribute(insertAt & "1")) + 2))
+        TRng.SetAttribute(insertAt & "2", CStr(CDbl(TRng.GetAttribute(insertAt & "1")) + 1))
       End If
     Next
 
