@@ -303,10 +303,10 @@ Partial Public Class BaseBook
                     cl &= (lC + i).ToString
                 Next
                 h = htf("rowSpan")
-                mr = h - getProp(htC, "mr", 0) - delNum
-                ' rowSpan shrinks by delNum, e.g. 5 becomes 3 when two rows go. A span of 1 or
-                ' less drops the key, so the cell stops being an anchor.
-                h -= delNum
+                mr = h - getProp(htC, "mr", 0) - delNum - 1
+                ' rowSpan shrinks by the deleted rows it covers, e.g. 5 becomes 3 when two of its
+                ' rows go. A span of 1 or less drops the key, so the cell stops being an anchor.
+                h -= If(mr < 0, delNum + mr, delNum)
                 If h > 1 Then
                     htf("rowSpan") = h
                 Else
