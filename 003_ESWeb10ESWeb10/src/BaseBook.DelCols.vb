@@ -64,10 +64,10 @@ Partial Public Class BaseBook
                     leftStr = leftStr & (r + rx).ToString
                 Next
                 f0 = h1("colSpan")
-                f0c = f0 - getProp(h0, "mc", 0) - delNum
+                f0c = f0 - getProp(h0, "mc", 0) - 1 - delNum
                 ' Example: colSpan 5 with 2 columns deleted gives 3. A result of 1 or less
                 ' drops colSpan.
-                f0 = f0 - delNum
+                f0 = f0 - Min(delNum, f0c + delNum)
                 If f0 > 1 Then
                     h1("colSpan") = f0
                 Else
@@ -93,7 +93,7 @@ Partial Public Class BaseBook
         ' This pass handles merges whose anchor lies inside the deleted columns. Example: an
         ' anchor at column 3 with colSpan 4, and columns 2 to 4 deleted. The cell at column 5
         ' has mc 2, so colSpan becomes 4 - 2 = 2.
-        If baseRC + delNum <= a.Count - 1 AndAlso mn > 0 Then
+        If mn > 0 AndAlso baseRC + delNum <= CType(a.Item(mn), ArrayList).Count - 1 Then
             For r = mn To mx
                 If f_itemExists(r, rightStr, ",") Then
                     ' 如果已處理過
