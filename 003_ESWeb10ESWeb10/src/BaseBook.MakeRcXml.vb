@@ -411,8 +411,8 @@ Partial Public Class BaseBook
 
                                     ' Header cells are revisited for every intersection, so a
                                     ' position already collected in errStrAll is not added again.
-                                    If ("," & errStrAll & ",").IndexOf("," & err_r & ",") < 0 Then
-                                        errStr = errStr & "," & err_r
+                                    If ("," & errStrAll).IndexOf("," & err_r & ":") < 0 Then
+                                        errStr = errStr & "," & err_r & ":" & f.GetAttribute("pp")
                                     End If
                                     If CDbl(f.GetAttribute("hm")) = 0 Then
                                         ' Once an empty required body cell has been seen,
@@ -471,8 +471,8 @@ Partial Public Class BaseBook
                         hasError = True
                         errSheetNo = shN
                     End If
-                    ' Entries here are "row:col" only, so only indexes 0 and 1 of each split are
-                    ' read.
+                    ' Entries here are "row:col:pp" with pp possibly empty, so each split has
+                    ' three parts.
                     errStrAll = errStrAll.Substring(1)
                     aData2 = errStrAll.Split(",")
                     For rm As Integer = 0 To UBound(CType(aData2, Object))
@@ -482,8 +482,8 @@ Partial Public Class BaseBook
                         errRc2.Add("c", Split(aData2(rm), ":")(1))
 
                         errRc2.Add("err", "*")
-                        If f.GetAttribute("pp") <> "" Then
-                            errRc2.Add("pp", f.GetAttribute("pp"))
+                        If Split(aData2(rm), ":")(2) <> "" Then
+                            errRc2.Add("pp", Split(aData2(rm), ":")(2))
                         End If
 
                         errSpec.Add(errRc2)
