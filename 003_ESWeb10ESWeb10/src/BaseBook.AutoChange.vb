@@ -290,14 +290,14 @@ Partial Public Class BaseBook
 
             '因为如 = sum(a4:j4) ，a4也属于公式范围，
             If CLng(IIf(pc.HasAttribute("r2"), pc.GetAttribute("r2"), 0)) > CLng(pc.GetAttribute("r1")) Or _
-                CLng(pc.GetAttribute("c2")) > CLng(pc.GetAttribute("c1")) Then
+                CLng(IIf(pc.HasAttribute("c2"), pc.GetAttribute("c2"), pc.GetAttribute("c1"))) > CLng(pc.GetAttribute("c1")) Then
                 rcFc = pc.ParentNode.ParentNode.SelectSingleNode("pas/pa[@i='" & pa.GetAttribute("i") & "']")
                 '遍历区间内的每个单元, pc是区间, rcFc是目的公式
                 With pc
                     r1 = CInt(.GetAttribute("r1"))
                     c1 = CInt(.GetAttribute("c1"))
-                    r2 = CInt(IIf(.HasAttribute("r2") = True, .GetAttribute("r2"), 0))
-                    c2 = CInt(.GetAttribute("c2"))
+                    r2 = CInt(IIf(.HasAttribute("r2") = True, .GetAttribute("r2"), .GetAttribute("r1")))
+                    c2 = CInt(IIf(.HasAttribute("c2") = True, .GetAttribute("c2"), .GetAttribute("c1")))
                 End With
                 sSheet = pa.GetAttribute("sh")
 
@@ -318,8 +318,8 @@ Partial Public Class BaseBook
                 With pa
                     hm = CInt(.GetAttribute("r1"))
                     rm = CInt(.GetAttribute("c1"))
-                    lm = CInt(IIf(.HasAttribute("r2"), .GetAttribute("r2"), 0))
-                    bm = CInt(IIf(.HasAttribute("c2"), .GetAttribute("c2"), 0))
+                    lm = CInt(IIf(.HasAttribute("r2"), .GetAttribute("r2"), .GetAttribute("r1")))
+                    bm = CInt(IIf(.HasAttribute("c2"), .GetAttribute("c2"), .GetAttribute("c1")))
                     sSheet = .GetAttribute("sh")
                 End With
                 For h As Integer = hm To lm
@@ -440,8 +440,9 @@ Partial Public Class BaseBook
                 Case 3
                     c2 = CInt(f.GetAttribute("c2")) 'right:3
                 Case 4 'vh
-                    Dim vh As String = f.GetAttribute("hm") '0:左~右 1:上~下 2:四边
+                    Dim vh As String = f.GetAttribute("hm") '0:四边 1:上~下 2:左~右
                     If vh = "0" Then
+                        r2 = CInt(f.GetAttribute("r2"))
                         c2 = CInt(f.GetAttribute("c2"))
                     ElseIf vh = "1" Then
                         r2 = CInt(f.GetAttribute("r2"))
