@@ -432,7 +432,7 @@ Partial Public Class BaseBook
                 If cNode.Attributes.GetNamedItem("r2") IsNot Nothing Then
                     r2 = CInt(cNode.GetAttribute("r2"))
                 Else
-                    r2 = r1
+                    r2 = CInt(cNode.GetAttribute("r1"))
                 End If
             End If
         End If
@@ -452,7 +452,7 @@ Partial Public Class BaseBook
                 If cNode.Attributes.GetNamedItem("c2") IsNot Nothing Then
                     c2 = CInt(cNode.GetAttribute("c2"))
                 Else
-                    c2 = c1
+                    c2 = CInt(cNode.GetAttribute("c1"))
                 End If
             End If
         End If
