@@ -24,7 +24,6 @@ Public MustInherit Class ESBasePage
     ''' </summary>
     Protected Overrides Sub InitializeCulture()
         Try
-            m_sTitle = Resources.res.S01091
             Dim lang As String = Request.UserLanguages(0)
             lang = lang.ToLower()
 
@@ -37,6 +36,7 @@ Public MustInherit Class ESBasePage
         End Try
         ' UI culture follows the culture so resource lookups use the same language.
         Thread.CurrentThread.CurrentUICulture = Thread.CurrentThread.CurrentCulture
+        m_sTitle = Resources.res.S01091
     End Sub
 
     '取得当前线程的语种
