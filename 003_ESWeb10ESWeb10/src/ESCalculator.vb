@@ -307,7 +307,7 @@ Public Class ESCalculator
                 Dim nErr2Col As Integer = -1
                 Dim nErrCol As Integer = -1
                 For i = 0 To (pcNode.GetAttribute("c1_n") - pcNode.GetAttribute("c1"))
-                    If CDbl(pcNode.GetAttribute("c1")) + i <= c And c <= CDbl(pcNode.GetAttribute("c1_n")) + i Then
+                    If CDbl(pcNode.GetAttribute("c1")) + i <= c And c <= CDbl(pcNode.GetAttribute("c2")) + i Then
                         If nErr2Col = -1 Then
                             nErr2Col = i
                         End If
@@ -499,7 +499,7 @@ Public Class ESCalculator
             End If
 
             If formulaIsMergedC Then
-                rFlagC = orr.Count - 1
+                rFlagC = CType(orr(mNewR), System.Collections.ArrayList).Count - 1
                 If cStart > rFlagC Or cEnd > rFlagC Then
                     cStart = oPc.GetAttribute("c1") : cEnd = oPc.GetAttribute("c2")
                 End If
@@ -1153,6 +1153,15 @@ Public Class ESCalculator
 
             If CLng(oRng.GetAttribute("r2")) > CLng(oRng.GetAttribute("r1")) Or CLng(oRng.GetAttribute("c2")) > CLng(oRng.GetAttribute("c1")) Then
                 rSh = oRng.GetAttribute("sh")
+                Dim minR As Integer, maxR As Integer, minC As Integer, maxC As Integer
+                getResultRng(oPc, oRng, r, c, minR, minC, maxR, maxC)
+
+                For rR As Integer = minR To maxR
+                    For rC As Integer = minC To maxC
+                        Dim strKey As String = PubWeb.joinId(rSh, rR, rC)
+                        If Not hResult.ContainsKey(strKey) Then hResult.Add(strKey, oDv)
+                    Next
+                Next
             Else
                 Dim strKey As String = PubWeb.joinId(CInt(oRng.GetAttribute("sh")), CLng(oRng.GetAttribute("r1")), CLng(oRng.GetAttribute("c1")))
                 If Not hResult.ContainsKey(strKey) Then hResult.Add(strKey, oDv)
