@@ -166,16 +166,21 @@ Public Class ESImgCode
             g.Clear(System.Drawing.Color.White)                    '背景
 
             Dim ResultFont As New System.Drawing.Font(msFont, miFontSize)
-            Dim Rect As New System.Drawing.Rectangle(0, 0, bm.Width, bm.Width)
+            Dim Rect As New System.Drawing.Rectangle(0, 0, bm.Width, bm.Height)
             '图形混色
             Dim LGB As New System.Drawing.Drawing2D.LinearGradientBrush(Rect, System.Drawing.Color.Blue, System.Drawing.Color.Purple, 1.2F, True)
 
             g.DrawString(msCode, ResultFont, LGB, 2, 2)          '绘制过程
+            LGB.Dispose()
+            ResultFont.Dispose()
 
-            g.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.SaddleBrown), 0, 0, bm.Width - 1, bm.Height - 1)      '绘制边框
+            Dim BorderPen As New System.Drawing.Pen(System.Drawing.Color.SaddleBrown)
+            g.DrawRectangle(BorderPen, 0, 0, bm.Width - 1, bm.Height - 1)      '绘制边框
+            BorderPen.Dispose()
 
             Dim ms As New System.IO.MemoryStream()
             bm.Save(ms, System.Drawing.Imaging.ImageFormat.Gif)
+            ms.Position = 0
 
             Dim btImg As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
             ms = Nothing
