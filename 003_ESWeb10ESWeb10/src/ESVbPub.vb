@@ -452,11 +452,13 @@ Public Class ESVbPub
         Else
             fs = f.FldStdList.FindByName(stdNameOrId, stdType)
         End If
-        ' Copies unconditionally, including ListGrpSpec.
-        f.stdType = fs.stdType : f.stdName = fs.stdName : f.stdFilter = fs.stdFilter : f.stdFilterSpec = fs.stdFilterSpec
-        f.StdMia = fs.StdMia : f.ListGrpSpec = fs.ListGrpSpec
-        f.treeSeparateFill = fs.treeSeparateFill : f.multiSelList = fs.multiSelList
-        f.ListFill = fs.ListFill
+        ' Copies only a found standard, including ListGrpSpec.
+        If fs.stdId <> 0 Then
+            f.stdType = fs.stdType : f.stdName = fs.stdName : f.stdFilter = fs.stdFilter : f.stdFilterSpec = fs.stdFilterSpec
+            f.StdMia = fs.StdMia : f.ListGrpSpec = fs.ListGrpSpec
+            f.treeSeparateFill = fs.treeSeparateFill : f.multiSelList = fs.multiSelList
+            f.ListFill = fs.ListFill
+        End If
     End Sub
 
     Public Shared Sub SetFldStdInfoOnDynamic(ByVal f As xlField, ByVal stdNameOrId As String, ByVal stdType As ESCore11.CESEnum_StdType)
