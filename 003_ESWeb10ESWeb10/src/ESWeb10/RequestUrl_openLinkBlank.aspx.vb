@@ -18,6 +18,11 @@ Namespace Global.ESWeb10
                 End If
 
                 url = url.Replace("|", "&")
+                ' Only a link that openLink hands over by Server.Transfer is followed; a request
+                ' straight to this page is redirected nowhere.
+                If Context.Handler Is Me Then
+                    GoTo JumpToEnd
+                End If
                 Response.Redirect(url)
 
             End If
