@@ -42,7 +42,7 @@ Public Class ExcelView
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Overloads Shared Function GetCellHeightHasRowspan(ByVal r1 As Integer, ByVal r2 As Integer, ByVal rowsHidden As Hashtable, ByVal rowsNotstd As Hashtable, ByVal stdHeight As Double)
-		Dim iHeight As Integer = 0
+		Dim iHeight As Double = 0
 		For i As Integer = r1 To r2
 			iHeight += GetRowHeight(i, rowsHidden, rowsNotstd, stdHeight)
 		Next
