@@ -69,7 +69,7 @@ Partial Class FileUpload
         Dim sFileName As String = ""
         Dim sDisplay As String = msUrl
 
-        upload_notifier += "feedback("""", """ & sRandomFileName & """, """ & msOpType & """, """ & sDisplay & """);"
+        upload_notifier += "feedback("""", """ & HttpUtility.JavaScriptStringEncode(sRandomFileName) & """, """ & msOpType & """, """ & HttpUtility.JavaScriptStringEncode(sDisplay) & """);"
         upload_notifier += "</script>"
 
 		Page.ClientScript.RegisterStartupScript(Me.GetType(), "upload_notifier", upload_notifier)
@@ -131,17 +131,17 @@ Partial Class FileUpload
 
                 sNewFileName = sRandomFileName & "_" & sDisplay
                 sFileName = Server.MapPath("..") & "\chart\" & sNewFileName
-                If isInChartFolder(sFileName) Then
+                If isInChartFolder(sFileName) AndAlso Not isServerScriptFile(sDisplay) Then
                     File1.PostedFile.SaveAs(sFileName)
                 End If
-                If isInChartFolder(sFileName) AndAlso File.Exists(sFileName) Then
+                If isInChartFolder(sFileName) AndAlso Not isServerScriptFile(sDisplay) AndAlso File.Exists(sFileName) Then
                     If ConfigurationManager.AppSettings("LinkURLEncode") Is Nothing OrElse _
                     ConfigurationManager.AppSettings("LinkURLEncode") = "1" Then
-                        upload_notifier += "feedback("""", """ & Server.UrlPathEncode(sNewFileName) & """, """ & msOpType & ""","""
-                        upload_notifier += sDisplay & """);"
+                        upload_notifier += "feedback("""", """ & HttpUtility.JavaScriptStringEncode(Server.UrlPathEncode(sNewFileName)) & """, """ & msOpType & ""","""
+                        upload_notifier += HttpUtility.JavaScriptStringEncode(sDisplay) & """);"
                     Else
-                        upload_notifier += "feedback("""", """ & sNewFileName & """, """ & msOpType & ""","""
-                        upload_notifier += sDisplay & """);"
+                        upload_notifier += "feedback("""", """ & HttpUtility.JavaScriptStringEncode(sNewFileName) & """, """ & msOpType & ""","""
+                        upload_notifier += HttpUtility.JavaScriptStringEncode(sDisplay) & """);"
                     End If
                 Else
                     upload_notifier += "feedback(""" & mRm.GetString("S00270") & """);"
@@ -221,6 +221,12 @@ Partial Class FileUpload
         Dim sBase As String = Path.GetFullPath(Server.MapPath("..") & "\chart\")
         Dim sFull As String = Path.GetFullPath(sPath)
         Return sFull.Length > sBase.Length AndAlso sFull.StartsWith(sBase, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    Private Function isServerScriptFile(ByVal sName As String) As Boolean
+        Dim sExt As String = Path.GetExtension(sName.TrimEnd("."c, " "c)).TrimStart("."c).ToLowerInvariant()
+        Dim arrExt() As String = {"asp", "aspx", "ascx", "ashx", "asmx", "asa", "asax", "axd", "cer", "cdx", "cshtml", "vbhtml", "svc", "soap", "rem", "master", "shtml", "shtm", "stm", "php", "jsp"}
+        Return Array.IndexOf(arrExt, sExt) >= 0
     End Function
 
 End Class
