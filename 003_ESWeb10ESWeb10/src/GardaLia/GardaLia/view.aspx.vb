@@ -278,6 +278,7 @@ errproc:			'没检索到记录
 
                 .DataSource = dv
                 .PageSize = iPageSize
+                RemoveHandler .ItemDataBound, AddressOf grid_itemDataBound
                 AddHandler .ItemDataBound, AddressOf grid_itemDataBound
                 .DataBind()
                 If thisstyle.setHWeight = "1" Then
