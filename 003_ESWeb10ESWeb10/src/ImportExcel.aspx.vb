@@ -100,9 +100,9 @@ Public Class ImportExcel
             sUser = thisConn.m_login.userName
         End If
         If Request.ServerVariables("SERVER_PORT") = "80" Then
-            sServer = "HTTP://" & Request.ServerVariables("SERVER_NAME") & Request.ServerVariables("URL")
+            sServer = Request.Url.Scheme & "://" & Request.ServerVariables("SERVER_NAME") & Request.ServerVariables("URL")
         Else
-            sServer = "HTTP://" & Request.ServerVariables("SERVER_NAME") & ":" & Request.ServerVariables("SERVER_PORT") & Request.ServerVariables("URL")
+            sServer = Request.Url.Scheme & "://" & Request.ServerVariables("SERVER_NAME") & ":" & Request.ServerVariables("SERVER_PORT") & Request.ServerVariables("URL")
         End If
         ' The chart folder URL is the lower-cased page URL with "requesturl/importexcel.aspx"
         ' replaced by "chart/".
@@ -123,7 +123,9 @@ Public Class ImportExcel
                     ' Dir gives the first file in the chart folder with that base name and any
                     ' extension. Names are joined with "|".
                     sFile = Dir(sPath & sM & ".*")
-                    sFileNames = sFileNames & IIf(sFileNames = "", sFile, "|" & sFile)
+                    If Not sFile = "" Then
+                        sFileNames = sFileNames & IIf(sFileNames = "", sFile, "|" & sFile)
+                    End If
                 End If
 
             Next
@@ -135,7 +137,7 @@ Public Class ImportExcel
         dicInfo.Add("isOk", True)
         dicInfo.Add("tpspec", sSpec)
         dicInfo.Add("rcspec", rcSpec)
-        dicInfo.Add("tpspecold", sSpec)
+        dicInfo.Add("tpspecold", tpSpecOld)
         dicInfo.Add("sName", sMap)
         dicInfo.Add("sDate", sDate)
         ' sFilter is left out when there is no filler name.
