@@ -235,6 +235,7 @@ Partial Public Class Main1
 
         If incr = 1 Then
             Dim node As XmlElement = moBaseBook.moTsNode.SelectSingleNode("t/f[@sh='" & txtCurSheet.Value + 1 & "' and @r1<=" & CLng(hidCurR.Value) & " and " & CLng(hidCurR.Value) & "<=@r2 and @c1<=" & CLng(hidCurC.Value) & " and " & CLng(hidCurC.Value) & "<=@c2 ]")
+            If node Is Nothing Then Exit Sub
             Dim gridNode As XmlElement = node.ParentNode
             If insertAt Is Nothing OrElse insertAt.Length = 0 Then
                 insertAt = "r"
@@ -403,11 +404,11 @@ Partial Public Class Main1
 
         Dim attrColl As Web.UI.AttributeCollection
         attrColl = CType(FindControl("Form1"), HtmlForm).Attributes
-        attrColl.Add("oncontextmenu", "function(e){e.preventDefault();}")
-        attrColl.Add("onselectstart", "function(e){toolbar1.items.get(""tbtn_print"").focus();e.preventDefault();}")
-        attrColl.Add("oncopy", "function(e){e.preventDefault();}")
-        attrColl.Add("oncut", "function(e){e.preventDefault();}")
-        attrColl.Add("onkeydown", "function(e){toolbar1.items.get(""tbtn_print"").focus();e.preventDefault();}")
+        attrColl.Add("oncontextmenu", "event.preventDefault();")
+        attrColl.Add("onselectstart", "event.preventDefault();toolbar1.items.get(""tbtn_print"").focus();")
+        attrColl.Add("oncopy", "event.preventDefault();")
+        attrColl.Add("oncut", "event.preventDefault();")
+        attrColl.Add("onkeydown", "event.preventDefault();toolbar1.items.get(""tbtn_print"").focus();")
         attrColl = Nothing
 
         Dim s As String = ""
@@ -456,15 +457,17 @@ Partial Public Class Main1
         If Not IO.File.Exists(fName) Then
             Dim bWaiting As Boolean = False
             '为避免用户同时打开仿真表生成css文件冲突，设置Application变量控制
-            While CType(Application("WritingCssFiles"), Hashtable).ContainsKey(fName) = True '已有其它session在创建此css文件.
+            Application.Lock()
+            If CType(Application("WritingCssFiles"), Hashtable).ContainsKey(fName) = True Then
+                bWaiting = True
+            Else
+                CType(Application("WritingCssFiles"), Hashtable).Add(fName, Now)
+            End If
+            Application.UnLock()
+            While bWaiting AndAlso CType(Application("WritingCssFiles"), Hashtable).ContainsKey(fName) = True '已有其它session在创建此css文件.
                 System.Threading.Thread.Sleep(1000)
                 bWaiting = True
             End While
-            If Not bWaiting Then
-                Application.Lock()
-                CType(Application("WritingCssFiles"), Hashtable).Add(fName, Now)
-                Application.UnLock()
-            End If
             If bWaiting Then Return True
         Else
             Return True
@@ -473,6 +476,7 @@ Partial Public Class Main1
 
         Dim sWriter As IO.StreamWriter = IO.File.CreateText(fName)
         Dim s As New System.Text.StringBuilder
+        Dim bDone As Boolean = False
 
         Try
             Dim bookNode As XmlElement
@@ -557,12 +561,14 @@ Partial Public Class Main1
                 Next
             End If
 
+            bDone = True
         Catch ex As Exception
 
         Finally
             sWriter.Flush()
             sWriter.Close()
             sWriter = Nothing
+            If Not bDone Then IO.File.Delete(fName)
             Application.Lock()
             CType(Application("WritingCssFiles"), Hashtable).Remove(fName)
             Application.UnLock()
@@ -1333,6 +1339,7 @@ Partial Public Class Main1
                 If Not oImage Is Nothing Then
                     resolution_x = oImage.HorizontalResolution
                     resolution_y = oImage.VerticalResolution
+                    oImage.Dispose()
                 Else
                     resolution_x = 96
                     resolution_y = 96
