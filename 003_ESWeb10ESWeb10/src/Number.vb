@@ -31,11 +31,12 @@ Public Class Number
     If Not IsNumeric(m_V) Then
       Exit Sub
     End If
-    parts2 = Regex.Match(sNfl, "^([^;]+);")
+    parts2 = Regex.Match(sNfl, "^([^;]+);$")
     If parts2.Success Then
       sNfl = parts2.Groups(1).ToString
     End If
     sNfl = Regex.Replace(sNfl, "(_.?)|(\**)", "")
+    sNfl = Regex.Replace(sNfl, "\[[^\]$][^\]]*\]", "") ' 去掉颜色及条件代码, 如 [Red]
     sNfl = Regex.Replace(sNfl, "^\s+|\s+$", "")
 
     aryNfl = sNfl.Split(";")
@@ -44,12 +45,14 @@ Public Class Number
       Exit Sub
     ElseIf aryNfl.Length = 2 Then
       If CType(m_V, Double) < 0 Then
+        m_V = Math.Abs(CType(m_V, Double)).ToString() ' 负数格式显示绝对值
         Me.numberFormat(aryNfl(1)) ' 负数格式
       Else
         Me.numberFormat(aryNfl(0)) ' 正数和0格式
       End If
-    ElseIf aryNfl.Length = 3 Then
+    ElseIf aryNfl.Length >= 3 Then
       If CType(m_V, Double) < 0 Then
+        m_V = Math.Abs(CType(m_V, Double)).ToString() ' 负数格式显示绝对值
         Me.numberFormat(aryNfl(1)) ' 负数格式
       ElseIf CType(m_V, Double) = 0 Then
         Me.numberFormat(aryNfl(2)) ' 零值格式
@@ -134,7 +137,7 @@ Public Class Number
       sci = toScientific(injectVal, ldigits, rdigits, scidigits, showsign)
       arrFmt = New String() {sci.l, sci.r}
     Else
-      rounded = Math.Round(CType(injectVal, Double), rdigits) '四舍五入到某位小数数
+      rounded = Math.Round(CType(injectVal, Double), rdigits, MidpointRounding.AwayFromZero) '四舍五入到某位小数数
       arrOut = rounded.ToString("F" & rdigits).Split(".")
       arrOut(0) = IIf(injectVal < 0, "-", "") & IIf(injectVal < 0, arrOut(0).Substring(1), arrOut(0)).PadLeft(ldigits, "0")
       arrFmt = arrOut
@@ -239,8 +242,8 @@ Public Class Number
       .s = ""
     End With
     expoSign = ""
-    temp = Math.Abs(CType(val, Double)).ToString("F" & ldigits + rdigits + 1).trim("0") 'to fixed string
-    sciSign = Math.Round(CType(Regex.Replace(temp.Replace(".", ""), "(\d{" & ldigits + rdigits & "})(.*)", "$1.$2"), Double)).ToString("F0") '"Left part only method"四舍五入到某位数
+    temp = Math.Abs(CType(val, Double)).ToString("F" & ldigits + rdigits + 1 + fracZeros(CType(val, Double))).trim("0") 'to fixed string
+    sciSign = Math.Round(CType(Regex.Replace(temp.Replace(".", "").TrimStart("0"c), "(\d{" & ldigits + rdigits & "})(.*)", "$1.$2"), Double)).ToString("F0") '"Left part only method"四舍五入到某位数
     If sciSign.Length >= ldigits Then
       sciSign = sciSign.substring(0, CType(ldigits, Integer)) & "." & sciSign.substring(CType(ldigits, Integer))
     Else
@@ -263,6 +266,12 @@ Public Class Number
     End If
     toScientific.s = expoSign + Math.Abs(expo).ToString("F0").PadLeft(CType(scidigits, Integer), "0")
     Return toScientific
+  End Function
+
+  Private Function fracZeros(ByVal v As Double) As Integer
+    v = Math.Abs(v)
+    If v = 0 OrElse v >= 1 Then Return 0
+    Return CInt(-Math.Floor(Math.Log10(v)))
   End Function
 
   Structure sci
