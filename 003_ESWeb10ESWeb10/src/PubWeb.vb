@@ -546,7 +546,7 @@ L1:
         cti_server = oXmlNode.Attributes("cti_server").Value
         cti_port = oXmlNode.Attributes("cti_port").Value
 
-        oXmlNode = oXmlNode.SelectSingleNode("app[@appName ='" & appName & "' or @DBName ='" & DBName & "']")
+        oXmlNode = oXmlNode.SelectSingleNode("app[@appName =" & XPathLiteral(appName) & " or @DBName =" & XPathLiteral(DBName) & "]")
         If oXmlNode Is Nothing Then
             Exit Sub
         End If
@@ -556,9 +556,9 @@ L1:
         oXmlNodeList = oXmlNode.SelectNodes("cti_rts/cti_rt")
         If oXmlNodeList Is Nothing Then Exit Sub
         For Each oXmlNode In oXmlNodeList
-            cti_rts = cti_rts & oXmlNode.GetAttribute("rtNo") & ","
             oXmlSubNodeList = oXmlNode.SelectNodes("cti_rtfs/cti_rtf")
-            If Not oXmlSubNodeList Is Nothing Then
+            If Not oXmlSubNodeList Is Nothing AndAlso oXmlSubNodeList.Count >= 2 Then
+                cti_rts = cti_rts & oXmlNode.GetAttribute("rtNo") & ","
                 cti_rtfs = cti_rtfs & oXmlSubNodeList(0).Attributes("txt").Value
                 cti_rtfs = cti_rtfs & "|" & oXmlSubNodeList(0).Attributes("sh").Value
                 cti_rtfs = cti_rtfs & "|" & oXmlSubNodeList(1).Attributes("txt").Value
@@ -567,4 +567,9 @@ L1:
             End If
         Next
     End Sub
+    Private Function XPathLiteral(ByVal s As String) As String
+        If InStr(s, "'") = 0 Then Return "'" & s & "'"
+        If InStr(s, """") = 0 Then Return """" & s & """"
+        Return "concat('" & Replace(s, "'", "',""'"",'") & "')"
+    End Function
 End Module
