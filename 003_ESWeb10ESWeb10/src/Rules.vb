@@ -131,7 +131,7 @@ Partial Public Class Rules
 
                     '这种类列表，可以采取DelRow的处理方式来清空已有的填充数据；
                     lRecNum = oDestTab.RecNum
-                    If startR < lRecNum Then
+                    If startR <= lRecNum Then
                         ' Example: startR = 3 and lRecNum = 8 in a list whose first field starts
                         ' at row 10 delete 8 - 3 + 1 = 6 rows, from row 3 + 10 + 1 = 14 on. A
                         ' crosstab uses the first field's c1 and deletes columns instead.
@@ -540,7 +540,7 @@ Partial Public Class Rules
 
             pms = param(i).Split(New Char() {":"c})
             shIndex = CInt(pms(0)) : Rn = pms(1) : Cn = pms(2)
-            If j > 0 Then str = str & ","
+            If i > 0 Then str = str & ","
             If Rn = "n" Or Cn = "n" Then    '需要循环的行列号名称为n
                 '单个格的特殊情况：如果某格子的行或列号为n，就去该格子赋值
 
@@ -587,7 +587,7 @@ Partial Public Class Rules
         ' sheetNo counts from 1.
         sheetArr = arrV(sheetNo - 1)
         addedStr = ""
-        addedStr = addedStr.PadLeft(sheetArr(0).Count, ",")
+        addedStr = addedStr.PadLeft(sheetArr(0).Count - 1, ",")
         Dim flds As Xml.XmlNodeList, fldX As Xml.XmlElement
         ' insertAt is compared case-insensitively; any value other than "r" inserts columns.
         If insertAt.ToLower = "r" Then
@@ -600,7 +600,7 @@ Partial Public Class Rules
             Next i
         Else
 
-            addedStr = addedStr.PadLeft(insertNum, ",")
+            addedStr = "".PadLeft(insertNum - 1, ",")
             For Each curArr In sheetArr
                 Call curArr.InsertRange(baseRC, Split(addedStr, ","))
             Next
