@@ -135,7 +135,7 @@ Public Class ShowRt
                 ' Folders are matched by text at each level, so templates sharing a category
                 ' prefix share folders; e.g. "Sales,Monthly" and "Sales,Yearly" give one Sales
                 ' folder with two subfolders.
-                oDirMenu = oMenuRoot.SelectSingleNode("menu[@text='" & sDir & "']")
+                oDirMenu = oMenuRoot.SelectSingleNode("menu[@text=" & XPathLiteral(sDir) & "]")
                 If oDirMenu Is Nothing Then
                     oDirMenu = oXml.CreateElement("menu")
                     oMenuRoot.AppendChild(oDirMenu)
@@ -143,7 +143,7 @@ Public Class ShowRt
                 End If
                 oMenu = oDirMenu
             Else
-                oDirMenu = oMenu.SelectSingleNode("menu[@text='" & sDir & "']")
+                oDirMenu = oMenu.SelectSingleNode("menu[@text=" & XPathLiteral(sDir) & "]")
                 If oDirMenu Is Nothing Then
                     oDirMenu = oXml.CreateElement("menu")
                     oMenu.AppendChild(oDirMenu)
@@ -224,6 +224,11 @@ Public Class ShowRt
             End If
         Next
     End Sub
+    Private Function XPathLiteral(ByVal s As String) As String
+        If Not s.Contains("'") Then Return "'" & s & "'"
+        If Not s.Contains("""") Then Return """" & s & """"
+        Return "concat('" & s.Replace("'", "',""'"",'") & "')"
+    End Function
     Public Sub doCancel()
         errWindow.innerScript(CType(Me, Page), "doCancel();", "JavaScript", "doCancel", False, 1)
         Exit Sub
