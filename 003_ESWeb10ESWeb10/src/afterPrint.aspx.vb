@@ -35,7 +35,7 @@ Public Class afterPrint
                     '-----
 
                     If repCase1.setPrintTime(rcId) = False Then
-
+                        mbHasError = True
                     End If
                     '--------
 
