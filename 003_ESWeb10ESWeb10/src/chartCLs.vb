@@ -119,6 +119,7 @@ Partial Public Class chartCLs
         Dim myArrCatagory As ArrayList
         Dim ChartSpace0 As OWC.ChartSpace
         ChartSpace0 = New OWC.ChartSpaceClass
+        Try
         Dim ch As OWC.WCWebChart
         Dim myAxis As OWC.WCAxis
         Dim objChart As OWC.WCChart
@@ -350,6 +351,9 @@ Partial Public Class chartCLs
 
 
         Return True
+        Finally
+            PubWeb.ReleaseComObject(ChartSpace0)
+        End Try
     End Function
 
     ''' <summary>
@@ -394,7 +398,7 @@ Partial Public Class chartCLs
                         ' is dropped along with that category, keeping later pairs aligned.
                         ' Categories A, 0, C with values 5, "", 7 become A, C and 5, 7.
                         If (myV = "" OrElse myV = "0") AndAlso arrCatagory.Count > arrValues.Count Then
-                            If arrCatagory(arrValues.Count) = "" _
+                            If Trim(CStr(arrCatagory(arrValues.Count))) = "" _
                             OrElse arrCatagory(arrValues.Count) = "0" Then
                                 ifValueCell = False
                                 arrCatagory.RemoveAt(arrValues.Count)
