@@ -140,8 +140,10 @@ Partial Public Class Appfunc_dataQuery
     End Sub
 
     Protected Sub Page_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        dbGrid0.DataSource.clear()
-        dbGrid0.DataSource.dispose()
+        If Not dbGrid0.DataSource Is Nothing Then
+            dbGrid0.DataSource.clear()
+            dbGrid0.DataSource.dispose()
+        End If
         dbGrid0.Dispose()
     End Sub
 
@@ -317,7 +319,7 @@ Partial Public Class Appfunc_dataQuery
         End If
         If panelMain.Controls.Count > 0 Then panelMain.Controls.Clear() '每次更新后都要执行这个，因为新加入的grid的serverid与上一次的id相同，所以必须将上一次生成的grid删除才行
 
-        If m_oTabs.Count() <= 1 Then Exit Sub
+        If m_oTabs.Count() <= 1 Then GoTo NAV
         For i = 2 To m_oTabs.Count()
             oTmpTab = m_oTabs.Item(i)
             ' The detail tables follow the selected master row. showGrid selects row 0 when no
@@ -711,11 +713,13 @@ No_Records:
             errWindow.errDebug(Me, Tab.errNumber + 2147221504, Tab.errDescription, True)
             dbGrid0.Visible = False
             If panelMain.Controls.Count > 0 Then panelMain.Controls.Clear()
+            PubWeb.ReleaseComObject(rs)
             Exit Sub
         End If
         ' Without rows, the label added above is removed, so an empty detail table shows no title.
         If rs.EOF = True OrElse rs.BOF = True Then
             panelMain.Controls.Remove(lbl)
+            PubWeb.ReleaseComObject(rs)
             Exit Sub
         End If
 
@@ -756,7 +760,10 @@ No_Records:
         dview = New DataView(dt)
         dview.Sort = ViewState("sortdbGrid" & Tab.Id)
 
-        If dview.Count = 0 Then Exit Sub
+        If dview.Count = 0 Then
+            PubWeb.ReleaseComObject(rs)
+            Exit Sub
+        End If
 
         Try
             With dbGrid
@@ -792,6 +799,7 @@ No_Records:
         If sFld.Length > 0 Then
             ESVbPub.setGridHiddenCols(dbGrid, sFld, 0, False)
         End If
+        PubWeb.ReleaseComObject(rs)
     End Sub
 
     '选择数据行：状态设定
@@ -873,6 +881,7 @@ No_Records:
         If Not objCase.checkState(sRcId, Nothing, Nothing, Nothing, bEdit, sRepName, sDesc, thisConn.m_state.userId, isEditByLocker) Then
             '注意，这里权限判断时不要考虑是否锁定，删除时才不管是不是被锁定了
             errWindow.errDebug(Me, objCase.errNumber + 2147221504, objCase.errDescription, True)
+            PubWeb.ReleaseComObject(objCase)
             Exit Function
         End If
         PubWeb.ReleaseComObject(objCase)
@@ -1072,13 +1081,15 @@ No_Records:
                     End If
                 End If
             End If
-            For i = miFixCol To e.Item.Cells.Count - 1
+            Dim iFixCol As Long = miFixCol
+            If TryCast(sender, DataGrid).ID.ToLower <> "dbgrid0" Then iFixCol = 0
+            For i = iFixCol To e.Item.Cells.Count - 1
                 ' Starts past the first data cell and skips the rcId cell. A DateTime value at
                 ' midnight is shown as a short date; other values longer than mIMaxLen are cut.
-                If e.Item.Cells(i).Visible = True And i > miFixCol And i <> thisColIndex.rcId + miFixCol Then
+                If e.Item.Cells(i).Visible = True And i > iFixCol And i <> thisColIndex.rcId + iFixCol Then
                     sField = (e.Item.Cells(i).Text).Trim
                     If Not sField = "" Then
-                        If IsDate(sField) And e.Item.DataItem(CInt(i - miFixCol)).GetType().ToString.ToLower = "system.datetime" Then
+                        If IsDate(sField) And e.Item.DataItem(CInt(i - iFixCol)).GetType().ToString.ToLower = "system.datetime" Then
                             If Hour(sField) = 0 And Minute(sField) = 0 And Second(sField) = 0 Then
                                 e.Item.Cells(i).Text = CDate(sField).ToShortDateString
                             End If
@@ -1126,7 +1137,7 @@ No_Records:
         oCase.connect(thisConn.m_state)
         ' "lock" and "open" both call openLock(rcId, -1); the command name only changes the log
         ' text.
-        If Not oCase.openLock(rcId, -1) Then errWindow.errDebug(Me, oCase.errNumber + 2147221504, oCase.errDescription, True) : Exit Sub
+        If Not oCase.openLock(rcId, -1) Then errWindow.errDebug(Me, oCase.errNumber + 2147221504, oCase.errDescription, True) : PubWeb.ReleaseComObject(oCase) : Exit Sub
         PubWeb.ReleaseComObject(oCase)
 
         setdbgrid(Session("repref"))
@@ -1157,6 +1168,7 @@ No_Records:
                     sSrvUrl = "本工作项目下一步已处理，不能撤回。"
                     If oESM.errNumber <> 0 Then sSrvUrl = oESM.errDescription
                     errWindow.errDebug(Me, oESM.errNumber + 2147221504, sSrvUrl, True)
+                    PubWeb.ReleaseComObject(oESM)
                     Exit Sub
                 End If
                 If e.CommandName = "redo" Then
@@ -1170,6 +1182,7 @@ No_Records:
             Case "delProc"
                 If Not oESM.DeleteProc(wiId, Nothing, Nothing) Then
                     errWindow.errDebug(Me, oESM.errNumber + 2147221504, oESM.errDescription, True)
+                    PubWeb.ReleaseComObject(oESM)
                     Exit Sub
                 End If
                 setdbgrid(Session("repref"))
