@@ -71,11 +71,12 @@ Public Class getExportViewUrl
         sFilePath = Server.MapPath("../chart") & "\"
         sFilePath = sFilePath & oldDate & ".txt"
 
-        If Request.ServerVariables("SERVER_PORT") = "80" Then
-            sServer = "HTTP://" & Request.ServerVariables("SERVER_NAME") & Request.ServerVariables("URL")
+        Dim sScheme As String = If(Request.IsSecureConnection, "HTTPS://", "HTTP://")
+        If (Not Request.IsSecureConnection AndAlso Request.ServerVariables("SERVER_PORT") = "80") OrElse (Request.IsSecureConnection AndAlso Request.ServerVariables("SERVER_PORT") = "443") Then
+            sServer = sScheme & Request.ServerVariables("SERVER_NAME") & Request.ServerVariables("URL")
         Else
-            ' The port is left out of the link only for port 80.
-            sServer = "HTTP://" & Request.ServerVariables("SERVER_NAME") & ":" & Request.ServerVariables("SERVER_PORT") & Request.ServerVariables("URL")
+            ' The port is left out of the link only for the scheme's default port (80 or 443).
+            sServer = sScheme & Request.ServerVariables("SERVER_NAME") & ":" & Request.ServerVariables("SERVER_PORT") & Request.ServerVariables("URL")
         End If
 
         bIsExportAll = CBool(Request.QueryString("exportAll").ToString)
@@ -88,7 +89,16 @@ Public Class getExportViewUrl
             ' Subtracting &H80040000 gives the component's own error code, e.g. &H80040005 gives
             ' 5.
             errWindow.errDebug(Me, esQry.errNumber - &H80040000, esQry.errDescription, True)
+            odic.Add("isOk", False)
+            odic.Add("errNum", esQry.errNumber - &H80040000)
+            odic.Add("errMsg", esQry.errDescription)
             esQry = Nothing
+            soutToJson = publicCls.toJson(odic, False)
+            Response.AppendHeader("xh-id", inc.mainfunc.getXHID(Request.Headers))
+            Response.Write(soutToJson)
+            Response.Flush()
+            Response.End()
+            Response.Close()
             Exit Sub
         End If
 
