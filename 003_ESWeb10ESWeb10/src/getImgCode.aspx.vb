@@ -27,7 +27,7 @@ Public Class getImgCode
             subExitPage(False, 484, mRm.GetString("S00484"))
         End If
 
-        If (Request.QueryString("sType") = SendOprType.GetVerity) Then
+        If IsNumeric(Request.QueryString("sType")) AndAlso (Request.QueryString("sType") = SendOprType.GetVerity) Then
             ' sSendVfCode is only required when verifying.
             If (Request.QueryString("sSendVfCode") = vbNullString OrElse Request.QueryString("sSendVfCode") = "") Then
                 subExitPage(False, 479, mRm.GetString("S00479"))
@@ -116,7 +116,7 @@ Public Class getImgCode
                     Dim oImg As System.Drawing.Image
                     Dim GIFName As String
                     Dim VFCode As String
-                    GIFName = DateTime.Now.ToString("yyMMddThhmmssTZD")
+                    GIFName = Guid.NewGuid().ToString("N")
                     VFCode = ESImgCode.Code
                     Session("ImgCode") = ESImgCode.Code
                     oImg = ESImgCode.Img
@@ -143,6 +143,8 @@ Public Class getImgCode
                     clImgCode = Nothing
                     subExitPage(False, -2, soutString)
                 End If
+            Catch ex As System.Threading.ThreadAbortException
+                Throw
             Catch ex As Exception
 
                 clImgCode = Nothing
