@@ -19,7 +19,7 @@ Public Class getTreeProp
         If Session("conn") Is Nothing Then Call errWindow.ResponseErr(Me, -120, mRm.GetString("S00272"))
 
         ' An empty tid becomes 0. A non-numeric tid makes CInt throw.
-        miTid = If(Request("tid").Trim() = "", 0, CInt(Request("tid").Trim()))
+        miTid = If(If(Request("tid"), "").Trim() = "", 0, CInt(Request("tid").Trim()))
 
         oMenus = New ESCore11.ESMenu
         oMenus.conn(thisConn.m_state)
