@@ -110,6 +110,13 @@ Partial Class left_begin1
         Next
     End Function
 
+    Private Function XPathLiteral(ByVal value As String) As String
+        If value Is Nothing OrElse value.IndexOf("'") < 0 Then
+            Return "'" & value & "'"
+        End If
+        Return "concat('" & value.Replace("'", "', ""'"", '") & "')"
+    End Function
+
     Private Function GetParas(ByVal sPath As String, ByVal sPara As String) As String
         Dim sParas() As String
         Dim sParasTmp() As String
@@ -123,7 +130,7 @@ Partial Class left_begin1
                 sParasTmp = Split(sParas(i), "|")
                 If sParasTmp(1) = mRm.GetString("S00630") Then
                     sParasTmp(1) = thisConn.UserLoginName
-                ElseIf sParasTmp(1) = 1.0 Then
+                ElseIf IsNumeric(sParasTmp(1)) AndAlso sParasTmp(1) = 1.0 Then
                     sParasTmp(1) = thisConn.UserLoginName
                 End If
                 sPara_tmp = sParasTmp(0) & "=" & sParasTmp(1)
@@ -167,7 +174,7 @@ Partial Class left_begin1
         Dim oPNode As System.Xml.XmlElement
         Dim oNode As System.Xml.XmlElement
         '查找路径
-        oPNode = oMenuRoot.SelectSingleNode("descendant::menu[@path='" & sFullDirectory & "']")
+        oPNode = oMenuRoot.SelectSingleNode("descendant::menu[@path=" & XPathLiteral(sFullDirectory) & "]")
         '没有此路径
         If oPNode Is Nothing Then
             '第一层
@@ -184,7 +191,7 @@ Partial Class left_begin1
                     Dim newArr(i) As String
                     Array.Copy(sFullDirectoryArr, 0, newArr, 0, i + 1)
                     sFullDirectory = Join(newArr, ",")
-                    oNode = CType(oPNode.SelectSingleNode("menu[@path='" & sFullDirectory & "']"), XmlElement)
+                    oNode = CType(oPNode.SelectSingleNode("menu[@path=" & XPathLiteral(sFullDirectory) & "]"), XmlElement)
                     If oNode Is Nothing Then
                         oNode = NewNode(oPNode, sNode2, , , sFullDirectory)
                     End If
@@ -261,7 +268,7 @@ Partial Class left_begin1
                         bIsNewWindow = url.Split(","c)(1) = "1"
                         If bIsNewWindow Then
                             oNode.Target = "_blank"
-                            url = url.Split(","c)(2)
+                            url = url.Split(New Char() {","c}, 3)(2)
                         End If
                     End If
                 End If
@@ -344,9 +351,11 @@ Partial Class left_begin1
             esMenu.conn(thisConn.m_state)
             If Not esMenu.GetWiTree(thisConn.m_state.userId, ESCore11.CESEnum_wiState.ESP_WS_ALL, Nothing, thisConn.m_login.agentId, 0, sFilter, "", 0) Then
                 errWindow.errDebug(Me, esMenu.errNumber, esMenu.errDescription, True)
+                PubWeb.ReleaseComObject(esMenu)
                 Return False
             ElseIf esMenu.errNumber <> 0 Then
                 errWindow.errDebug(Me, esMenu.errNumber, esMenu.errDescription, True)
+                PubWeb.ReleaseComObject(esMenu)
                 Return False
             Else
                 Dim i As Integer
@@ -421,6 +430,7 @@ Partial Class left_begin1
         esMenu.conn(thisConn.m_state)
         If Not esMenu.GetAll(thisConn.m_state.userId, CInt(thisConn.replacerId), False, Nothing, 0) Then
             errWindow.errDebug(Me, esMenu.errNumber, esMenu.errDescription, True)
+            PubWeb.ReleaseComObject(esMenu)
             Return False
         End If
 
@@ -549,7 +559,7 @@ Partial Class left_begin1
 
                     If bHasPermission Then
                         sAbsoluteURL = ClearSpaceChar(outerLk.url)
-                        If InStr(sAbsoluteURL.ToLower(), sAbsoluteURLSpe) = 0 Then
+                        If InStr(sAbsoluteURL.ToLower(), sAbsoluteURLSpe) = 0 AndAlso InStr(sAbsoluteURL.ToLower(), "https://") = 0 Then
                             sAbsoluteURL = sAbsoluteURLSpe & sAbsoluteURL
                         End If
 
@@ -565,11 +575,11 @@ Partial Class left_begin1
 
                 outerLk = Nothing
             Next
+            ShowTree_OuterLink = True
 
         Catch ex As Exception
             Throw New Exception(ex.ToString)
         Finally
-            ShowTree_OuterLink = True
             PubWeb.ReleaseComObject(outerLks)   'outerLk之后会释放掉
         End Try
 
