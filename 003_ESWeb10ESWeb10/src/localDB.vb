@@ -64,7 +64,7 @@ Public Class localDB
                 If t Is Nothing Then Continue For
                 If t.style = CESEnum_TabStyle.esTabStyle_Structure Then    '结构表
                     'rc.datanode.R[k] 到 result 集  '(In fact only 1 record here)
-                    If oTNode.FirstChild.ChildNodes.Count = 0 Then Exit Sub
+                    If oTNode.FirstChild.ChildNodes.Count = 0 Then Continue For
                     RcXml2LocalDB_1(conn, t, oTNode.FirstChild, kk)
                 ElseIf t.style <> CESEnum_TabStyle.esTabStyle_MX Then   '网格清单表
                     '将网格清单一次写人到临时表
