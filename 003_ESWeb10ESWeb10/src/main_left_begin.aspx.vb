@@ -95,9 +95,9 @@ Partial Public Class main_left_begin
                     "<!-- " + vbNewLine + _
                     " function initTree() { " + vbNewLine + _
                     " " + handlerObjID + ".onSelectedIndexChange = function() { " + vbNewLine + _
-            "if (event.oldTreeNodeIndex != event.newTreeNodeIndex) " + vbNewLine + _
+            "if (event.oldTreeNodeIndex != event.newTreeNodeIndex) { " + vbNewLine + _
             "this.queueEvent('onselectedindexchange', event.oldTreeNodeIndex + ',' + event.newTreeNodeIndex); " + vbNewLine + _
-            "window.setTimeout('" + thisPostBack.Replace("'", "\'") + "', 0, 'JavaScript'); " + vbNewLine + _
+            "window.setTimeout('" + thisPostBack.Replace("'", "\'") + "', 0, 'JavaScript'); } " + vbNewLine + _
             " } " + vbNewLine + " } " + vbNewLine + _
             "// --> " + vbNewLine + _
             "</script>"
@@ -145,7 +145,7 @@ Partial Public Class main_left_begin
             sval = Split(sList(i), "|")
             If sval(1) = mRm.GetString("S00630") Then
                 sval(1) = thisConn.UserLoginName
-            ElseIf CType(sval(1), Double) = 1 Then
+            ElseIf IsNumeric(sval(1)) AndAlso CType(sval(1), Double) = 1 Then
                 sval(1) = thisConn.UserLoginName
             End If
             s1 = sval(0) & "=" & sval(1)
@@ -259,7 +259,7 @@ Partial Public Class main_left_begin
                     If sUrl.Split(CType(",", Char))(0) = "EsOuterLink" And sUrl.Split(CType(",", Char)).Length >= 3 Then
                         If sUrl.Split(CType(",", Char))(1) = "1" Then
                             oToNode.Target = "_blank"
-                            sUrl = sUrl.Split(CType(",", Char))(2)
+                            sUrl = sUrl.Split(New Char() {CType(",", Char)}, 3)(2)
                         End If
                     End If
                 End If
@@ -359,10 +359,13 @@ Partial Public Class main_left_begin
 
             If Not oMenu.GetWiTree(thisConn.m_state.userId, CType(CESEnum_wiState.All, ESCore11.CESEnum_wiState), Nothing, .m_login.agentId, 0, sFilter, "") Then
                 Call errDebug(Me, oMenu.errNumber, oMenu.errDescription, True)
+                ReleaseComObject(oMenu)
+                Return False
             Else
 
                 If oMenu.errNumber <> 0 Then
                     errDebug(Me, oMenu.errNumber, oMenu.errDescription, True)
+                    ReleaseComObject(oMenu)
                     Return False
                 End If
 
@@ -455,6 +458,7 @@ Partial Public Class main_left_begin
         Dim sGrpId As String
         If Not oMenu.GetAll(thisConn.m_state.userId, thisConn.replacerId, False, Nothing, 0) Then
             Call errDebug(Me, oMenu.errNumber, oMenu.errDescription, True)
+            ReleaseComObject(oMenu)
             Return False
         End If
 
@@ -558,7 +562,7 @@ Partial Public Class main_left_begin
                 Next
                 If bHavePurview Then
                     url = ClearSpaceChar(CType(outerLinks.Item(i), ESWCom10.ESOuterLink).url)
-                    If InStr(url.ToLower, urlHead) = 0 Then
+                    If InStr(url.ToLower, urlHead) = 0 AndAlso InStr(url.ToLower, "https://") = 0 Then
                         url = urlHead & url '判断url中是否有http字符串，如不存在，则加上http://
                     End If
 
@@ -569,12 +573,12 @@ Partial Public Class main_left_begin
                     addMenu(CType(outerLinks.Item(i), ESWCom10.ESOuterLink).ClassFullName, CType(outerLinks.Item(i), ESWCom10.ESOuterLink).name, imgType.report, newUrl, "", False)
                 End If
             Next
+            ShowTree_OuterLink = True
         Catch ex As Exception
             ' The message of the new exception holds the full text of the original, including its
             ' stack trace.
             Throw New Exception(ex.ToString)
         Finally
-            ShowTree_OuterLink = True
             ReleaseComObject(outerLinks)
         End Try
     End Function
