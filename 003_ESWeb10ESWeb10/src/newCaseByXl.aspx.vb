@@ -33,12 +33,12 @@ Inherits ESBasePage
             Response.End()
             Response.Close()
         End If
-        If Request.QueryString("k").Trim = "" OrElse mhBookDatas Is Nothing OrElse (Not mhBookDatas.ContainsKey(Request.QueryString("k").Trim)) Then
+        If Request.QueryString("k") Is Nothing OrElse Request.QueryString("k").Trim = "" OrElse mhBookDatas Is Nothing OrElse (Not mhBookDatas.ContainsKey(Request.QueryString("k").Trim)) Then
         Else
             Call publicCls.checkInAtLeave(Me, Request.QueryString("k").Trim, True, False)
         End If
         Dim tmpRepRef As String
-        tmpRepRef = Request.Form("TmpID").Trim()
+        tmpRepRef = ("" & Request.Form("TmpID")).Trim()
         '创建账套
         If tmpRepRef = "" Then
             Exit Sub
