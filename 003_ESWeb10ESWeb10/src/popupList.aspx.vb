@@ -130,7 +130,8 @@ Partial Class popupList
             Try
                 moArrv = inc.mainfunc.joinClnArrvToSession(Request.QueryString("data"), Me.Page, Me.ViewState.Item("thisBookKey"), True)
             Catch ex As Exception
-
+                errWindow.errDebug(Me, -3001, ex.Message, True)
+                Exit Sub
             End Try
         End If
         If Not IsPostBack Then
@@ -229,7 +230,7 @@ Partial Class popupList
             oRltAgt = New ESCore11.ESRuleAgent
             oRltAgt.connect(thisConn.m_state, thisConn.conn)
             oRltAgt.initForApply(Me.thisBook.RtId, thisConn.m_state.userId, Me.thisBook.RcId, Me.thisBook.kk, Me.thisBook.wftName, oTabs.TabsProp, oRule)
-            If Me.msParas.Length > 0 Then getParasD()
+            If Not String.IsNullOrEmpty(Me.msParas) Then getParasD()
         End If
         Return True
     End Function
@@ -358,6 +359,7 @@ Partial Class popupList
     End Function
     Private Function getDataFilter() As String
         Dim sFilter As String
+        Me.msStdFilter = CStr(Me.ViewState("stdFilter"))
         If Me.msStdFilter = "" Then
             sFilter = Me.ViewState("filter")
         Else
@@ -539,7 +541,7 @@ Partial Class popupList
             h.Add("fmColInGrid", hListFld.Item(ubstr.ToString))
             h.Add("v", "")
             h.Add("txt", "")
-            h.Add("bt", de.GetAttribute("bt"))
+            h.Add("bt", If(de Is Nothing, "", de.GetAttribute("bt")))
             h.Add("src", "")
             h.Add("picNo", "")
             h.Add("fld", stot)
@@ -720,7 +722,7 @@ Partial Class popupList
                 For i As Integer = 0 To oRs.FieldCount - 1
                     If InStr("," & sField & ",", "," & oRs.FieldName(i) & ",") > 0 Then
                         If oRs.RowFields(j, i).ToString = "" Then
-                            sKey &= CStr(i)
+                            sKey &= "\" & CStr(i)
                         Else
                             sKey &= "\" & oRs.RowFields(j, i).ToString
                         End If
@@ -787,7 +789,7 @@ Partial Class popupList
         If Not oHash.ContainsKey(sFKey) Then
             oHash.Add(sFKey, oTF) : b2 = False
         End If
-        If b1 And b2 Then Exit Sub
+        If b1 And b2 AndAlso Not CType(oHash.Item(sKey), nodeValue).parent Is Nothing Then Exit Sub
         Dim mNode As nodeValue = oHash.Item(sKey)
         mNode.parent = sFKey
         mNode.text = sText
@@ -878,6 +880,7 @@ Partial Class popupList
                 End If
             End If
         End If
+        Me.ViewState("stdFilter") = Me.msStdFilter
         setdbgrid()
     End Sub
 
