@@ -82,6 +82,9 @@ Partial Public Class popupTree
                             ' tree parameters.
                             moArrv = ESWeb10.inc.mainfunc.joinClnArrvToSession(Request.QueryString("data"), Me.Page, ViewState.Item("thisBookKey"), True) '拼接单元格数组
                         Catch ex As Exception
+                            errWindow.errDebug(Me, -172, ex.Message, True)
+                            doCancel()
+                            Exit Sub
                         End Try
                     End If
                     msTreeName = Request.QueryString("treeName")
@@ -347,7 +350,7 @@ Partial Public Class popupTree
             Dim k As String = CStr(oRs.Fields(0)) '现在只支持整个作为key
             Dim llen As Integer = Len(k)
             Dim v As String
-            Dim fk As String
+            Dim fk As String = ""
             ' A second column, when present, is the display text. Otherwise the key is shown.
             If iFieldCount = 1 Then
                 v = k
@@ -456,7 +459,7 @@ Partial Public Class popupTree
                                     oTabs.TabsProp)
                 ' Passed parameters must be written to the local database before ApplySimple, so
                 ' the filter can refer to them.
-                If msParas.Length > 0 Then
+                If Not String.IsNullOrEmpty(msParas) Then
                     getParasD()
                 End If
 
@@ -477,6 +480,9 @@ Partial Public Class popupTree
                                        ByRef maxSelNum As Long)
         ' Fill style and count are only worked out for multi-select trees. Otherwise both stay 0.
         If oTree.multiSelect = False Then
+            Exit Sub
+        End If
+        If moTpRoot Is Nothing Then
             Exit Sub
         End If
         Dim fNode As XmlElement = moTpRoot.SelectSingleNode("ts/t/f[@i='" & msRtfId & "']")
