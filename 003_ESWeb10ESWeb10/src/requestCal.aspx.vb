@@ -90,8 +90,7 @@ Public Class RequestUrl_requestCal
                     Dim oCellNode As XmlElement
                     oCellNode = moBaseBook.moTsNode.SelectSingleNode("t/f[@sh='" & miSh & "' and @r1<=" & miR & " and @r2>=" & miR & " and @c1<=" & miC & " and @c2>=" & _
                                 miC & "]")
-                    If oCellNode Is Nothing Then Exit Try
-                    If Not oCellNode.Attributes.GetNamedItem("rules") Is Nothing Then sRules = oCellNode.GetAttribute("rules")
+                    If Not oCellNode Is Nothing AndAlso Not oCellNode.Attributes.GetNamedItem("rules") Is Nothing Then sRules = oCellNode.GetAttribute("rules")
                     If Not sRules = "" Then
                         Dim oRules As Rules
 
