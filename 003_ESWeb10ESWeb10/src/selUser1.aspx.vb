@@ -132,8 +132,8 @@ Public Class selUser1
             bKeyFNotExist = False
         End If
         ' Each flag turns False when its key was just added. Linking is skipped only when both the
-        ' department key and its parent key were already in the table.
-        If bKeyNotExist And bKeyFNotExist Then
+        ' department key and its parent key were already in the table and the department is linked.
+        If bKeyNotExist And bKeyFNotExist AndAlso Not CType(oHash(sKey), nodeValue).parent Is Nothing Then
             Exit Sub
         End If
         o_nodeValue = oHash(sKey)
