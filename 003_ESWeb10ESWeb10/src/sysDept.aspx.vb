@@ -108,7 +108,12 @@ Public Class sysDept
 
             With dept
                 .conn(thisConn.m_state)
-                If ViewState("dept") <> "" Then .GetOne(2, ViewState("dept"))
+                If ViewState("dept") <> "" Then
+                    If Not .GetOne(2, ViewState("dept")) Then
+                        errWindow.errDebug(Me, .errNumber, .errDescription, True)
+                        Exit Sub
+                    End If
+                End If
                 .Name = txtName.Value
                 .no = txtNo.Value
                 If hidSuperId.Value = "" Then .superId = 0 Else .superId = CInt(hidSuperId.Value)
