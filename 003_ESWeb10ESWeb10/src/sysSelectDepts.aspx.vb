@@ -126,9 +126,9 @@ Public Class sysSelectDepts
             oHash.Add(sFKey, fParentNode)
             bParent = False
         End If
-        ' The child is linked only when at least one of the two keys was new. When both
-        ' already existed, the table is left unchanged.
-        If bChild And bParent Then
+        ' The child is linked unless both keys already existed and the child is already linked.
+        ' A key that exists only as a placeholder is filled in and linked.
+        If bChild And bParent AndAlso Not CType(oHash.Item(sKey), nodeValue).parent Is Nothing Then
         Else
             cChildNode = oHash.Item(sKey)
             cChildNode.parent = sFKey
