@@ -88,7 +88,7 @@ Partial Class sysShowTmpList
             If Not IsNumeric(txtCurPage.Text) Then
                 txtCurPage.Text = 1
             End If
-            If CInt(txtCurPage.Text) > ViewState("PageCount") Then
+            If CDbl(txtCurPage.Text) > ViewState("PageCount") Then
                 txtCurPage.Text = ViewState("PageCount")
             ElseIf CDbl(txtCurPage.Text) < 1 Then
                 txtCurPage.Text = 1
