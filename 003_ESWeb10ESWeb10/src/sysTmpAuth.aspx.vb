@@ -316,7 +316,7 @@ Partial Public Class sysTmpAuth
         row.Attributes.Add("onclick", "setCurruntRow(" & iRow & ")")
 
         ' The first row starts highlighted to match setCurruntRow(1) in BuiltGrid.
-        If iRow = 1 Then row.Style.Add("backgroundColor", "#fff5d7")
+        If iRow = 1 Then row.Style.Add("background-color", "#fff5d7")
 
         With aci
             ' AuthType 0 is a role, any other value a user.
