@@ -150,8 +150,8 @@ Partial Public Class sysTmpDesigner
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
-        ' From here on, a failing statement is passed over and the next one runs.
-        On Error Resume Next
+        ' From here on, a failing statement jumps to errHandler, which reports the error and leaves the dialog open.
+        On Error GoTo errHandler
         Dim bR, bW, bM As Boolean
         Dim i As Integer
         Dim objTmp As New ESCore11.ESTmp
@@ -201,6 +201,9 @@ Partial Public Class sysTmpDesigner
 
         ' The page must run inside a frame whose parent defines closeAcl.
         Response.Write("<script type='text/javascript' language='javascript'>window.parent.closeAcl();</script>")
+        Exit Sub
+errHandler:
+        errDebug(Me, Err.Number, Err.Description, True)
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
