@@ -124,7 +124,7 @@ Partial Public Class sysTmpSet
             bIsFCreate = False
         End If
 
-        If bIsCreate And bIsFCreate Then '节点已存在
+        If bIsCreate And bIsFCreate AndAlso Not CType(oHash.Item(sKey), nodeValue).parent Is Nothing Then '节点已存在
         Else
             '父子关系创建后，对应节点已经存在，只需添加相应的数据
             trNode = oHash.Item(sKey)
