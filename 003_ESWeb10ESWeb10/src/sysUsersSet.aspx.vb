@@ -145,9 +145,9 @@ Public Class sysUsersSet
             oHash.Add(sFKey, oNode)
             bHasFKey = False
         End If
-        ' The link is recorded only when sKey or sFKey is new. When both are already present, the
-        ' call changes nothing.
-        If bHasKey And bHasFKey Then
+        ' The link is skipped only when both keys are already present and sKey already has its
+        ' parent recorded. A placeholder still gets its text and parent link.
+        If bHasKey And bHasFKey AndAlso CType(oHash(sKey), nodeValue).parent IsNot Nothing Then
         Else
             ' nodeValue is a Structure, so these are copies, and the assignments at the end store
             ' them back into the table.
