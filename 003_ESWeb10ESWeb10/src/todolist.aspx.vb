@@ -184,8 +184,10 @@ Public Class Main_todolist
     End Sub
 
     Protected Sub Page_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
-        dbGrid1.DataSource.clear()
-        dbGrid1.DataSource.dispose()
+        If Not dbGrid1.DataSource Is Nothing Then
+            dbGrid1.DataSource.clear()
+            dbGrid1.DataSource.dispose()
+        End If
 
         dbGrid1.Dispose()
     End Sub
@@ -279,9 +281,11 @@ Public Class Main_todolist
                 ' number of vbObjectError + n back into n before it is shown. Every errDebug
                 ' call on a component error uses the same conversion.
                 errWindow.errDebug(Me, m.errNumber - -2147221504, m.errDescription, True)
+                PubWeb.ReleaseComObject(m)
                 Exit Sub
             End If
             Dim lNum As Long = oWis.RowCount
+            PubWeb.ReleaseComObject(oWis)
             If lNum > 0 Then
                 Dim script As String = "alert('" & publicCls.rmFunc(Resources.res.S00308, lNum) & "');"
                 script = script & "window.parent.main.location.href='../Appfunc/Doing.aspx';var tree=window.parent.leftFrame.document.getElementById(""tvTreeView"");tree.style.height=document.body.clientHeight;tree.selectedNodeIndex=""2"";"
@@ -333,6 +337,7 @@ Public Class Main_todolist
         Dim rtid As String = ""
         rtid = Session("repref")
 
+        dbGrid1.Visible = True
         If getTabs_(Me, m_oTabs, thisConn, rtid, miTid) = False Then
             GoTo gotoerr
         End If
@@ -352,6 +357,7 @@ Public Class Main_todolist
             tmpData = m.GetList(thisConn.m_state.userId, 0, Nothing, intNum, ViewState("CurrentPageIndex") + 1, rcShowFlds, msOrdByFld, miOrdBy, thisConn.replacerId, rowCount, "", "", 0)
             If m.errNumber <> 0 Then
                 errWindow.errDebug(Me, m.errNumber - -2147221504, m.errDescription, True)
+                PubWeb.ReleaseComObject(m)
                 GoTo gotoerr
             End If
             PubWeb.ReleaseComObject(m)
@@ -404,7 +410,7 @@ Public Class Main_todolist
         End If
         ' Table 1 fills the main grid. Tables 2 to Count become detail grids filtered by the
         ' selected row's rcId, wiId and state1.
-        If m_oTabs.Count <= 1 Then Exit Sub
+        If m_oTabs.Count <= 1 Then GoTo gotoend
         '详表
         If miTid <> 0 And m_oTabs.Count > 1 Then
             For iCount = 2 To m_oTabs.Count
@@ -695,6 +701,7 @@ gotoerr:
         ' without a table.
         If rs.EOF OrElse rs.BOF Then
             panelMain.Controls.Remove(lbl1)
+            PubWeb.ReleaseComObject(rs)
             Exit Sub
         End If
         Dim detailRow As System.Data.DataRow
@@ -729,6 +736,7 @@ gotoerr:
         dataView.Sort = ViewState("sortdbGrid" & Tab.Id)
 
         If dataView.Count = 0 Then
+            PubWeb.ReleaseComObject(rs)
             Exit Sub
         End If
 
@@ -766,6 +774,7 @@ gotoerr:
         If sDtlHidCols.Length > 0 Then
             setGridHiddenCols(dgTmpDetail, sDtlHidCols, 0, False)
         End If
+        PubWeb.ReleaseComObject(rs)
     End Sub
 
     Private Sub dbGrid_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles dbGrid1.ItemCommand
@@ -792,6 +801,7 @@ gotoerr:
                 Session("dowi") = True
                 ' Response.Redirect(url) ends the response, so nothing after this Select runs
                 ' on this path.
+                PubWeb.ReleaseComObject(m)
                 Response.Redirect(url)
             Case "undo"
                 '当undo之后，立即刷新表单           
@@ -824,11 +834,13 @@ gotoerr:
                             sDlgmessage = "MsgBox space(5) & """ & m.errDescription & """ & space(15), vbInformation+vbOKOnly,""" & Resources.res.S00147 & """" & vbCr
                         ElseIf Not m.RepearWorkItem(wiId, -1, "") Then
                             errWindow.errDebug(Me, m.errNumber - -2147221504, publicCls.rmFunc(Resources.res.S01041, actIdName), True)
+                            PubWeb.ReleaseComObject(m)
                             Exit Sub
                         End If
                     Case Resources.res.S01038 '把本状态置为未处理
                         If Not m.ReleaseWorkItem(wiId) Then
                             errWindow.errDebug(Me, m.errNumber - -2147221504, publicCls.rmFunc(Resources.res.S01041, actIdName), True)
+                            PubWeb.ReleaseComObject(m)
                             Exit Sub
                         End If
                 End Select
@@ -893,15 +905,16 @@ gotoerr:
             End If
         Else
             Dim m As Integer
+            Dim iFix As Integer = TryCast(sender, DataGrid).Columns.Count
             k = e.Item.Cells.Count
-            For j = miFixCol To k - 1
+            For j = iFix To k - 1
                 If e.Item.Cells(j).Visible Then
                     str = e.Item.Cells(j).Text.Trim()
                     If str <> "" Then
                         ' Only cells bound to a DateTime column are reformatted. Dates at or
                         ' before the OLE Automation base date are blanked, and values at
                         ' exactly midnight show the short date only.
-                        If IsDate(str) AndAlso (e.Item.DataItem(CInt(j - miFixCol)).GetType.ToString.ToLower = "system.datetime") Then
+                        If IsDate(str) AndAlso (e.Item.DataItem(CInt(j - iFix)).GetType.ToString.ToLower = "system.datetime") Then
                             With e.Item.Cells(j)
                                 Dim d As Date = CDate(str)
                                 If d.ToOADate <= 0 Then
@@ -928,7 +941,7 @@ gotoerr:
             If thisstyle.setHWeight <> "1" Then
                 m = 0
                 For j = 0 To k - 1
-                    If m_sHiddenCols.Length = 0 OrElse Not inc.pubfunc.f_itemExists(j - miFixCol, m_sHiddenCols, ",") Then
+                    If m_sHiddenCols.Length = 0 OrElse Not inc.pubfunc.f_itemExists(j - iFix, m_sHiddenCols, ",") Then
                         ' Width is counted in bytes of the system default code page, so
                         ' double-byte characters weigh twice. Fixed columns give negative
                         ' indexes and are never in the hidden list, so they are always
@@ -998,15 +1011,19 @@ gotoerr:
             f_appItemToList(rcId, grpIds, ",")
         Next
 
+        bRes = (lNum = 0)
         If bRes Then
             errWindow.errDebug(Me, "", mRm.GetString("S01006"), True)
+            PubWeb.ReleaseComObject(m)
             Exit Sub
         End If
         If Not m.CheckOut(grpIds, swIIds, Nothing) Then
             errWindow.errDebug(Me, m.errNumber - -2147221504, m.errDescription, True)
+            PubWeb.ReleaseComObject(m)
             Exit Sub
         ElseIf swIIds = "" Then
             errWindow.errDebug(Me, "", mRm.GetString("S01007"), True)
+            PubWeb.ReleaseComObject(m)
             Exit Sub
         End If
         ' The counts are taken from swIIds after CheckOut. Example: with 5 rows checked and
