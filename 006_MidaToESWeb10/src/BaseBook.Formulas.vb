@@ -133,7 +133,7 @@ Partial Public Class BaseBook
             ' Formula ranges without pc children are collected in full, including cells that
             ' already hold values.
             For Each oRCNode As XmlElement In moFsRoot.SelectNodes("fm/rcs/rc[count(pc)=0]")
-                GetNeedCalOnRCNode(oRCNode, True)
+                GetNeedCalOnRCNode(oRCNode, False)
             Next
             ' Only cells with a value other than "" or "0" can change their dependents, so only
             ' they push dependents into the set.
@@ -210,7 +210,7 @@ Partial Public Class BaseBook
         Dim r2 As Integer
         Dim c2 As Integer
         Dim nRcs As XmlNodeList
-        nRcs = Me.moFsRoot.SelectNodes("fm/rcs/rc[@sh='" & iSheetNo.ToString & "' and  @r1<=" & rng2.ToString & " and @r2>=" & rng1.ToString & "]")
+        nRcs = Me.moFsRoot.SelectNodes("fm/rcs/rc[@sh='" & iSheetNo.ToString & "' and  @" & If(flag = "r", "r", "c") & "1<=" & rng2.ToString & " and @" & If(flag = "r", "r", "c") & "2>=" & rng1.ToString & "]")
         If nRcs.Count = 0 Then Exit Sub
         Dim oRcNode As XmlElement
         Dim iRow As Integer
@@ -505,11 +505,11 @@ Partial Public Class BaseBook
             For iTab = 1 To iC
                 oXlTab = m_oTabs.item(iTab)
                 If oXlTab.Style = CESEnum_TabStyle.eList Then
-                    If Not xl_2_localDb_1(oXlTab) Then Exit Function
+                    If Not xl_2_localDb_1(oXlTab) Then m_oDba.RollbackTrans() : Exit Function
 
                 Else
                     '将已刷新的纵、横向数据表数据置为原样。 一般情况下，qry中并没有要求插入空行，而是导出时负责空行的添加
-                    If Not Me.xl_2_localDb_nx(oXlTab, "", False, Nothing, False) Then Exit Function
+                    If Not Me.xl_2_localDb_nx(oXlTab, "", False, Nothing, False) Then m_oDba.RollbackTrans() : Exit Function
                 End If
             Next
             ' Commits before case_clearObject. The return value is set to True only after both
