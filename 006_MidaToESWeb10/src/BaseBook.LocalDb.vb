@@ -241,7 +241,7 @@ Partial Public Class BaseBook
         ' zeroIsNull is False here, so a zero counts as a filled cell.
         xl_getV(v, bt, bIsNull, False)
         If Not bIsNull OrElse _
-          ((rowIdx = rowNum AndAlso recIdx = 1 AndAlso ruleExecCon <> 0)) Then
+          ((rowIdx = rowNum AndAlso colIdx = colNum AndAlso recIdx = 1 AndAlso ruleExecCon <> 0)) Then
           arrVals(1, recIdx) = thisBook.kk
           recIdx += 1
         End If
@@ -275,9 +275,9 @@ Partial Public Class BaseBook
           bValidDate = CDate(v).ToOADate > 0
         ElseIf IsNumeric(v) Then
           ' A numeric serial is converted to a Date.
-          If IsDate(CDate(v)) Then
+          If IsDate(Date.FromOADate(CDbl(v))) Then
             bValidDate = True
-            v = CDate(v)
+            v = Date.FromOADate(CDbl(v))
           Else
             bValidDate = False
           End If
