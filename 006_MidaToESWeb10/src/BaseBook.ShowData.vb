@@ -65,11 +65,11 @@ Partial Public Class BaseBook
         ' Picture anchors can extend the sheet as well.
         picsNode = moTpRoot.SelectSingleNode("WebContent/pics")
         If Not picsNode Is Nothing Then
-            tNode = picsNode.SelectSingleNode(".//*[@sh='" & no & "' and @r2>0 and not(@r2 < preceding::pc[@sh='" & no & "' and @r2>0]/@r2) and not (@r2 <following::pc[@sh='" & no & "' and @r2>0]/@r2)]")
+            tNode = picsNode.SelectSingleNode(".//*[@sh='" & no & "' and @r2>0 and not(@r2 < preceding::*[ancestor::pics and @sh='" & no & "' and @r2>0]/@r2) and not (@r2 <following::*[ancestor::pics and @sh='" & no & "' and @r2>0]/@r2)]")
             If (Not tNode Is Nothing) Then
                 rn = Math.Max(rn, CLng((tNode.GetAttribute("r2"))))
             End If
-            tNode = picsNode.SelectSingleNode(".//*[@sh='" & no & "' and @c2>0 and not(@c2 < preceding::pc[@sh='" & no & "' and @c2>0]/@c2) and not (@c2 <following::pc[@sh='" & no & "' and @c2>0]/@c2)]")
+            tNode = picsNode.SelectSingleNode(".//*[@sh='" & no & "' and @c2>0 and not(@c2 < preceding::*[ancestor::pics and @sh='" & no & "' and @c2>0]/@c2) and not (@c2 <following::*[ancestor::pics and @sh='" & no & "' and @c2>0]/@c2)]")
             If (Not tNode Is Nothing) Then
                 cn = Math.Max(cn, CLng((tNode.GetAttribute("c2"))))
             End If
