@@ -227,6 +227,9 @@ findNext:
             ts = f.Parent
         Else
             f = ts.item("F" & rtfId)
+            If f Is Nothing Then
+                Exit Sub
+            End If
         End If
 
         Dim c1 As Long
