@@ -523,11 +523,13 @@ Partial Public Class BaseBook
             batchs_i = Split(batchs(i), ":")
             fromRow = CLng(batchs_i(0))
             Rows = CLng(batchs_i(1))
-            ' Positions in insBatch are relative to the table start and are applied as given,
-            ' so rows added by earlier pairs in this loop do not shift later pairs. Example: a
-            ' table starting at row 5 and the pair "3:2" copy from row 7 and insert 2 rows.
+            tsNode = moTsNode.SelectSingleNode("t[@i='" & t.tabId & "']")
+            ' Positions in insBatch are relative to the table start before any insert, so rows
+            ' added by earlier pairs in this loop shift later pairs. Example: a table starting at
+            ' row 5 and the pairs "3:2,6:1" copy from row 7 and insert 2 rows, then copy from
+            ' row 12 and insert 1 row.
             ' insertBlankRow is False, so the new rows are copies rather than blanks.
-            toRow = IIf(t.Style = ESCore11.CESEnum_TabStyle.etsVertical, t.rng.r1, t.rng.c1) + fromRow - 1
+            toRow = IIf(t.Style = ESCore11.CESEnum_TabStyle.etsVertical, t.rng.r1, t.rng.c1) + fromRow - 1 + fromLastRows
             '怎么表的结尾 ，向后移的其实帮忙 
             Call expandForm(IIf(t.Style = ESCore11.CESEnum_TabStyle.etsVertical, "r", "c"), CInt(Rows), CInt(toRow), tsNode, False)
             fromLastRows += Rows
