@@ -257,8 +257,8 @@ Partial Public Class BaseBook
     '删除行，更新arrV对象
     Private Sub delRowInArrV(ByVal sh As Integer, ByVal baseRC As Integer, ByVal delNum As Integer)
         ' Removes delNum rows from sheet sh's grid, starting at baseRC. Before that, it shrinks
-        ' the merges that cross the block. A merge running through the row above loses delNum
-        ' rows, and a merge continuing below gets a new anchor in the first remaining row.
+        ' the merges that cross the block. A merge running through the row above loses the
+        ' deleted rows it covers, and a merge continuing below gets a new anchor in the first remaining row.
         Dim arrRow As ArrayList
         Dim arrArrRow As ArrayList = moArrV(sh)
         Dim arrC As ArrayList
@@ -305,10 +305,10 @@ Partial Public Class BaseBook
                         lstSkip &= (c + i).ToString
                     Next i
                     iTmp = htMergedPc("rowSpan")
-                    ' For example, rowSpan 5, mr 1 and delNum 2 give d = 2, so mr drops by 2 in
-                    ' the 2 rows that follow the deleted block.
-                    d = iTmp - getProp(htPC, "mr", 0) - delNum
-                    iTmp -= delNum
+                    ' For example, rowSpan 5, mr 1 and delNum 2 give d = 1, so mr drops by 2 in
+                    ' the 1 row that follows the deleted block.
+                    d = iTmp - getProp(htPC, "mr", 0) - delNum - 1
+                    iTmp -= If(d < 0, delNum + d, delNum)
                     ' A one-row span is stored as having no rowSpan key.
                     If iTmp > 1 Then
                         htMergedPc("rowSpan") = iTmp
