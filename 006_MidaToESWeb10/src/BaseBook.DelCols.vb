@@ -50,10 +50,10 @@ Partial Public Class BaseBook
 								processedCell = processedCell & (i + j).ToString
 							Next
 							Cols = objBaseRef("colSpan")
-							shiftCols = Cols - PubWeb.getProp(objBase, "mc", 0) - delNum
+							shiftCols = Cols - PubWeb.getProp(objBase, "mc", 0) - delNum - 1
 							' Span 5 with 2 columns deleted becomes 3. A span of 1 or less drops
 							' the key.
-							Cols = Cols - delNum
+							Cols = Cols - delNum - Math.Min(shiftCols, 0)
 							If Cols > 1 Then
 								objBaseRef("colSpan") = Cols
 							Else
@@ -81,7 +81,7 @@ Partial Public Class BaseBook
 		End If
 		' si hay que mover columnas, habrá que borrar el objeto
 		' de la columna que queda.
-		If baseRC + delNum <= arrV.Count - 1 Then
+		If arrV.Count > 0 AndAlso baseRC + delNum <= arrV(0).Count - 1 Then
 			If minR1 > 0 Then
 				For i = minR1 To maxR2
 					If PubWeb.f_itemExists(CStr(i), movedCell, ",") Then
