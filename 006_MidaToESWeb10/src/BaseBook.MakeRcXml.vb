@@ -360,7 +360,7 @@ Partial Public Class BaseBook
                                    If Not n = 1 And Not tmpCs = "" Or n = 1 And Not tmpCs = "0" And Not tmpCs = "" Then
                                        nodeHNotNull = False
                                    ElseIf needChkNull And nodeF.GetAttribute("nn") = 1 Then
-                                       tPath = c.ToString & ":" & m.ToString
+                                       tPath = c.ToString & ":" & m.ToString & ":" & nodeF.GetAttribute("pp")
                                        ' Header cells (hm=1 or 2) are read again for every
                                        ' record. Checking rowNullInfo lists each missing cell
                                        ' once per table.
@@ -424,8 +424,8 @@ Partial Public Class BaseBook
                                err.Add("r", Split(rowNullInfo.Split(",")(n), ":")(0))
                                err.Add("c", Split(rowNullInfo.Split(",")(n), ":")(1))
                                err.Add("err", "*")
-                               If nodeF.GetAttribute("pp") <> "" Then
-                                   err.Add("pp", nodeF.GetAttribute("pp"))
+                               If Split(rowNullInfo.Split(",")(n), ":")(2) <> "" Then
+                                   err.Add("pp", Split(rowNullInfo.Split(",")(n), ":")(2))
                                End If
                                errSpec.Add(err)
 
