@@ -234,13 +234,13 @@ Partial Public Class BaseBook
             ' each position, so getParamsRng works the range out per formula cell. A missing r2
             ' counts as 0, which is never greater than a positive r1.
             If CLng(IIf(fm.HasAttribute("r2"), fm.GetAttribute("r2"), 0)) > CLng(fm.GetAttribute("r1")) _
-            Or CLng((fm.GetAttribute("c2"))) > CLng(fm.GetAttribute("c1")) Then
+            Or CLng(IIf(fm.HasAttribute("c2"), fm.GetAttribute("c2"), fm.GetAttribute("c1"))) > CLng(fm.GetAttribute("c1")) Then
                 x = fm.ParentNode.ParentNode.SelectSingleNode("pas/pa[@i='" & pc.GetAttribute("i") & "']")
                 With fm
                     lFmR1 = CInt(.GetAttribute("r1"))
                     lFmC1 = CInt(.GetAttribute("c1"))
-                    lFmR2 = CInt(IIf(.HasAttribute("r2"), .GetAttribute("r2"), 0))
-                    lFmC2 = CInt(.GetAttribute("c2"))
+                    lFmR2 = CInt(IIf(.HasAttribute("r2"), .GetAttribute("r2"), lFmR1))
+                    lFmC2 = CInt(IIf(.HasAttribute("c2"), .GetAttribute("c2"), lFmC1))
                     sFmSheet = pc.GetAttribute("sh")
                     For lXRow = lFmR1 To lFmR2
                         For lXCol = lFmC1 To lFmC2
@@ -259,8 +259,8 @@ Partial Public Class BaseBook
                 With pc
                     lXRow0 = CInt(.GetAttribute("r1"))
                     lXCol0 = CInt(.GetAttribute("c1"))
-                    lXRow1 = CInt(IIf(.HasAttribute("r2"), .GetAttribute("r2"), 0))
-                    lXCol1 = CInt(IIf(.HasAttribute("c2"), .GetAttribute("c2"), 0))
+                    lXRow1 = CInt(IIf(.HasAttribute("r2"), .GetAttribute("r2"), lXRow0))
+                    lXCol1 = CInt(IIf(.HasAttribute("c2"), .GetAttribute("c2"), lXCol0))
                     sFmSheet = .GetAttribute("sh")
                 End With
                 For lXRow = lXRow0 To lXRow1
@@ -368,7 +368,7 @@ Partial Public Class BaseBook
             lXRow1 = lXRow0
             lXCol1 = lXCol0
             ' The parent's s gives the shape. 2 extends rows to r2, 3 extends columns to c2, and 4
-            ' picks by hm: 1 means rows, 0 or 2 mean columns. Any other value leaves one cell.
+            ' picks by hm: 0 means both, 1 rows, 2 columns. Any other value leaves one cell.
             Select Case CType(x.ParentNode, Xml.XmlElement).GetAttribute("s")
                 Case 1
                 Case 2
@@ -378,6 +378,7 @@ Partial Public Class BaseBook
                 Case 4
                     Select Case x.GetAttribute("hm")
                         Case 0
+                            lXRow1 = CInt(x.GetAttribute("r2"))
                             lXCol1 = CInt(x.GetAttribute("c2"))
                         Case 1
                             lXRow1 = CInt(x.GetAttribute("r2"))
