@@ -424,7 +424,9 @@ Partial Public Class BaseBook
             oht.Add("DisplayHeader", dh)
 
             bd = True
-            bd = CDbl((CType(rootSht.GetElementsByTagName("standard").Item(0), XmlElement)).GetAttribute("gridline")) = 1
+            If rootSht.ChildNodes.Count > 0 Then
+                bd = CDbl((CType(rootSht.GetElementsByTagName("standard").Item(0), XmlElement)).GetAttribute("gridline")) = 1
+            End If
             oht.Add("DisplayGridline", bd)
 
 
@@ -482,7 +484,7 @@ Partial Public Class BaseBook
             rootC = rootCss.SelectSingleNode("c[@c2>0 and not(@r1 < preceding-sibling::c[@c2>0]/@r2) and not(@r1 < following-sibling::c[@c2>0]/@r1)]")
             If (Not rootC Is Nothing) Then
                 If (rootC.Attributes.GetNamedItem("r2") Is Nothing) Then
-                    r2 = r1
+                    r2 = rootC.GetAttribute("r1")
                 Else
                     r2 = rootC.GetAttribute("r2")
                 End If
@@ -502,7 +504,7 @@ Partial Public Class BaseBook
             rootC = rootCss.SelectSingleNode("c[@r2>0 and not(@c1 < preceding-sibling::c[@r2>0]/@c2) and not(@c1 < following-sibling::c[@r2>0]/@c1)]")
             If (Not rootC Is Nothing) Then
                 If (rootC.Attributes.GetNamedItem("c2") Is Nothing) Then
-                    c2 = c1
+                    c2 = rootC.GetAttribute("c1")
                 Else
                     c2 = rootC.GetAttribute("c2")
                 End If
