@@ -288,7 +288,7 @@ Public Class ESCalculator
                    iStart = -1
                    iEnd = -1
                    For i = 0 To CDbl(pcNode.GetAttribute("c1_n")) - CDbl(pcNode.GetAttribute("c1"))
-                       If CDbl(pcNode.GetAttribute("c1")) + i <= c And c <= CDbl(pcNode.GetAttribute("c1_n")) + i Then
+                       If CDbl(pcNode.GetAttribute("c1")) + i <= c And c <= CDbl(pcNode.GetAttribute("c2")) + i Then
                            If iStart = -1 Then
                                iStart = i
                                Continue For
@@ -462,7 +462,7 @@ Public Class ESCalculator
                        End If
                    End If
                    If formulaIsMergedC = True Then
-                       iMaxC = arrSheet.Count - 1
+                       iMaxC = CType(arrSheet.Item(ipR), ArrayList).Count - 1
                        If ipC > iMaxC Or icC > iMaxC Then
                            ipC = CInt(pcNode.GetAttribute("c1"))
                            icC = CInt(pcNode.GetAttribute("c2"))
