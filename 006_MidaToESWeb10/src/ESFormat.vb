@@ -10,14 +10,14 @@ Public Class ESFormat
             If (stsRoot.ChildNodes.Count = 0) Then
                 Exit Sub
             End If
-            ' Every child node must be an element; a comment or text node fails the cast.
-            For Each ftps In stsRoot.ChildNodes
+            ' Only element children are read; comment and text nodes are skipped.
+            For Each ftps In stsRoot.SelectNodes("*")
                 If (ftps.GetAttribute("flds") <> "") Then
                     fksAr = ftps.GetAttribute("flds").Split(","c)
                     For j = 0 To fksAr.Length - 1
-                        ' A field listed twice, in one style or across styles, makes Add throw
-                        ' ArgumentException. Keys are not trimmed, so "a, b" stores " b".
-                        m_hFormat.Add(fksAr(j).ToString, ftps)
+                        ' A field listed twice, in one style or across styles, maps to the
+                        ' last style listing it. Keys are not trimmed, so "a, b" stores " b".
+                        m_hFormat(fksAr(j).ToString) = ftps
                     Next
                 End If
             Next
