@@ -76,15 +76,15 @@ Partial Public Class BaseBook
         '上面的处理了新的table中的所有（软高，软，公式，中心边界）r1>=删除的下一个,r2轴>=删除的下一个坐标.
 
 
-        getvissNoderow = moTpRoot.SelectNodes("ts/t[@i!='" & notid & "' and @sh=" & sShId & " and (@" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>" & lBaseRc & ")]")
+        getvissNoderow = moTpRoot.SelectNodes("ts/t[@i!='" & notid & "' and @sh=" & sShId & " and (@" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>=" & lBaseRc & ")]")
         '所有的坐标[r1<]要删除的行,[r2>]要删除的行,处理(软高，软，公式，中心边界).
         For Each fNde In getvissNoderow
-            ' A range that starts at or before the base and ends after it loses the deleted count
-            ' from its end. If the span then drops under 2, the end is reset to start + 2.
-            ' Example: r1=5, r2=6, deleting 3 at 5 gives r2=3, which is then reset to 7.
+            ' A range that starts at or before the base and ends at or after it loses the deleted
+            ' count from its end. If the span then drops under 2, the end is reset to start + 1.
+            ' Example: r1=5, r2=6, deleting 3 at 5 gives r2=3, which is then reset to 6.
             fNde.SetAttribute(insertAt & "2", CStr(CDbl(fNde.GetAttribute(insertAt & "2")) - lDelNumOnTp))
             If CDbl(fNde.GetAttribute(insertAt & "2")) - CDbl(fNde.GetAttribute(insertAt & "1")) + 1 < 2 Then
-                fNde.SetAttribute(insertAt & "2", CStr(CDbl(fNde.GetAttribute(insertAt & "1")) + 2))
+                fNde.SetAttribute(insertAt & "2", CStr(CDbl(fNde.GetAttribute(insertAt & "1")) + 1))
             End If
         Next
         '上处理了包含要删除的行的(软高，软，公式，中心边界)轴的坐标.
@@ -98,13 +98,13 @@ Partial Public Class BaseBook
             fNde.SetAttribute(insertAt & "2", CStr(CDbl(fNde.GetAttribute(insertAt & "2")) - lDelNumOnTp))
         Next
 
-        getvissNoderow = moTpRoot.SelectNodes("ts/t/f[../@i!='" & notid & "' and @sh=" & sShId & " and (@" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>" & lBaseRc & ")]")
+        getvissNoderow = moTpRoot.SelectNodes("ts/t/f[../@i!='" & notid & "' and @sh=" & sShId & " and (@" & insertAt & "1<=" & lBaseRc & " and @" & insertAt & "2>=" & lBaseRc & ")]")
         '所有t下行坐标[r1<]要删除的行,[r2>]要删除的行,处理(软高，软，公式，中心边界).
 
         For Each fNde In getvissNoderow
             fNde.SetAttribute(insertAt & "2", CStr(CDbl(fNde.GetAttribute(insertAt & "2")) - lDelNumOnTp))
             If CDbl(fNde.GetAttribute(insertAt & "2")) - CDbl(fNde.GetAttribute(insertAt & "1")) + 1 < 2 Then
-                fNde.SetAttribute(insertAt & "2", CStr(CDbl(fNde.GetAttribute(insertAt & "1")) + 2))
+                fNde.SetAttribute(insertAt & "2", CStr(CDbl(fNde.GetAttribute(insertAt & "1")) + 1))
             End If
         Next '上处理t下包含要删除的行的(软高，软，公式，中心边界)轴的坐标.
 
@@ -308,7 +308,7 @@ Partial Public Class BaseBook
             delRc_procNode(nodes, insertAt, lOldR2, insertRowNum, "up", True, False, False)
         End If
         '删除行列下面的Prop，包括删除的行列
-        nodes = propNode.SelectNodes("c[@" & insertAt & "1>=" & lOldR2 & "and @" & insertAt & "1<" & lOldR2 + insertRowNum & " and @" & insertAt & "2>=" & lOldR2 + insertRowNum & "]")
+        nodes = propNode.SelectNodes("Prop[@" & insertAt & "1>=" & lOldR2 & " and @" & insertAt & "1<" & lOldR2 + insertRowNum & " and @" & insertAt & "2>=" & lOldR2 + insertRowNum & "]")
         If nodes.Count > 0 Then
             delRc_procNode(nodes, insertAt, lOldR2, insertRowNum, "middle", True, False, False)
         End If
