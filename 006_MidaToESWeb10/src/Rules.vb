@@ -90,7 +90,7 @@ Partial Public Class Rules
                 ' Records from startR up to RecNum are removed. With startR 3, RecNum 7 and a
                 ' first field starting at row 5, deletion starts at row 7 and removes 5 rows.
                 dataStartR = tab1.RecNum
-                If startR < dataStartR Then
+                If startR <= dataStartR Then
                     ' Horizontal tables grow by rows and vertical ones by columns, so the offset
                     ' comes from r1 or c1 of the first field.
                     oRow = startR + IIf(tab1.Style = ESCore11.CESEnum_TabStyle.Tab__H, tab1.item(1).rng.r1, tab1.item(1).rng.c1) - 1
@@ -491,7 +491,7 @@ nextI:
         str1 = ""
         ' New rows take the width of the sheet's first row, so all rows of a sheet are expected to
         ' share one width.
-        str1 = str1.PadLeft(thisArr.Item(0).Count, ",")
+        str1 = str1.PadLeft(thisArr.Item(0).Count - 1, ",")
         If insertAt.ToLower = "r" Then
             For k1 = 1 To insertNum
                 '初始化arraylist
@@ -502,7 +502,7 @@ nextI:
                 thisArr.Insert(baseRC, subV)
             Next
         Else
-            str1 = str1.PadLeft(insertNum, ",")
+            str1 = "".PadLeft(insertNum - 1, ",")
             For Each subV In thisArr
                 subV.InsertRange(baseRC, Split(str1, ","))
             Next
