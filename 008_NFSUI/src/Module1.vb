@@ -99,7 +99,8 @@ Public Module Module1
         Public hProcess As IntPtr
     End Structure
 
-    Public Declare Function ShellExecuteEx Lib "shell32.dll" Alias "ShellExecuteEx" (ByRef SEI As SHELLEXECUTEINFO) As Long
+    Public Declare Function ShellExecuteEx Lib "shell32.dll" Alias "ShellExecuteEx" (ByRef SEI As SHELLEXECUTEINFO) As Integer
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)> _
     Public Structure SHFILEINFO
         Public hIcon As IntPtr '    ' : icon
         Public iIcon As Integer '  ' : icoIndex
@@ -108,8 +109,8 @@ Public Module Module1
         ''' The fixed lengths follow the native buffers: MAX_PATH for the display name, 80 for the
         ''' type name.
         ''' </summary>
-        <VBFixedString(MAX_PATH)> Public szDisplayName As String
-        <VBFixedString(80)> Public szTypeName As String
+        <VBFixedString(MAX_PATH), MarshalAs(UnmanagedType.ByValTStr, SizeConst:=MAX_PATH)> Public szDisplayName As String
+        <VBFixedString(80), MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> Public szTypeName As String
     End Structure
 
     <ComVisible(False)> _
@@ -312,7 +313,7 @@ Public Module Module1
             '0:系统中没有注册（或关联）与所选文件类型相对应的应用程序
             lpResultType = "SHELL32 OpenAs_RunDLL " & lpFile
             ' With no association, rundll32 shows the shell's Open With dialog for the file.
-            lType = ShellExecute(0, "open", "rundll32.exe", lpResultType, 0, SW_SHOWDEFAULT)
+            lType = ShellExecute(0, "open", "rundll32.exe", lpResultType, vbNullString, SW_SHOWDEFAULT)
             If lType > 32 Then
                 Return True
             End If
