@@ -281,10 +281,11 @@ Public Class FlatTabControl
             Dim y As Single
             Dim tabpageImage As Image = Me.ImageList.Images(tabpage.ImageIndex)
             ' This centers the image vertically in the tab and adds 1 pixel. For a 20-pixel tab
-            ' and a 16-pixel image, y = 3.
-            y = (sf.Height - tabpageImage.Height) / 2.0F + 1
+            ' and a 16-pixel image, y is 3 pixels below the tab's top.
+            y = sf.Y + (sf.Height - tabpageImage.Height) / 2.0F + 1
             g.DrawImage(tabpageImage, New PointF(x + sf.X, y))
-            sf.Width = sf.Width - x + tabpageImage.Width
+            sf.Width = sf.Width - (x + tabpageImage.Width)
+            sf.X = sf.X + x + tabpageImage.Width
         End If
 
         '' DRAW TEXT
@@ -293,6 +294,8 @@ Public Class FlatTabControl
         tf.LineAlignment = StringAlignment.Center
         Dim sb2 As SolidBrush = New SolidBrush(getTabFontColor(Tindex))
         g.DrawString(TabPages(Tindex).Text, Me.Font, sb2, sf, tf)
+        sb2.Dispose()
+        tf.Dispose()
 
     End Sub
 
