@@ -66,8 +66,8 @@ Public Class MyPage
     Public Sub setPageInfo(ByVal byPage As Boolean, ByVal pageSize As Integer)
         ' If this changes the box's state, its CheckedChanged handler runs, resets to page 1 and
         ' raises PageIndexChanged.
-        chkByPage.Checked = byPage
         userPageSize_ = pageSize
+        chkByPage.Checked = byPage
         setPageSize(byPage)
     End Sub
 
@@ -139,7 +139,7 @@ Public Class MyPage
             If multiSelect_ = False Then Return
             If chkMulti.Checked = Value Then Return
             chkMulti.Checked = Value
-            RaiseEvent MultiChanged(Value)
+            If chkMulti.Visible = False Then RaiseEvent MultiChanged(Value)
         End Set
     End Property
 
@@ -164,7 +164,7 @@ Public Class MyPage
             If statisticSelect_ = False Then Return
             If chkStatistic.Checked = Value Then Return
             chkStatistic.Checked = Value
-            RaiseEvent StatisticChanged(Value)
+            If chkStatistic.Visible = False Then RaiseEvent StatisticChanged(Value)
         End Set
     End Property
 #End Region
@@ -305,7 +305,6 @@ Public Class MyPage
     Private Sub chkMulti_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkMulti.CheckedChanged
         ' While hidden, check changes are not reported to the host.
         If chkMulti.Visible = False Then Return
-        multiSelect_ = chkMulti.Checked
         RaiseEvent MultiChanged(chkMulti.Checked)
     End Sub
 
@@ -317,11 +316,12 @@ Public Class MyPage
             Return
         End If
         '用户输入无效页码的情况
-        If (Not IsNumeric(txtPage.Text)) Then
+        Dim page As Integer
+        If (Not Integer.TryParse(txtPage.Text, page)) Then
             txtPage.Text = currentPageIndex_.ToString()
-        ElseIf (CInt(txtPage.Text) > pageCount_) Then
+        ElseIf (page > pageCount_) Then
             txtPage.Text = pageCount_.ToString()
-        ElseIf (CInt(txtPage.Text) < 1) Then
+        ElseIf (page < 1) Then
             txtPage.Text = 1
         End If
         '页号未变化的情况
