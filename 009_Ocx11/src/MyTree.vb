@@ -186,7 +186,7 @@ Partial Public Class MyTree
             AddNode = Treecollect.Add(key, text)
 
         ElseIf IsNumeric(icon) Then
-            AddNode = Treecollect.Add(key, text, CInt(icon), CInt(IIf(selectedIcon = "", CInt(icon), CInt(selectedIcon))))
+            AddNode = Treecollect.Add(key, text, CInt(icon), CInt(IIf(selectedIcon = "", icon, selectedIcon)))
         Else
             AddNode = Treecollect.Add(key, text, icon, CStr(IIf(selectedIcon = "", icon, selectedIcon)))
         End If
@@ -270,8 +270,8 @@ Partial Public Class MyTree
         If node.Checked Then
 
             ' Unticking the previous node re-enters OnAfterCheck for it, so NodeCheckChanged fires
-            ' for the old node before the new one. Nodes are matched by Name, not by reference.
-            If Not checkedNode_ Is Nothing AndAlso checkedNode_.Name <> node.Name Then
+            ' for the old node before the new one. Nodes are matched by reference, not by Name.
+            If Not checkedNode_ Is Nothing AndAlso Not checkedNode_ Is node Then
 
                 checkedNode_.Checked = False
             End If
@@ -315,8 +315,8 @@ Partial Public Class MyTree
 
         End If
         If checkedNode_ Is Nothing Then Return
-        ' Only a checked node whose Name equals this key is forgotten.
-        If checkedNode_.Name = key Then
+        ' A checked node whose Name equals this key, or that is no longer in the tree, is forgotten.
+        If checkedNode_.Name = key OrElse checkedNode_.TreeView Is Nothing Then
             checkedNode_ = Nothing
         End If
 
@@ -328,6 +328,7 @@ Partial Public Class MyTree
 
             If tNode.Nodes.Count > 0 Then tNode.Nodes.Clear()
         End If
+        If Not checkedNode_ Is Nothing AndAlso checkedNode_.TreeView Is Nothing Then checkedNode_ = Nothing
         tNode = Nothing
     End Sub
     Sub Clear()
