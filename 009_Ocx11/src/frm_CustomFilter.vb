@@ -45,6 +45,7 @@ Public Class frm_CustomFilter
 
         ' 在 InitializeComponent() 调用之后添加任何初始化。
         AutoScaleMode = Windows.Forms.AutoScaleMode.Dpi
+        KeyPreview = True
 
     End Sub
     ''' <summary>
