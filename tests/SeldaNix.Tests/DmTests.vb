@@ -99,6 +99,20 @@ Public Class DmTests
     End Sub
 
     <Fact>
+    Public Sub DeletingAnotherBaselineKeepsTheLoadedOne()
+        Dim other As New DmBaseLine(cs) With {.repositoryId = 6, .baseLineName = "R2"}
+        Assert.True(other.CreateBaseLine(), other.errDescription)
+        Dim bl As New DmBaseLine(cs) With {.repositoryId = 5, .baseLineName = "R1"}
+        Assert.True(bl.CreateBaseLine(), bl.errDescription)
+        Assert.True(bl.Delete(other.baseLineId), bl.errDescription)
+        Assert.Equal("R1", bl.baseLineName)
+        Dim p As New cESParams
+        p.SetInt(0, "obj_id", other.baseLineId)
+        p.SetInt(1, "op_type", CESENUM_DMLOG_OPTYPE.kDmLogOpDelete)
+        Assert.Equal(6, dba.SelectTable("ES_DM_LOG", "", p).fieldsInt("rep_id"))
+    End Sub
+
+    <Fact>
     Public Sub LogEntryIsWrittenWithHeader()
         Dim log As New DmLog(cs)
         Assert.True(log.SaveNewLog("Edit", "", 9, CESENUM_DMLOG_OBJTYPE.kObjIsFolder, CESENUM_DMLOG_OPTYPE.kDmLogOpUpdate, "renamed", 2, "1=9="), log.errDescription)
