@@ -1099,10 +1099,12 @@ noData:
 
 
         Dim str As String
+        Dim iFix As Integer = TryCast(sender, DataGrid).Columns.Count
 
         iItems = e.Item.Cells.Count
-        ' Data cells start after the fixed columns, so the bound value is read at i - miFixCol.
-        For i = miFixCol To iItems - 1
+        ' Data cells start after the grid's fixed columns (none in a detail grid), so the bound
+        ' value is read at i - iFix.
+        For i = iFix To iItems - 1
             With e.Item.Cells(i)
                 If .Visible Then
                     str = .Text.Trim
@@ -1110,7 +1112,7 @@ noData:
                         Continue For
                     End If
 
-                    If IsDate(str) And e.Item.DataItem(CInt(i - miFixCol)).GetType.ToString.ToLower = "system.datetime" Then
+                    If IsDate(str) And e.Item.DataItem(CInt(i - iFix)).GetType.ToString.ToLower = "system.datetime" Then
                         ' 日期时间
                         If Hour(CDate(str)) = 0 And Minute(CDate(str)) = 0 And Second(CDate(str)) = 0 Then
                             .Text = CDate(str).ToShortDateString
