@@ -23,6 +23,19 @@ Public Class AdminTests
         Assert.Contains("the+number+07+exists", Post(u, jar, "txtNo=07&txtName=Other&hidSuperId=1&btnOk=OK"))
     End Sub
 
+    ' A department renamed while its dialog is open is refused on OK, not added again under its
+    ' old name.
+    <Fact>
+    Public Sub RenamedDepartmentNotAddedAgain()
+        Dim jar = s.SignIn()
+        s.Exec("insert into es_dept (id, name, no, super_id) values (40, 'Audit', '40', 1)")
+        Dim u = "sys/sysDept.aspx?dept=Audit"
+        Dim html = s.Fetch(u, jar)
+        s.Exec("update es_dept set name = 'Review' where id = 40")
+        Assert.DoesNotContain("ReturnDeptsSet(true)", Post(u, jar, "txtNo=41&txtName=Audit&hidSuperId=1&btnOk=OK", html))
+        Assert.Equal(0, CInt(s.Exec("select count(*) from es_dept where name = 'Audit'")))
+    End Sub
+
     ' The administrator checked in sysDeptAdmin is checked when the page opens again.
     <Fact>
     Public Sub DepartmentAdministratorSet()
@@ -113,6 +126,13 @@ Public Class AdminTests
         Assert.Contains("<a id=""T1""", s.Fetch("sys/sysTmpSet.aspx", jar))
         Assert.Matches(">EC01</td><td[^>]*>Expense claim</td><td[^>]*>Forms<", s.Fetch("sys/sysShowTmpList.aspx?n=T1", jar))
         Assert.Contains("<a id=""1""", s.Fetch("Appfunc/ShowRt.aspx", jar))
+    End Sub
+
+    ' A page number past the Integer range goes to the last page of the template list.
+    <Fact>
+    Public Sub TemplateListGoesToLastPage()
+        Dim jar = s.SignIn()
+        Assert.Contains(">Expense claim</td>", Post("sys/sysShowTmpList.aspx?n=T1", jar, "txtCurPage=99999999999&btnGo=Go"))
     End Sub
 
     ' The pickers: the roles given are the chosen ones, a role lists its members only, and both

@@ -258,6 +258,14 @@ Public Class ListTests
         Assert.Contains("Appfunc/main.aspx?repref=1&rcId=1502&wiId=1502&", Post(url, jar, html, "Work item 1502"))
     End Sub
 
+    ' Batch with no to-do item checked asks for one.
+    <Fact>
+    Public Sub TodoBatchAsksForCheckedItem()
+        Dim jar = NewUser(23, 2301, 2301, False)
+        Dim html = s.Fetch("Main/todolist.aspx?tid1=1&repref=1", jar)
+        Assert.Contains("errMessage=Choose+at+least+one+work+item.", Post("Main/todolist.aspx", jar, html, "Batch"))
+    End Sub
+
     ' A done-list condition date that is no date is answered with the server's error by the
     ' done lists of all tasks and of task 1.
     <Fact>
