@@ -20,14 +20,13 @@ Public Class ESFormat
         End If
         Dim oNode As XmlElement
         Dim arrFlds() As String, i As Integer
-        For Each oNode In stsRoot.ChildNodes
+        For Each oNode In stsRoot.SelectNodes("*")
             If oNode.GetAttribute("flds") <> "" Then
                 arrFlds = oNode.GetAttribute("flds").Split(","c)
                 For i = 0 To arrFlds.Length - 1
-                    ' Hashtable.Add throws ArgumentException on a repeated key, so each field
-                    ' id may appear in only one style node and only once in its list. Ids are
-                    ' not trimmed: "a, b" stores "a" and " b".
-                    m_hFormat.Add(arrFlds(i).ToString, oNode)
+                    ' A field id listed again, in the same or a later style node, maps to the
+                    ' last node listing it. Ids are not trimmed: "a, b" stores "a" and " b".
+                    m_hFormat(arrFlds(i).ToString) = oNode
                 Next
             End If
         Next
