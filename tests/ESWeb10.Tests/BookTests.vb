@@ -55,4 +55,38 @@ Public Class BookTests
         Assert.Equal(-124, dv.errNumber())
         Assert.Equal("No right to create cases of this template.", dv.errDesc())
     End Sub
+
+    ' A number style rounds halves up and shows a negative value by the format's negative
+    ' section.
+    <Fact>
+    Public Sub NumberStyleRoundsAndUsesNegativeSection()
+        Dim doc As New Xml.XmlDocument
+        doc.LoadXml("<sts><st t=""1"" nfl=""#,##0;(#,##0)"" flds=""5""/></sts>")
+        Dim f As New ESFormat(doc.DocumentElement), txt As String = Nothing
+        f.getValByStyle("5", "2.5", txt)
+        Assert.Equal("3", txt)
+        f.getValByStyle("5", "-1234.5", txt)
+        Assert.Equal("(1,235)", txt)
+    End Sub
+
+    ' Styles may hold a comment among them, and a field listed again takes the last style
+    ' listing it.
+    <Fact>
+    Public Sub StylesSkipCommentAndTakeLastOfRepeatedField()
+        Dim doc As New Xml.XmlDocument
+        doc.LoadXml("<sts><st t=""1"" nfl=""0.0"" flds=""5""/><!-- money --><st t=""1"" nfl=""0.00"" flds=""5,6""/></sts>")
+        Dim f As New ESFormat(doc.DocumentElement), txt As String = Nothing
+        f.getValByStyle("5", "1", txt)
+        Assert.Equal("1.00", txt)
+        f.getValByStyle("6", "1", txt)
+        Assert.Equal("1.00", txt)
+    End Sub
+
+    ' A pick list's or tree's parameters read from two cells come back comma-separated.
+    <Fact>
+    Public Sub TreeParamsOfTwoCells()
+        Dim row As New ArrayList From {New Hashtable From {{"v", "Trips"}}, New Hashtable From {{"v", "Taxi"}}}
+        Dim arrV As New ArrayList From {New ArrayList From {row}}
+        Assert.Equal("Trips,Taxi", Rules.getTreeParams("0:0:0,0:0:1", arrV, 0, 0))
+    End Sub
 End Class
