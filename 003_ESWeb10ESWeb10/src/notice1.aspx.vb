@@ -66,7 +66,7 @@ Partial Class notice1
                     Exit Sub
                 End If
 
-                Me.lblTitle.Text = notice.Title
+                Me.lblTitle.Text = Server.HtmlEncode(notice.Title)
                 Me.lblSend_Date.Text = CType(notice.CreTime.Date, String)
                 Dim BodyContent As String = notice.content
                 If BodyContent.Length >= sHTMLTag.Length Then
