@@ -551,16 +551,25 @@ Public Class getExportUrl
         chartPath += sTmpFileName
         Dim sCurDir As String
         If Request.ServerVariables("SERVER_PORT") = "80" Then
-            sCurDir = "HTTP://" & Request.ServerVariables("SERVER_NAME") & Request.ServerVariables("URL")
+            sCurDir = Request.Url.Scheme & "://" & Request.ServerVariables("SERVER_NAME") & Request.ServerVariables("URL")
         Else
-            sCurDir = "HTTP://" & Request.ServerVariables("SERVER_NAME") & ":" & Request.ServerVariables("SERVER_PORT") & Request.ServerVariables("URL")
+            sCurDir = Request.Url.Scheme & "://" & Request.ServerVariables("SERVER_NAME") & ":" & Request.ServerVariables("SERVER_PORT") & Request.ServerVariables("URL")
         End If
 
         Dim oTmp As ESCore11.ESTmp = New ESCore11.ESTmpClass_2
         oTmp.conn(thisConn.m_state, Nothing)
         If Not oTmp.GetTmpFile(sExportID, chartPath, "", Nothing, Nothing, urlName, True, 1) Then
             errWindow.errDebug(Me, oTmp.errNumber - &H80040000, oTmp.errDescription, True)
+            result.Add("isOk", False)
+            result.Add("errNum", oTmp.errNumber - &H80040000)
+            result.Add("errMsg", oTmp.errDescription)
             oTmp = Nothing
+            sJS = toJson(result, False)
+            Response.AppendHeader("xh-id", getXHID(Request.Headers))
+            Response.Write(sJS)
+            Response.Flush()
+            Response.End()
+            Response.Close()
             Exit Sub
         End If
         oTmp = Nothing
