@@ -116,6 +116,16 @@ Public Class ListTests
         Assert.Matches(">Meals</td><td[^>]*>30<", html)
     End Sub
 
+    ' Sorted by Item, the view "Expense items" shows the Item "Apples & pears" as written.
+    <Fact>
+    Public Sub ViewSortedShowsItemAsWritten()
+        s.SignIn()
+        s.Exec("insert into es_case (rc_id, rt_id, fill_uid) values (1601, 1, 3); insert into T1 (rc_id, F1) values (1601, 'Apples & pears')")
+        Dim jar = s.SignIn("user2")
+        Dim html = Post("Appfunc/view.aspx", jar, s.Fetch("Appfunc/view.aspx?repref=1&name=Expense%20items", jar), "Item", "dbGrid1")
+        Assert.Contains(">Apples &amp; pears<", html)
+    End Sub
+
     ' A message sent to admin just before one session opens the to-do list shows in that
     ' session's poll, and not again in another's.
     <Fact>
@@ -139,6 +149,15 @@ Public Class ListTests
         html = s.Fetch("Appfunc/notice1.aspx?id=1")
         Assert.Contains("Office closed on Friday", html)
         Assert.Contains("The&nbspoffice&nbspis&nbspclosed", html)
+    End Sub
+
+    ' A notice titled "Press <Enter> to save" is listed and shown with that title as written.
+    <Fact>
+    Public Sub NoticeTitleShownAsWritten()
+        s.SignIn()
+        s.Exec("insert into es_notice (id, title, content) values (9, 'Press <Enter> to save', 'Saving')")
+        Assert.Contains(">Press &lt;Enter&gt; to save<", s.Fetch("Appfunc/noticeList.aspx"))
+        Assert.Contains(">Press &lt;Enter&gt; to save<", s.Fetch("Appfunc/notice1.aspx?id=9"))
     End Sub
 
     ' A visitor opens the case of the notice "Claim to approve" from the notice list.
