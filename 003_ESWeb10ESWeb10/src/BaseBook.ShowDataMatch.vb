@@ -165,6 +165,9 @@ label_NextF:
             t = f.Parent
         Else
             f = t("F" & rtfId)
+            If f Is Nothing Then
+                Exit Sub
+            End If
         End If
         Dim r1 As Long, r2 As Long, c1 As Long, c2 As Long
         f.rng.getRngInfo(r1, c1, r2, c2, -1)
