@@ -15,6 +15,21 @@ Public Class BookTests
         Assert.ThrowsAny(Of Exception)(Function() t(2))
     End Sub
 
+    ' A date cell that holds no valid date, read for saving, is empty and stays out of the
+    ' date column; a valid one counts as filled.
+    <Fact>
+    Public Sub InvalidDateIsSavedEmpty()
+        Dim book = Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(BaseBook))
+        Dim getV = GetType(BaseBook).GetMethod("xl_getV", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim args As Object() = {"soon", ESCommon.CESEnum_BaseType.BT_DateTime, True, True}
+        getV.Invoke(book, args)
+        Assert.Null(args(0))
+        Assert.True(args(2))
+        args = New Object() {"2026-01-05", ESCommon.CESEnum_BaseType.BT_DateTime, True, True}
+        getV.Invoke(book, args)
+        Assert.False(args(2))
+    End Sub
+
     ' The drop-down lists the rules left in case_dd_v come back per list, in stored order, for
     ' the asked case only.
     <Fact>
