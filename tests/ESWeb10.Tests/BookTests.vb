@@ -104,4 +104,70 @@ Public Class BookTests
         Dim arrV As New ArrayList From {New ArrayList From {row}}
         Assert.Equal("Trips,Taxi", Rules.getTreeParams("0:0:0,0:0:1", arrV, 0, 0))
     End Sub
+
+    ' A book's sheet 0 as rows x cols empty cells, with the merge bounds of its sheet info; the
+    ' book's private delRowInArrV or delColInArrV then deletes n rows or columns at base.
+    Private Shared Function Grid(ByVal rows As Integer, ByVal cols As Integer, ByVal info As Hashtable) As BaseBook
+        Dim b = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(BaseBook)), BaseBook)
+        Dim sh As New ArrayList
+        For r = 0 To rows - 1
+            Dim row As New ArrayList
+            For c = 0 To cols - 1
+                row.Add(New Hashtable)
+            Next
+            sh.Add(row)
+        Next
+        b.moArrV = New ArrayList From {sh}
+        b.moSheetInfo = New ArrayList From {info}
+        Return b
+    End Function
+
+    Private Shared Sub Del(ByVal b As BaseBook, ByVal name As String, ByVal base As Integer, ByVal n As Integer)
+        GetType(BaseBook).GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(b, New Object() {0, base, n})
+    End Sub
+
+    ' Deleting rows 5-6 shortens a merge over rows 3-7 to rows 3-5 and leaves the row after it
+    ' unmerged, and leaves a merge over rows 3-4 whole.
+    <Fact>
+    Public Sub DelRowsKeepsMergesAroundTheBlock()
+        Dim b = Grid(12, 4, New Hashtable From {{"RngMergedMinC1", 1}, {"RngMergedMaxC2", 2}})
+        Dim a As ArrayList = b.moArrV(0)
+        a(3)(1)("rowSpan") = 5
+        For r = 4 To 7
+            a(r)(1)("mr") = r - 3
+        Next
+        a(3)(2)("rowSpan") = 2
+        a(4)(2)("mr") = 1
+        Del(b, "delRowInArrV", 5, 2)
+        Assert.Equal(3, CInt(a(3)(1)("rowSpan")))
+        Assert.Equal(2, CInt(a(5)(1)("mr")))
+        Assert.False(a(6)(1).ContainsKey("mr"))
+        Assert.Equal(2, CInt(a(3)(2)("rowSpan")))
+    End Sub
+
+    ' Deleting columns 2-4 shortens a merge over columns 0-5 to columns 0-2 and leaves the column
+    ' after it unmerged, keeps two columns of a merge over columns 0-2, and gives a merge over
+    ' columns 3-6 a new anchor at column 5 on a sheet of fewer rows than columns.
+    <Fact>
+    Public Sub DelColsKeepsMergesAroundTheBlock()
+        Dim b = Grid(4, 10, New Hashtable From {{"RngMergedMinR1", 1}, {"RngMergedMaxR2", 3}})
+        Dim a As ArrayList = b.moArrV(0)
+        a(1)(0)("colSpan") = 6
+        For c = 1 To 5
+            a(1)(c)("mc") = c
+        Next
+        a(2)(0)("colSpan") = 3
+        a(2)(1)("mc") = 1 : a(2)(2)("mc") = 2
+        a(3)(3)("colSpan") = 4
+        For c = 4 To 6
+            a(3)(c)("mc") = c - 3
+        Next
+        Del(b, "delColInArrV", 2, 3)
+        Assert.Equal(3, CInt(a(1)(0)("colSpan")))
+        Assert.Equal(2, CInt(a(1)(2)("mc")))
+        Assert.False(a(1)(3).ContainsKey("mc"))
+        Assert.Equal(2, CInt(a(2)(0)("colSpan")))
+        Assert.Equal(2, CInt(a(3)(2)("colSpan")))
+        Assert.Equal(1, CInt(a(3)(3)("mc")))
+    End Sub
 End Class
