@@ -84,10 +84,11 @@ Public Class Scratch
 
             If isAddReport = True Then
                 Try
-                    ' Any failure here is ignored and leaves moArrv as Nothing, which getParasD
-                    ' later passes on.
                     moArrv = inc.mainfunc.joinClnArrvToSession(Request.QueryString("data"), Me.Page, Me.ViewState("thisBookKey"), True)
                 Catch e1 As Exception
+                    errWindow.errDebug(Me, -172, e1.Message, True)
+                    Me.doCancel()
+                    Exit Sub
                 End Try
             End If
 
@@ -381,7 +382,7 @@ Public Class Scratch
         While Not oRs.EOF
             Dim fld As String
             Dim nPos As Integer
-            Dim v As String, sFK As String
+            Dim v As String, sFK As String = ""
             Dim nLen As Integer
             fld = oRs.Fields(0)
             nLen = Len(fld)
@@ -499,7 +500,7 @@ Public Class Scratch
             Dim opg As New ESRuleAgent
             opg.connect(thisConn.m_state, thisConn.conn)
             opg.initForApply(thisBook.RtId, thisConn.m_state.userId, thisBook.RcId, thisBook.kk, thisBook.wftName, oTabs.TabsProp, Nothing)
-            If msParas.Length > 0 Then
+            If Not String.IsNullOrEmpty(msParas) Then
                 ' Must run before ApplySimple so the parameter values are in the local database
                 ' when the filter is evaluated.
                 Call getParasD()
@@ -523,6 +524,9 @@ Public Class Scratch
 
         ' Single-select trees keep the caller's defaults of 0 and 0.
         If oTree.multiSelect = False Then
+            Exit Sub
+        End If
+        If moTpRoot Is Nothing Then
             Exit Sub
         End If
 
