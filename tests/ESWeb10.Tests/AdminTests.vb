@@ -101,6 +101,16 @@ Public Class AdminTests
         Assert.Contains(">Intranet</a>", s.Fetch("Main/left_begin.aspx", jar))
     End Sub
 
+    ' A link saved with a secure address links to it as given in both navigation trees.
+    <Fact>
+    Public Sub OuterLinkKeepsSecureAddress()
+        Dim jar = s.SignIn()
+        Assert.Contains("IsAddNextRecord()", Post("sys/DefinedUrl.aspx?sType=AddRs", jar, "txtUrlName=Wiki&txtUrlPath=https%3A%2F%2Fwiki.example%2F&cboIsView=Yes&cboIsOpen=No&hidRoleIds=1&hidRoles=1%7CAdministrators&hidDepts=%7C&btnSave=Save"))
+        For Each tree In {"Main/left_begin.aspx", "Main/left_begin1.aspx"}
+            Assert.Contains("href=""https://wiki.example/""", s.Fetch(tree, jar))
+        Next
+    End Sub
+
     ' Registered through userreq (in Head Office) and userreqN (in no department), the users are
     ' listed by department in SelGrid; an empty name and a taken login are refused.
     <Fact>

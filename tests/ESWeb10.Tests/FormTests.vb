@@ -165,6 +165,16 @@ Public Class FormTests
         Assert.Contains("Records: <span id=""lblRecordNum"">15</span>", s.Fetch(url, jar, PostBack(s.Fetch(url, jar), "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_0")))
     End Sub
 
+    ' The node Sales, chosen, keeps its fifteen people when the page size is changed next.
+    <Fact>
+    Public Sub PopupListKeepsNodeFilterOnNextPostBack()
+        Dim k As String = Nothing
+        NewCase(k)
+        Dim url = "Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Staff&paras="
+        Dim r = s.Fetch(url, jar, PostBack(s.Fetch(url, jar), "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_0"))
+        Assert.Contains("Records: <span id=""lblRecordNum"">15</span>", s.Fetch(url, jar, PostBack(r, "txtPageSize=20")))
+    End Sub
+
     ' The Description cell's pick tree fills the session's Tree_1 from the standard tree and
     ' shows its nodes under their parents (codes cut by the lengths "2,2").
     <Fact>
