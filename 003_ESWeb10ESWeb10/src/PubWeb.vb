@@ -567,7 +567,7 @@ L1:
             End If
         Next
     End Sub
-    Private Function XPathLiteral(ByVal s As String) As String
+    Public Function XPathLiteral(ByVal s As String) As String
         If InStr(s, "'") = 0 Then Return "'" & s & "'"
         If InStr(s, """") = 0 Then Return """" & s & """"
         Return "concat('" & Replace(s, "'", "',""'"",'") & "')"

@@ -224,11 +224,6 @@ Public Class ShowRt
             End If
         Next
     End Sub
-    Private Function XPathLiteral(ByVal s As String) As String
-        If Not s.Contains("'") Then Return "'" & s & "'"
-        If Not s.Contains("""") Then Return """" & s & """"
-        Return "concat('" & s.Replace("'", "',""'"",'") & "')"
-    End Function
     Public Sub doCancel()
         errWindow.innerScript(CType(Me, Page), "doCancel();", "JavaScript", "doCancel", False, 1)
         Exit Sub

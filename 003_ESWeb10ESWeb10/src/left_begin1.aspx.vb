@@ -110,13 +110,6 @@ Partial Class left_begin1
         Next
     End Function
 
-    Private Function XPathLiteral(ByVal value As String) As String
-        If value Is Nothing OrElse value.IndexOf("'") < 0 Then
-            Return "'" & value & "'"
-        End If
-        Return "concat('" & value.Replace("'", "', ""'"", '") & "')"
-    End Function
-
     Private Function GetParas(ByVal sPath As String, ByVal sPara As String) As String
         Dim sParas() As String
         Dim sParasTmp() As String
