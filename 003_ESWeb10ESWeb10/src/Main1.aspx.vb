@@ -466,7 +466,6 @@ Partial Public Class Main1
             Application.UnLock()
             While bWaiting AndAlso CType(Application("WritingCssFiles"), Hashtable).ContainsKey(fName) = True '已有其它session在创建此css文件.
                 System.Threading.Thread.Sleep(1000)
-                bWaiting = True
             End While
             If bWaiting Then Return True
         Else
