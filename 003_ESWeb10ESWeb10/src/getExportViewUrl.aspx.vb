@@ -88,28 +88,20 @@ Public Class getExportViewUrl
         If esQry.getTxTFile(Session("exportPara").ToString, sFilePath, bIsExportAll) = False Then                 '从session中读取导出信息。
             ' Subtracting &H80040000 gives the component's own error code, e.g. &H80040005 gives
             ' 5.
-            errWindow.errDebug(Me, esQry.errNumber - &H80040000, esQry.errDescription, True)
             odic.Add("isOk", False)
             odic.Add("errNum", esQry.errNumber - &H80040000)
             odic.Add("errMsg", esQry.errDescription)
-            esQry = Nothing
-            soutToJson = publicCls.toJson(odic, False)
-            Response.AppendHeader("xh-id", inc.mainfunc.getXHID(Request.Headers))
-            Response.Write(soutToJson)
-            Response.Flush()
-            Response.End()
-            Response.Close()
-            Exit Sub
+        Else
+            oldDate = oldDate & ".txt"
+            ' The chart link replaces this page's path in the lowercased request URL. It only matches
+            ' when the page is requested as requesturl/getexportviewurl.aspx.
+            exporturl = sServer.ToLower().Replace("requesturl/getexportviewurl.aspx", "chart/" & oldDate.ToLower())
+            odic.Add("isOk", True)
+            odic.Add("sRturl", exporturl)
+            odic.Add("sFileName", oldDate)
         End If
 
         esQry = Nothing
-        oldDate = oldDate & ".txt"
-        ' The chart link replaces this page's path in the lowercased request URL. It only matches
-        ' when the page is requested as requesturl/getexportviewurl.aspx.
-        exporturl = sServer.ToLower().Replace("requesturl/getexportviewurl.aspx", "chart/" & oldDate.ToLower())
-        odic.Add("isOk", True)
-        odic.Add("sRturl", exporturl)
-        odic.Add("sFileName", oldDate)
         soutToJson = publicCls.toJson(odic, False)
         Response.AppendHeader("xh-id", inc.mainfunc.getXHID(Request.Headers))
         Response.Write(soutToJson)

@@ -559,26 +559,18 @@ Public Class getExportUrl
         Dim oTmp As ESCore11.ESTmp = New ESCore11.ESTmpClass_2
         oTmp.conn(thisConn.m_state, Nothing)
         If Not oTmp.GetTmpFile(sExportID, chartPath, "", Nothing, Nothing, urlName, True, 1) Then
-            errWindow.errDebug(Me, oTmp.errNumber - &H80040000, oTmp.errDescription, True)
             result.Add("isOk", False)
             result.Add("errNum", oTmp.errNumber - &H80040000)
             result.Add("errMsg", oTmp.errDescription)
-            oTmp = Nothing
-            sJS = toJson(result, False)
-            Response.AppendHeader("xh-id", getXHID(Request.Headers))
-            Response.Write(sJS)
-            Response.Flush()
-            Response.End()
-            Response.Close()
-            Exit Sub
+        Else
+            sTmpFileName = sTmpFileName + "." + urlName
+            Dim sRturl As String
+            sRturl = sCurDir.ToLower.Replace("requesturl/getexporturl.aspx", "chart/" + sTmpFileName.ToLower)
+            result.Add("isOk", True)
+            result.Add("sRturl", sRturl) '返回图片地址
+            result.Add("sFileName", sTmpFileName)
         End If
         oTmp = Nothing
-        sTmpFileName = sTmpFileName + "." + urlName
-        Dim sRturl As String
-        sRturl = sCurDir.ToLower.Replace("requesturl/getexporturl.aspx", "chart/" + sTmpFileName.ToLower)
-        result.Add("isOk", True)
-        result.Add("sRturl", sRturl) '返回图片地址
-        result.Add("sFileName", sTmpFileName)
         sJS = toJson(result, False)
 
         Response.AppendHeader("xh-id", getXHID(Request.Headers))
