@@ -156,22 +156,15 @@ Public Class FormTests
         Assert.Contains("<td>S20</td><td>Person 20</td><td>0201</td>", r)
     End Sub
 
-    ' The Staff list's tree node Sales keeps the fifteen people of the centers below it.
+    ' The Staff list's tree node Sales keeps the fifteen people of the centers below it, also
+    ' when the page size is changed next.
     <Fact>
     Public Sub PopupListParentNodeKeepsItsCenters()
         Dim k As String = Nothing
         NewCase(k)
         Dim url = "Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Staff&paras="
-        Assert.Contains("Records: <span id=""lblRecordNum"">15</span>", s.Fetch(url, jar, PostBack(s.Fetch(url, jar), "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_0")))
-    End Sub
-
-    ' The node Sales, chosen, keeps its fifteen people when the page size is changed next.
-    <Fact>
-    Public Sub PopupListKeepsNodeFilterOnNextPostBack()
-        Dim k As String = Nothing
-        NewCase(k)
-        Dim url = "Appfunc/popupList.aspx?k=" & k & "&t=0&r=2&c=2&id=1&name=Staff&paras="
         Dim r = s.Fetch(url, jar, PostBack(s.Fetch(url, jar), "__EVENTTARGET=tv&__EVENTARGUMENT=sel%7C0_0"))
+        Assert.Contains("Records: <span id=""lblRecordNum"">15</span>", r)
         Assert.Contains("Records: <span id=""lblRecordNum"">15</span>", s.Fetch(url, jar, PostBack(r, "txtPageSize=20")))
     End Sub
 
