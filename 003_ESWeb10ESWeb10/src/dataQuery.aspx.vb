@@ -233,6 +233,14 @@ Partial Public Class Appfunc_dataQuery
             ' adjustMenu must be recreated here, in the same order and with their Command handler.
             ' Otherwise a click on them would not reach lockApp.
             adjustMenu()
+            ' The detail grids are recreated here as well, so that a click on their headers
+            ' reaches dataGridSort.
+            If dbGrid0.SelectedItem IsNot Nothing AndAlso ESVbPub.getTabs_(Me, m_oTabs, thisConn, Session("repref"), 0) Then
+                miFixCol = dbGrid0.Columns.Count
+                For i As Integer = 2 To m_oTabs.Count()
+                    newDetailTable(m_oTabs.Item(i), dbGrid0.SelectedItem.Cells.Item(thisColIndex.rcId + miFixCol).Text)
+                Next
+            End If
         End If
     End Sub
     '显示表内容

@@ -240,6 +240,16 @@ Partial Public Class Appfunc_haveDone
             ' string.
             Me.ViewState.Item("sortdbGrid1") = ""
             setDbGrid()
+        Else
+            ' The detail grids are recreated here as well, so that a click on their headers
+            ' reaches dataGridSort.
+            If Not Session("tid") Is Nothing Then miTid = Session("tid")
+            thisColIndex = Me.ViewState.Item("thisColIndex")
+            If miTid <> 0 AndAlso Me.dbGrid1.SelectedItem IsNot Nothing AndAlso ESVbPub.getTabs_(Me, m_oTabs, thisConn, Session("repref"), miTid) Then
+                For i As Integer = 2 To m_oTabs.Count
+                    newDetailTable(m_oTabs.Item(i), Me.dbGrid1.SelectedItem.Cells(thisColIndex.rcId + miFixCol).Text, Me.dbGrid1.SelectedItem.Cells(thisColIndex.wiId + miFixCol).Text, 2, Me.dbGrid1.SelectedItem.Cells(thisColIndex.state1 + miFixCol).Text)
+                Next
+            End If
         End If
 
     End Sub

@@ -317,6 +317,14 @@ Public Class Main_todolist
                     TryCast(dbGrid1.Items(j).Cells(colHeader.chkbox).Controls(0), HtmlInputCheckBox).Checked = True
                 Next
             End If
+            ' The detail grids are recreated here as well, so that a click on their headers
+            ' reaches dataGridSort.
+            If Not Session("tid1") Is Nothing Then miTid = Session("tid1")
+            If miTid <> 0 AndAlso dbGrid1.SelectedItem IsNot Nothing AndAlso getTabs_(Me, m_oTabs, thisConn, Session("repref"), miTid) Then
+                For iCount As Integer = 2 To m_oTabs.Count
+                    newDetailTable(m_oTabs.Item(iCount), dbGrid1.SelectedItem.Cells(thisColIndex.rcId + miFixCol).Text, dbGrid1.SelectedItem.Cells(thisColIndex.wiId + miFixCol).Text, 0, dbGrid1.SelectedItem.Cells(thisColIndex.state1 + miFixCol).Text)
+                Next
+            End If
         End If
     End Sub
 

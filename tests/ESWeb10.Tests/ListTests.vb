@@ -71,6 +71,20 @@ Public Class ListTests
         Assert.DoesNotContain(">Hotel<", html)
     End Sub
 
+    ' A click on a detail grid's header sorts it: by Amount, Bus (2.5) comes before Train (30).
+    <Theory>
+    <InlineData("admin", "Appfunc/rcFrame.aspx?repref=1&flag=TRW", "Appfunc/dataQuery.aspx")>
+    <InlineData("admin", "Main/todolist.aspx?tid1=1&repref=1", "Main/todolist.aspx")>
+    <InlineData("user2", "Appfunc/haveDone.aspx?tid=1&repref=1", "Appfunc/haveDone.aspx")>
+    Public Sub DetailGridSortsByHeader(ByVal user As String, ByVal open As String, ByVal url As String)
+        Dim jar = s.SignIn(user)
+        Dim html = s.Fetch(open, jar)
+        If Not open.StartsWith(url) Then html = s.Fetch(url, jar)
+        Assert.True(html.IndexOf(">Train<") < html.IndexOf(">Bus<"))
+        html = Post(url, jar, html, "Amount", "dbGrid2")
+        Assert.True(html.IndexOf(">Bus<") < html.IndexOf(">Train<"))
+    End Sub
+
     ' The template's entry in the menu opens its case list with a New button for admin, who may
     ' create cases.
     <Fact>
