@@ -502,9 +502,8 @@ Public Class Appfunc_preSave
         End If
         Dim txtuser As System.Web.UI.HtmlControls.HtmlInputHidden = e.Item.FindControl("txtUser")
         Dim txtusername As System.Web.UI.WebControls.TextBox = e.Item.FindControl("txtUserName")
-        Session("AssignedUsers") = e.Item.DataItem("AssignedUsers")
         sScript = "javascript:var a=popUp(" & Chr(34) & txtuser.ClientID & Chr(34) & ", " & Chr(34) & txtusername.ClientID & Chr(34) & "," & Chr(34) _
-         & e.Item.DataItem("ExceptCom") & Chr(34) & "," & Chr(34) & e.Item.DataItem("Roles") & Chr(34) & "," & Chr(34) & e.Item.DataItem("Depts") & Chr(34) & "," & Chr(34) & e.Item.DataItem("rtId") & Chr(34) & ");"
+         & e.Item.DataItem("ExceptCom") & Chr(34) & "," & Chr(34) & e.Item.DataItem("Roles") & Chr(34) & "," & Chr(34) & e.Item.DataItem("Depts") & Chr(34) & "," & Chr(34) & e.Item.DataItem("rtId") & Chr(34) & "," & Chr(34) & e.Item.DataItem("AssignedUsers") & Chr(34) & ");"
         CType(e.Item.FindControl("btnSelect"), System.Web.UI.HtmlControls.HtmlInputButton).Attributes.Add("onclick", sScript)
 
         Dim hidtid As System.Web.UI.HtmlControls.HtmlInputHidden = e.Item.FindControl("txtTId")

@@ -64,6 +64,8 @@ Public Class selUser1
         ViewState.Item("Depts") = Request.QueryString.Item("Depts")
         ViewState.Item("rtId") = Request.QueryString.Item("rtId")
         ViewState.Item("userIds") = Request.QueryString.Item("userIds")
+        ' The users assigned to the task whose picker opened this page, which SelGrid lists.
+        Session("AssignedUsers") = Request.QueryString.Item("AssignedUsers")
         ' Query values go into ViewState so later postbacks can read them. Only the user names are
         ' URL-decoded.
         ViewState.Item("userNames") = Server.UrlDecode(Request.QueryString.Item("userNames"))

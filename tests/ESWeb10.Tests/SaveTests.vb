@@ -110,8 +110,8 @@ Public Class SaveTests
 
     ' A work item saved for later keeps its changed values and stays to do; saved for good it is
     ' done and hands the case to the user chosen for the next task (none chosen: refused), whom
-    ' SelGrid offers (the task's departments, the one handing it on left out, its assigned user
-    ' alone); that user sends it back to admin.
+    ' the task's picker offers in SelGrid (the task's departments, the one handing it on left out,
+    ' its assigned user alone); that user sends it back to admin.
     <Fact>
     Public Sub TempSaveSaveAndSendBack()
         Dim saveUrl As String = Nothing
@@ -124,8 +124,9 @@ Public Class SaveTests
         Dim dialog = s.Fetch(saveUrl, jar)
         Assert.Contains("window.parent.preSaveDialogIsShow();", dialog)
         Assert.Contains("<td>Pay</td>", dialog)
+        Assert.Contains("&quot;1&quot;,&quot;2&quot;,&quot;1&quot;,&quot;1&quot;,&quot;3&quot;", dialog)
+        s.Fetch("Appfunc/selUser1.aspx?AssignedUsers=3", jar)
         Assert.Contains(">User Two<", s.Fetch("Appfunc/SelGrid.aspx?p=Role&u=2", jar))
-        Assert.Contains("&quot;1&quot;,&quot;2&quot;,&quot;1&quot;,&quot;1&quot;", dialog)
         Assert.DoesNotContain(">User One<", s.Fetch("Appfunc/SelGrid.aspx?p=Dept&u=1", jar))
         Assert.Contains("Choose+the+users+of+the+task+Pay", s.Fetch(saveUrl, jar, Hidden(dialog) & "&__EVENTTARGET=btnSave&__EVENTARGUMENT="))
         Dim user = WebUtility.UrlEncode(Regex.Match(dialog, "name=""([^""]*txtUser)""").Groups(1).Value)

@@ -107,9 +107,9 @@ function OpenPrint(url, msg, updId, newUrl, popPrint, popMsg) {
     handleSaveResponse(url, popMsg == '1' ? msg : '', updId, popPrint == '1' ? '' : newUrl);
 }
 // The save dialog's user picker for one task: fills the hidden id field and the name box.
-function popUp(idField, nameField, exceptCom, roles, depts, rtId) {
+function popUp(idField, nameField, exceptCom, roles, depts, rtId, assignedUsers) {
     var url = 'selUser1.aspx?ExceptCom=' + encodeURIComponent(exceptCom) + '&Roles=' + encodeURIComponent(roles) +
-        '&Depts=' + encodeURIComponent(depts) + '&rtId=' + encodeURIComponent(rtId) +
+        '&Depts=' + encodeURIComponent(depts) + '&rtId=' + encodeURIComponent(rtId) + '&AssignedUsers=' + encodeURIComponent(assignedUsers) +
         '&userIds=' + encodeURIComponent(ES.byId(idField).value) + '&userNames=' + encodeURIComponent(ES.byId(nameField).value);
     ES.pickTarget = { id: idField, name: nameField };
     window.open(url, 'selUser', 'width=600,height=450,resizable=yes');
