@@ -769,17 +769,17 @@ Public Class publicCls
         Dim sbs As New System.Text.StringBuilder
         With sbs
             .Append("<script type='text/javascript' language='javascript'>" & vbCrLf)
-            .Append("printing.header = """ & node.GetAttribute("head") & """;" & vbCrLf)
-            .Append("printing.footer = """ & node.GetAttribute("foot") & """;" & vbCrLf)
+            .Append("printing.header = """ & HttpUtility.JavaScriptStringEncode(node.GetAttribute("head")) & """;" & vbCrLf)
+            .Append("printing.footer = """ & HttpUtility.JavaScriptStringEncode(node.GetAttribute("foot")) & """;" & vbCrLf)
             If node.GetAttribute("way") = 0 Then
                 .Append("printing.portrait = true;" & vbCrLf)
             Else
                 .Append("printing.portrait = false;" & vbCrLf)
             End If
-            .Append("printing.leftMargin = " & node.GetAttribute("l") & ";" & vbCrLf)
-            .Append("printing.rightMargin = " & node.GetAttribute("r") & ";" & vbCrLf)
-            .Append("printing.topMargin = " & node.GetAttribute("t") & ";" & vbCrLf)
-            .Append("printing.bottomMargin = " & node.GetAttribute("b") & ";" & vbCrLf)
+            .Append("printing.leftMargin = " & Val(node.GetAttribute("l")) & ";" & vbCrLf)
+            .Append("printing.rightMargin = " & Val(node.GetAttribute("r")) & ";" & vbCrLf)
+            .Append("printing.topMargin = " & Val(node.GetAttribute("t")) & ";" & vbCrLf)
+            .Append("printing.bottomMargin = " & Val(node.GetAttribute("b")) & ";" & vbCrLf)
             .Append(vbCrLf & "<")
             .Append("/script>" & vbCrLf)
         End With
@@ -1161,8 +1161,6 @@ Public Class publicCls
         arr.Add("a")
         arr.Add("map")
         arr.Add("area")
-        arr.Add("base")
-        arr.Add("link")
         arr.Add("button")
 
         arr.Add("table")

@@ -174,6 +174,16 @@ Public Class ListTests
         Assert.Contains(">Press &lt;Enter&gt; to save<", s.Fetch("Appfunc/notice1.aspx?id=9"))
     End Sub
 
+    ' A notice written in HTML keeps its allowed tags; a base or link element is shown as text.
+    <Fact>
+    Public Sub NoticeHtmlBodyShowsOnlyAllowedTags()
+        s.Exec("insert into es_notice (id, title, content) values (10, 'Rules', '<html><body><base href=""http://example.com/""/><link rel=""stylesheet"" href=""x.css""/><b>Saving</b></body></html>')")
+        Dim html = s.Fetch("Appfunc/notice1.aspx?id=10")
+        Assert.Contains("<b>Saving</b>", html)
+        Assert.Contains("&lt;base href=""http://example.com/""", html)
+        Assert.DoesNotContain("<link rel=""stylesheet"" href=""x.css""", html)
+    End Sub
+
     ' A visitor opens the case of the notice "Claim to approve" from the notice list.
     <Fact>
     Public Sub NoticeOpensCase()
