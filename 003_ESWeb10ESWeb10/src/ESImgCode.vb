@@ -109,14 +109,16 @@ Public Class ESImgCode
         End Set
     End Property
 
-    Private Shared msCode As String
+    ' The code and its image are kept per thread, so that two requests making codes at once each
+    ' read back their own.
+    <ThreadStatic()> Private Shared msCode As String
     Public Shared ReadOnly Property Code() As String
         Get
             Return msCode
         End Get
     End Property
 
-    Private Shared mImg As System.Drawing.Image
+    <ThreadStatic()> Private Shared mImg As System.Drawing.Image
     Public Shared ReadOnly Property Img() As System.Drawing.Image
         Get
             Return mImg

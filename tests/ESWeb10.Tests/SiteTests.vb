@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Text.RegularExpressions
+Imports ESWeb10.ESWeb10
 Imports Xunit
 
 ' The site served by the XSP stand-in: sign-in, captcha, frames and sign-out.
@@ -48,6 +49,19 @@ Public Class SiteTests
         Assert.Equal(4, code.Length)
         Assert.Contains("""isOk"":true", s.Fetch("RequestUrl/getImgCode.aspx?sType=1&sSendVfCode=" & code.ToLower(), jar))
         Assert.False(File.Exists(Path.Combine(s.Site, img)))
+    End Sub
+
+    ' A code made by another request meanwhile does not replace the code this request reads back.
+    <Fact>
+    Public Sub CaptchaCodeOfEachRequestIsItsOwn()
+        ESImgCode.CharNum = 8
+        ESImgCode.CharMode = 3
+        Assert.True(ESImgCode.CreateImg())
+        Dim mine = ESImgCode.Code
+        Dim other As New Threading.Thread(Sub() ESImgCode.CreateImg())
+        other.Start()
+        other.Join()
+        Assert.Equal(mine, ESImgCode.Code)
     End Sub
 
     ' Behind the test sign-in, the frameset welcomes the user, the head shows the edition and
