@@ -756,11 +756,11 @@ Partial Public Class WebBook
         End If
 
         ' This replaces the table set loaded by TmpInstance_. A report with no tables cannot be
-        ' saved.
+        ' saved; a read-only or query-only case already has the save button hidden.
         m_oESTabs = New ESCore11.ESxlTables
         m_oESTabs.connect(thisConn.m_state, thisConn.conn)
         If Not m_oESTabs.GetAll(thisBook.RtId, thisConn.conn, True) Then Err.Raise(m_oESTabs.errNumber, , m_oESTabs.errDescription)
-        If m_oESTabs.Count = 0 Then
+        If m_oESTabs.Count = 0 AndAlso Not maMenus.ContainsKey("btnSave") Then
             maMenus.Add("btnSave", "disable")    '如果报表模板没有字段时,无法执行保存操作
         End If
 

@@ -38,6 +38,17 @@ Public Class FormTests
         Assert.Contains(">50</td>", page)
     End Sub
 
+    ' A template without tables opens read-only too, with its save button hidden.
+    <Fact>
+    Public Sub ReadOnlyTemplateWithoutTablesOpens()
+        s.Exec("update es_tmp_table set rt_id = 99 where rt_id = 1")
+        Try
+            Assert.Contains("\""btnSave\"":\""hidden\""", s.Fetch("Appfunc/main.aspx?repref=1&isReadOnly=1", jar))
+        Finally
+            s.Exec("update es_tmp_table set rt_id = 1 where rt_id = 99")
+        End Try
+    End Sub
+
     ' A changed Price and Quantity recalculate Total, which is marked xlOver above 100 and not
     ' at or below it; an unknown book key gets the code's error.
     <Fact>
