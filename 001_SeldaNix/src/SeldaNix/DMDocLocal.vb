@@ -103,9 +103,9 @@ Public Class DmDocLocal
             oPar.SetInt(0, "nDMId", nDMId)
             ' A zero or negative nUserId means no owner filter.
             If nUserId > 0 Then
-                oPar.SetInt(0, "nEmployeeId", nUserId)
+                oPar.SetInt(1, "nEmployeeId", nUserId)
             End If
-            oPar.SetInt(0, "nDMVersion", nDMVersion)
+            oPar.SetInt(2, "nDMVersion", nDMVersion)
             ' Fields are read by position, so this column order must match the indexes below.
             Dim oData As CoDBCommonLib.IESRecordset = m_oDba.SelectTable("WF_DM", Join(New String() {"nDMId", "szPath", "szCheckInTime", "szCheckInName", "szCheckInMes", "nEmployeeId"}, ","), oPar, "")
             If Me.m_err.CheckExecIsOk(m_oDba) = False Then
