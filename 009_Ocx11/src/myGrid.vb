@@ -1320,7 +1320,8 @@ L0:     '''''以上代码未执行后面代码
             ' The row is removed first and put back at rowIndex + upDown. Example: moving row 3
             ' down removes it, then inserts at 4, after the row that was at 4. Any exception,
             ' including one from a missing current cell, is only written to the console and the
-            ' move is dropped.
+            ' move is dropped. A bound grid takes no row back, so its rows are not moved.
+            If MyBase.DataSource IsNot Nothing Then Exit Sub
             MyBase.Rows.RemoveAt(rowIndex)
             MyBase.Rows.Insert(rowIndex + upDown, row)
             MyBase.ClearSelection()
