@@ -80,9 +80,9 @@ Public Class ListTests
         Dim jar = s.SignIn(user)
         Dim html = s.Fetch(open, jar)
         If Not open.StartsWith(url) Then html = s.Fetch(url, jar)
-        Assert.True(html.IndexOf(">Train<") < html.IndexOf(">Bus<"))
+        Assert.Matches(">Train<[\s\S]*>Bus<", html)
         html = Post(url, jar, html, "Amount", "dbGrid2")
-        Assert.True(html.IndexOf(">Bus<") < html.IndexOf(">Train<"))
+        Assert.Matches(">Bus<[\s\S]*>Train<", html)
     End Sub
 
     ' The template's entry in the menu opens its case list with a New button for admin, who may
