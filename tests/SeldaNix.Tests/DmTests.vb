@@ -33,6 +33,18 @@ Public Class DmTests
         Assert.Equal(root.folderId & "=", f.parentPathId)
     End Sub
 
+    ' A folder saved again, renamed, updates its row and keeps its one default privilege row.
+    <Fact>
+    Public Sub SavingAFolderAgainUpdatesIt()
+        Dim f As DmFolder = NewFolder("Projects")
+        f.folderName = "Plans"
+        Assert.True(f.Save(), f.errDescription)
+        Dim p As New cESParams
+        p.SetInt(0, "folder_id", f.folderId)
+        Assert.Equal("Plans", dba.SelectTable("DM_FOLDER", "", p).fieldsText("folder_name"))
+        Assert.Equal(1, dba.SelectTable("DM_FOLDER_GRIVILEGE", "", p).rowCount)
+    End Sub
+
     <Fact>
     Public Sub AclOfParentGivesEachUserItsRights()
         Dim root As DmFolder = NewFolder("Projects")

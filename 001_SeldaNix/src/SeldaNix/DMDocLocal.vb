@@ -23,6 +23,9 @@ Public Class DmDocLocal
                 Me.m_err.CheckExecIsOk(m_oDba)
                 Return False
             End If
+            ' From here on, the Finally block rolls the transaction back if a step fails or
+            ' throws.
+            bOpenTran = True
             Dim oCon As New CoDBCommonLib.cESParams
             oCon.SetInt(0, "nPBDid", nPBDid)
             oCon.SetInt(1, "nExtractVersion", nExtractVersion)
@@ -30,9 +33,6 @@ Public Class DmDocLocal
                 Me.m_err.CheckExecIsOk(m_oDba)
                 Return False
             End If
-            ' From here on, the Finally block rolls the transaction back if a step fails or
-            ' throws.
-            bOpenTran = True
 
             Dim nIndex As Integer = -1
             Dim oPar As New CoDBCommonLib.cESParams

@@ -522,10 +522,14 @@ Public Class DmBaseLine
 
             Dim i As Integer
             doc = Nothing
-            ' Each document is downloaded into the same localFolder.
+            ' Each document is downloaded into the same localFolder; the first that fails ends
+            ' the download with its error.
             For i = 0 To docs.count - 1
                 doc = docs(i)
-                doc.DownLoad(localFolder, False)
+                If doc.DownLoad(localFolder, False) = False Then
+                    m_err.CheckExecIsOk(doc)
+                    Return False
+                End If
 
             Next
 

@@ -219,14 +219,17 @@ Public Class DmFolder
                 Return False
             End If
 
-            ' The folder row and its default privilege row are written on the same accessor and
-            ' committed together here.
+            ' The folder row, and for a new folder its default privilege row, are written on the
+            ' same accessor and committed together here.
             If Not m_oDba.CommitTrans() Then
                 m_err.CheckExecIsOk(m_oDba, ToString)
                 Return False
             End If
             'blog
             WriteSaveLog()
+            ' Set after the log, which picks the create or update message from it; a next Save
+            ' updates the row.
+            m_bExistsDb = True
 
             Return True
         Catch ex As COMException
@@ -305,7 +308,10 @@ Public Class DmFolder
             ' The trailing % is the SQL wildcard, so every DM_FOLDER row whose path_id starts with
             ' this folder's path id is removed in one statement, subfolders included.
             pmFolder.SetText(0, "path_id", m_sPathId & "%", False, False)
-            dba.DeleteTable("DM_FOLDER", pmFolder)
+            If dba.DeleteTable("DM_FOLDER", pmFolder) = False Then
+                m_err.CheckExecIsOk(dba)
+                Return False
+            End If
 
             Dim strExec As String = "DELETE FROM  DM_FOLDER_USER WHERE folder_id = " & m_nFolderId
 
@@ -671,10 +677,6 @@ Public Class DmFolder
         dba.UpdateTable("DM_FOLDER", pmUpdate, pmWhere)
 
         If Not m_err.CheckExecIsOk(dba) Then
-            Return False
-        End If
-
-        If InsertDefaultPrivilege(m_nFolderId, dba) = False Then
             Return False
         End If
 
