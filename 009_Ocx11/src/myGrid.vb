@@ -728,7 +728,7 @@ L1: '未知错误，多为默认添加列时调用，可能导致死循环
             Dim i As Integer
             For i = 0 To rs.Columns.Count - 2
                 Dim cName As String = rs.Columns.Item(i).ColumnName
-                Dim column As DataGridViewTextBoxColumn = MyBase.Columns(cName)
+                Dim column As DataGridViewColumn = MyBase.Columns(cName)
                 With column
                     .ReadOnly = True
                     ' A column named ExcelServer_Qty gets the header Qty.
@@ -1048,13 +1048,14 @@ L0:     '''''以上代码未执行后面代码
             _BackColor = MyBase.DefaultCellStyle.SelectionBackColor
             _ForeColor = MyBase.DefaultCellStyle.SelectionForeColor
         End If
-        ' One style object is shared by every row in the range.
+        ' Each row in the range gets its own copy of the style, as CellPainting restripes a row's
+        ' style in place.
         Dim style As New DataGridViewCellStyle
         style.BackColor = _BackColor
         style.ForeColor = _ForeColor
         Dim i As Integer
         For i = r1 To r2
-            MyBase.Rows(i).DefaultCellStyle = style
+            MyBase.Rows(i).DefaultCellStyle = style.Clone()
         Next
     End Sub
     ''width function
@@ -1228,7 +1229,7 @@ L0:     '''''以上代码未执行后面代码
     '   after autofilter popup ，down或up keyDown 显示dropDownList
     Private Sub MyGrid_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         ' Alt+Down or Alt+Up opens the filter list of the current cell's column.
-        If e.Alt AndAlso (e.KeyCode = Keys.Down OrElse e.KeyCode = Keys.Up) Then
+        If e.Alt AndAlso (e.KeyCode = Keys.Down OrElse e.KeyCode = Keys.Up) AndAlso Me.CurrentCell IsNot Nothing Then
             Dim filterColumnHeaderCell As DataGridViewAutoFilterColumnHeaderCell = TryCast(Me.CurrentCell.OwningColumn.HeaderCell, DataGridViewAutoFilterColumnHeaderCell)
             If Not filterColumnHeaderCell Is Nothing Then
                 filterColumnHeaderCell.ShowDropDownList()

@@ -45,8 +45,9 @@ Public Class MyGridTests
         t.Columns.Add("id", GetType(Integer))
         t.Columns.Add("ExcelServer_Name")
         t.Columns.Add("qty", GetType(Integer))
-        t.Rows.Add(1, "pen", 3)
-        t.Rows.Add(2, "ink", 5)
+        t.Columns.Add("paid", GetType(Boolean))
+        t.Rows.Add(1, "pen", 3, True)
+        t.Rows.Add(2, "ink", 5, False)
         For run As Integer = 1 To 2
             g.setDataSource(t, "1,3")
             Assert.Equal(2, g.RowCount)
@@ -55,8 +56,29 @@ Public Class MyGridTests
             Assert.Equal("Name", g.Columns("ExcelServer_Name").HeaderText)
             Assert.False(g.Columns("qty").Visible)
             Assert.Equal("ink", g.text(1, "ExcelServer_Name"))
+            Assert.True(g.Columns("paid").ReadOnly)
         Next
-        Assert.Equal(4, t.Columns.Count)
+        Assert.Equal(5, t.Columns.Count)
+    End Sub
+
+    ' Rows coloured with no colour are striped again when painted, each by its own position.
+    <Fact>
+    Public Sub RowsWithoutColourAreStripedEachByPosition()
+        Dim g As MyGrid = NewGrid()
+        g.addCol("A", 50)
+        g.Rows.Add(3)
+        g.SetRowColor(0, 2)
+        g.DrawToBitmap(New Drawing.Bitmap(200, 200), New Drawing.Rectangle(0, 0, 200, 200))
+        Assert.Equal(Drawing.SystemColors.Window, g.Rows(0).DefaultCellStyle.BackColor)
+        Assert.NotEqual(Drawing.SystemColors.Window, g.Rows(1).DefaultCellStyle.BackColor)
+        Assert.Equal(Drawing.SystemColors.Window, g.Rows(2).DefaultCellStyle.BackColor)
+    End Sub
+
+    ' Alt+Down on a grid without a current cell opens no filter list and throws nothing.
+    <Fact>
+    Public Sub AltDownWithoutCurrentCellDoesNothing()
+        Dim g As MyGrid = NewGrid()
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Alt Or Keys.Down)})
     End Sub
 
 End Class
