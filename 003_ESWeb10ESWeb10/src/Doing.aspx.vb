@@ -176,6 +176,8 @@ Partial Public Class Appfunc_Doing '继承类
 
         tmpStr = GetShowField(Me, thisConn, "workings")
 
+        ' Shown again here, as NoRecords hides it on a request that finds no rows.
+        dbGrid1.Visible = True
         workItems = New ESCore11.ESWorkItems
         workItems.connect(thisConn.m_state)
 

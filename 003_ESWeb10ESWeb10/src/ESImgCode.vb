@@ -3,11 +3,13 @@
 ''' </summary>
 ''' <remarks></remarks>
 Public Class ESImgCode
+    ' The settings, like the code and image, are kept per thread, so that each request reads its
+    ' own. Their initial values hold only on the first thread; a request sets them before use.
     ''' <summary>
     ''' 验证码字符数
     ''' </summary>
     ''' <remarks></remarks>
-    Private Shared miCharNum As Integer = 4
+    <ThreadStatic()> Private Shared miCharNum As Integer = 4
 
     ''' <summary>
     ''' 验证码字符生成模式
@@ -15,7 +17,7 @@ Public Class ESImgCode
     ''' <remarks>
     ''' 1为数字，2为字母，3为数字加字母
     ''' </remarks>
-    Private Shared miCharMode As Integer = 1
+    <ThreadStatic()> Private Shared miCharMode As Integer = 1
 
     ''' <summary>
     ''' 验证码校验时大小写是否敏感
@@ -23,7 +25,7 @@ Public Class ESImgCode
     ''' <remarks>
     ''' 0为不敏感，1为敏感
     ''' </remarks>
-    Private Shared miVerityMode As Integer = 0
+    <ThreadStatic()> Private Shared miVerityMode As Integer = 0
 
     ''' <summary>
     ''' 验证码字符显示字体
@@ -35,13 +37,13 @@ Public Class ESImgCode
     ''' 生成图片宽度
     ''' </summary>
     ''' <remarks></remarks>
-    Private Shared miWidth As Integer = 0
+    <ThreadStatic()> Private Shared miWidth As Integer = 0
 
     ''' <summary>
     ''' 生成图片高度
     ''' </summary>
     ''' <remarks></remarks>
-    Private Shared miHeight As Integer = 20
+    <ThreadStatic()> Private Shared miHeight As Integer = 20
 
     ''' <summary>
     ''' 验证码字符数

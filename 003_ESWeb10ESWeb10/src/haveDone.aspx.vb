@@ -282,6 +282,9 @@ Partial Public Class Appfunc_haveDone
         repref = ""
         repref = Session("repref")
 
+        ' Shown again here, as noData hides it on a request that finds no rows.
+        Me.dbGrid1.Visible = True
+
         ' Item 1 of m_oTabs is the main table. Items 2 and up are shown as detail tables under the
         ' grid.
         If Not ESVbPub.getTabs_(Me, m_oTabs, thisConn, repref, miTid) Then

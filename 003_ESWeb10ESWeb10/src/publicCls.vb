@@ -196,7 +196,7 @@ Public Class publicCls
                 End If
             Else
                 If String.Compare(sText, "[noText]") <> 0 Then
-                    li = objDropDownList.Items.FindByValue(sText.Trim)
+                    li = objDropDownList.Items.FindByText(sText.Trim)
                     If Not li Is Nothing Then
                         'it is possible that the sText has no match,then the li has the first item selected.
                         objDropDownList.SelectedIndex = -1
@@ -428,10 +428,10 @@ Public Class publicCls
         Dim myNumber As String
         Dim myFormat As String
         For Each xn In myNodeList
-            If xn.Attributes("value") Is Nothing Then Return False
+            If xn.Attributes("value") Is Nothing Then Continue For
             myNumber = xn.Attributes("value").Value
             If IsNumeric(myNumber) Then
-                myFormat = Format(CDbl(myNumber), "###,###,###,###,###.####")
+                myFormat = Format(CDbl(myNumber), "###,###,###,###,##0.####")
                 xn.InnerText = myFormat
             End If
         Next

@@ -298,10 +298,11 @@ Public Class styledesign
             End If
 
             '每页行数设置
-            If txt_rowmax.Text = "" Then
+            ' Val reads only leading digits, so "25rows" gives 25; a count below 1, such as "abc"
+            ' or "0", previews 10 rows as an empty box does.
+            If Val(Me.txt_rowmax.Text.ToString().Trim()) < 1 Then
                 .PageSize = 10
             Else
-                ' Val reads only leading digits, so "25rows" gives 25 and "abc" gives 0.
                 .PageSize = Val(Me.txt_rowmax.Text.ToString().Trim())
             End If
 

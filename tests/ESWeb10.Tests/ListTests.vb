@@ -33,7 +33,8 @@ Public Class ListTests
         Assert.Contains("v=""12.5"" s=""0"" fid=""2""", s.Fetch("RequestUrl/openLink.aspx?id=:1", s.SignIn("admin")))
     End Sub
 
-    ' user2's work item that a session holds is in progress; withdrawing it empties the list.
+    ' user2's work item that a session holds is in progress; withdrawing it empties the list, and
+    ' once it is held again, Go shows it again.
     <Fact>
     Public Sub DoingWithdrawsItem()
         Dim jar = s.SignIn("user2")
@@ -42,6 +43,8 @@ Public Class ListTests
         html = Post("Appfunc/doing.aspx", jar, html, "Withdraw", "dbGrid1")
         Assert.Contains("The work item was withdrawn.", html)
         Assert.DoesNotContain(">Expense claim 3<", html)
+        s.Exec("insert into es_case_lock (rc_id, wi_id, ses_id, user_id) values (3, 2, 'seed', 3)")
+        Assert.Contains(">Expense claim 3<", s.Fetch("Appfunc/doing.aspx", jar, Hidden(html) & "&txtCurPage=1&btnGo=Go"))
     End Sub
 
     ' The done list within January 2026 holds the item done on the 15th, not that of June 2025.
@@ -203,13 +206,15 @@ Public Class ListTests
     End Sub
 
     ' Undo on the first row of admin's done list (the selected row of the postback) makes that
-    ' work item one to do again.
+    ' work item one to do again; once it is done again, Go on the emptied list shows it.
     <Fact>
     Public Sub DoneListUndoesFirstRow()
         s.Exec("insert into es_case (rc_id, rt_id, fill_uid) values (9, 1, 3); insert into es_work_item (id, rc_id, rt_id, task_id, user_id, state, com_date) values (9, 9, 1, 1, 1, 2, '2026-01-20 10:00:00')")
         Dim jar = s.SignIn("admin")
-        Post("Appfunc/haveDone.aspx", jar, s.Fetch("Appfunc/haveDone.aspx", jar), "Undo")
+        Dim html = Post("Appfunc/haveDone.aspx", jar, s.Fetch("Appfunc/haveDone.aspx", jar), "Undo")
         Assert.Contains(">Expense claim 9<", s.Fetch("Main/todolist.aspx", jar))
+        s.Exec("update es_work_item set state = 2 where id = 9")
+        Assert.Contains(">Expense claim 9<", s.Fetch("Appfunc/haveDone.aspx", jar, Hidden(html) & "&txtCurPage=1&btnGo=Go"))
     End Sub
 
     ' Today's log of admin holds the sign-ins.
@@ -320,11 +325,13 @@ Public Class ListTests
         Assert.Contains("errMessage=The+date+xyz+is+not+valid.", s.Fetch("Appfunc/haveDone.aspx?tid=1&repref=1", jar))
     End Sub
 
-    ' Header bold saved on the style page holds in user1's next session.
+    ' Header bold saved on the style page holds in user1's next session; a row count that is no
+    ' number previews the sample rows.
     <Fact>
     Public Sub HeaderBoldKeptInNextSession()
         Dim jar = s.SignIn("user1")
         Dim html = s.Fetch("Appfunc/styledesign.aspx", jar)
+        Assert.Contains(">Sample name<", s.Fetch("Appfunc/styledesign.aspx", jar, Hidden(html) & "&cbo_fontsize=12&txt_height=24&cbo_hfontsize=12&txt_Hheight=24&txt_rowmax=abc&btn_ll=Preview"))
         s.Fetch("Appfunc/styledesign.aspx", jar, Hidden(html) & "&rdo_bold=rdo_boldYes&cbo_fontsize=12&txt_height=24&cbo_hfontsize=12&txt_Hheight=24&txt_rowmax=20&btn_save=Save")
         jar = s.SignIn("user1")
         s.Fetch("Appfunc/rcFrame.aspx?repref=1&flag=TRW", jar)

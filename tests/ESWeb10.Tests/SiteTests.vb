@@ -51,16 +51,24 @@ Public Class SiteTests
         Assert.False(File.Exists(Path.Combine(s.Site, img)))
     End Sub
 
-    ' A code made by another request meanwhile does not replace the code this request reads back.
+    ' Settings set or a code made by another request meanwhile do not replace this request's own.
     <Fact>
     Public Sub CaptchaCodeOfEachRequestIsItsOwn()
+        Dim other As Action = Sub()
+                                  Dim t As New Threading.Thread(Sub()
+                                                                    ESImgCode.CharNum = 2
+                                                                    ESImgCode.CreateImg()
+                                                                End Sub)
+                                  t.Start()
+                                  t.Join()
+                              End Sub
         ESImgCode.CharNum = 8
         ESImgCode.CharMode = 3
+        other()
         Assert.True(ESImgCode.CreateImg())
         Dim mine = ESImgCode.Code
-        Dim other As New Threading.Thread(Sub() ESImgCode.CreateImg())
-        other.Start()
-        other.Join()
+        Assert.Equal(8, mine.Length)
+        other()
         Assert.Equal(mine, ESImgCode.Code)
     End Sub
 
