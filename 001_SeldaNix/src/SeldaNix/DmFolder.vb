@@ -227,8 +227,8 @@ Public Class DmFolder
             End If
             'blog
             WriteSaveLog()
-            ' Set after the log, which picks the create or update message from it; a next Save
-            ' updates the row.
+            ' Set only after WriteSaveLog, which reads the flag to log a create or an update; the
+            ' next Save then updates the row.
             m_bExistsDb = True
 
             Return True
